@@ -1,0 +1,15 @@
+Imports JYPublicBase.Wms
+
+Module modPubFunc
+
+    ''' <summary>
+    ''' The report entry points set this to 1. Any nonzero value is passed as a flag to the GUI
+    ''' settings routines.
+    ''' </summary>
+    Public g_SysGuiType As Int32
+
+    Sub PlayWavSound(Optional ByVal lType As Integer = 0)
+        SoundUtil.PlayWavSound(gDictSysICProp, lType)
+    End Sub
+ 
+End Module
