@@ -1,0 +1,11 @@
+-- Tables that PeldeLix's own SQL names (main database).
+CREATE TABLE IF NOT EXISTS t_attachfile (
+  FID INT AUTO_INCREMENT PRIMARY KEY,
+  FTypeID INT NOT NULL DEFAULT 0,
+  FInterID INT NOT NULL DEFAULT 0,
+  FIndex INT NOT NULL DEFAULT 0,
+  FName NVARCHAR(255),
+  FDesc NVARCHAR(255),
+  FDate DATETIME,
+  FFile LONGBLOB
+);

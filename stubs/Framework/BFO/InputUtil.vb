@@ -1,0 +1,30 @@
+' Stand-in for the host framework's InputUtil: lenient number conversion and formatting.
+Namespace BFO
+
+    Public Module InputUtil
+        Public Function ToInt(v As Object) As Integer
+            If v Is Nothing OrElse TypeOf v Is DBNull Then Return 0
+            If TypeOf v Is Boolean Then Return If(CBool(v), 1, 0)
+            Return CInt(Math.Round(ToDbl(v)))
+        End Function
+
+        Public Function ToDbl(v As Object) As Double
+            If v Is Nothing OrElse TypeOf v Is DBNull Then Return 0
+            If TypeOf v Is String Then
+                Dim d As Double
+                If Double.TryParse(CStr(v).Trim, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture, d) Then Return d
+                Return Val(v)
+            End If
+            Try
+                Return Convert.ToDouble(v)
+            Catch
+                Return 0
+            End Try
+        End Function
+
+        Public Function FormatPercent(v As Double) As String
+            Return (v * 100).ToString("0.##") & "%"
+        End Function
+    End Module
+
+End Namespace
