@@ -469,6 +469,7 @@ Public Class FrmSkin
                 fnDelete("TITLE_FILL.png")
                 fnDelete("TOPLOGIN.png")
                 fnDelete("desktop.ico")
+                fnDelete("WEBLogo.png")
 
                 fnDelete("TopLoginCompany.png")
                 fnDelete("TopLoginWelcome.png")

@@ -1,13 +1,14 @@
 ' Stand-in for the host ERP program: what it does for a plug-in and no more. It opens the
 ' databases, builds BFO.Env (connection, current user, system parameters, selector, the customer
 ' extension chosen by a setting), runs the plug-ins' start-up calls and calls an entry class.
-' Settings (environment): ERP_DB connection string, ERP_USER user name, ERP_CUSTOMER customer hook.
+' Settings (environment): ERP_DB connection string, ERP_ACCT account name, ERP_USER user name,
+' ERP_CUSTOMER customer hook.
 Imports System.Reflection
 
 Public Module HostEnv
 
     Public Const DefaultConnection As String =
-        "Server=127.0.0.1;Port=3307;User ID=erp;Password=erp;Database=erp;CharSet=utf8mb4;AllowUserVariables=true;AllowZeroDateTime=true;ConvertZeroDateTime=true"
+        "Server=127.0.0.1;Port=3307;User ID=erp;Password=erp;Database=erp;CharSet=utf8mb4;AllowUserVariables=true;ConvertZeroDateTime=true"
 
     Private Function Setting(name As String, def As String) As String
         Dim v = Environment.GetEnvironmentVariable(name)
@@ -19,7 +20,11 @@ Public Module HostEnv
         Dim conn As New ADODB.Connection(Setting("ERP_DB", DefaultConnection))
         Dim env As New BFO.Env With {.oConn = conn}
         BFO.Env.Current = env
+        conn.Properties.AcctName = Setting("ERP_ACCT", "erp")
         env.CurrentUser = BFO.Tbl.T_User.Load(conn, If(userName, Setting("ERP_USER", "administrator")))
+        For Each r As DataRow In conn.ExecuteTable("select FKey,FValue from t_sysicprop").Rows
+            env.oDictSysICProp(r("FKey")) = If(IsDBNull(r("FValue")), "", r("FValue"))
+        Next
         Return env
     End Function
 

@@ -10,3 +10,7 @@ CREATE TABLE IF NOT EXISTS t_sysstring (
 );
 INSERT INTO t_user (FUserID, FName, FSystem) VALUES (16394, 'administrator', 1);
 INSERT INTO t_sysstring (FKey, FValue) VALUES ('SYSName', 'ERP'), ('VerName', 'V1');
+CREATE TABLE IF NOT EXISTS t_sysicprop (
+  FKey VARCHAR(80) PRIMARY KEY,
+  FValue TEXT
+);
