@@ -81,6 +81,12 @@ Namespace BFO.Tbl
         Public FRepIndex As Integer
         Public FRepPage As Integer
         Public FRepSum As Integer
+        ''' <summary>Display format of the column (a .NET format string), Nothing for the type's own.</summary>
+        Public FRepFormat As String
+        ''' <summary>Decimal places of a number column, -1 for as many as the value has.</summary>
+        Public FDecPlaces As Integer = -1
+        ''' <summary>The right a user needs to see the column ("" for none).</summary>
+        Public FRightKey As String = ""
 
         Public Sub New()
         End Sub
@@ -93,6 +99,18 @@ Namespace BFO.Tbl
             Me.FRepHide = If(hide, 1, 0)
             Me.FRepIndex = FRepIndex
         End Sub
+
+        ''' <summary>The fields of the columns marked for totals (FRepSum=1): the shown ones, the hidden ones
+        ''' too when withHidden is True; prefix (e.g. "t1.") goes before each name.</summary>
+        Public Shared Function GetColSumFldList(cols As List(Of T_TblListTitle), Optional withHidden As Object = Nothing,
+                                                Optional prefix As String = Nothing) As List(Of String)
+            Dim ret As New List(Of String)
+            If cols Is Nothing Then Return ret
+            For Each c In cols
+                If c.FRepSum = 1 AndAlso (c.FRepHide = 0 OrElse (withHidden IsNot Nothing AndAlso CBool(withHidden))) Then ret.Add(prefix & c.FRepFld)
+            Next
+            Return ret
+        End Function
     End Class
 
 End Namespace
