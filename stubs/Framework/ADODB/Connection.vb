@@ -11,6 +11,11 @@ Namespace ADODB
     End Class
 
     Public Class Connection
+        ''' <summary>The database kinds the SQL builders accept; the stand-in always talks to MariaDB.</summary>
+        Public Enum EDBType
+            [Default] = -1
+        End Enum
+
         Public ReadOnly Property ConnectionString As String
         Public ReadOnly Property Properties As New ConnectionProperties
         Private m_Conn As MySqlConnection

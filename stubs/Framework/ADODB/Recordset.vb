@@ -183,6 +183,15 @@ Namespace ADODB
             Return CStr(v)
         End Function
 
+        ''' <summary>The current row's value by column index as text.</summary>
+        Public Function Txt(index As Integer) As String
+            Return Txt(Columns(index).ColumnName)
+        End Function
+
+        Public Function Int(index As Integer) As Integer
+            Return Int(Columns(index).ColumnName)
+        End Function
+
         Public Function Int(name As String) As Integer
             Dim r = CurrentRow
             If r Is Nothing OrElse Not Columns.Contains(name) Then Return 0
