@@ -13,6 +13,10 @@ Namespace BFO
         Public Property oSel As Common.IReportSelect
         Public Property oTOPExFunc As Common.ITOPExFunc
         Public Property oConnFunc As Object
+        ''' <summary>The employee the plug-in last chose for this session.</summary>
+        Public Property MyEmp As Object
+        ''' <summary>The host's message boxes (shown and written to the log).</summary>
+        Public ReadOnly Property MessageBox As New BFO.MessageBox
 
         ''' <summary>A copy on another local connection; the extension object and connection function are not copied.</summary>
         Public Function Clone(conn As ADODB.Connection, connLoc As ADODB.Connection, copyAll As Boolean) As Env

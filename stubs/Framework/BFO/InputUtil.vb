@@ -25,6 +25,16 @@ Namespace BFO
         Public Function FormatPercent(v As Double) As String
             Return (v * 100).ToString("0.##") & "%"
         End Function
+
+        ''' <summary>The items joined by sep, each formatted by fmt (e.g. "'{0}'") when one is given.</summary>
+        Public Function StrJoin(Of T)(items As IEnumerable(Of T), Optional sep As String = ",", Optional fmt As String = Nothing) As String
+            Return String.Join(sep, items.Select(Function(x) If(String.IsNullOrEmpty(fmt), Convert.ToString(x), String.Format(fmt, x))))
+        End Function
+
+        ''' <summary>The value rounded to the host's decimal places for amounts and hours (2).</summary>
+        Public Function GetDecimalFmt(v As Decimal) As Decimal
+            Return Math.Round(v, 2, MidpointRounding.AwayFromZero)
+        End Function
     End Module
 
 End Namespace

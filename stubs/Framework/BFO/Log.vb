@@ -31,6 +31,10 @@ Namespace BFO
         Public Shared Sub [Error](text As String)
             Write("error", text)
         End Sub
+
+        Public Shared Sub Trace(text As String)
+            Write("trace", text)
+        End Sub
     End Class
 
 End Namespace
