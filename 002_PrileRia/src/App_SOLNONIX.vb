@@ -1,4 +1,3 @@
-Imports BFO.Tbl
 Imports PrileRia.Tbl
 
 Class App_SOLNONIX

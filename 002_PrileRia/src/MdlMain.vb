@@ -22,7 +22,7 @@ Module MdlMain
                                      ByVal FApp As String, _
                                      ByVal FFrm As String, _
                                      ByVal FFunc As String, _
-                                     ByVal FName As String, _
+                                     Optional ByVal FName As String = "", _
                                      Optional ByVal IsShowNote As Boolean = True) As Boolean
 
         ' RightIsCompat is turned on by the Rpt28001 and Rpt28002 entry points. Nothing here

@@ -9,6 +9,7 @@ Public Class Rpt28501
 	Public Sub Show(ByVal env As BFO.Env) Implements BFO.Common.IBridgeShow.Show
 		g_SysGuiType = 1
         MyEnv = env.Clone(Nothing, GetDbConnLoc(), False)
+        g_AcctName = env.oConn.Properties.AcctName
         ' The extension object and the connection function are copied from the caller after
         ' cloning.
         MyEnv.oTOPExFunc = env.oTOPExFunc

@@ -8,6 +8,7 @@ Public Class Rpt28503
         ' the local connection.
         g_SysGuiType = 1
         MyEnv = env.Clone(Nothing, GetDbConnLoc(), False)
+        g_AcctName = env.oConn.Properties.AcctName
 
         Dim fTabForm As New frmBillJXCEntryDTJJ
         fTabForm.m_FClassTypeID = 28503

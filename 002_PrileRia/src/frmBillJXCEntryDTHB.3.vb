@@ -72,7 +72,7 @@ Partial Friend Class frmBillJXCEntryDTHB
             Dim ports() As String = SerialPort.GetPortNames()
             ' The port object is created even when no port exists, so it is never Nothing once
             ' this method has run.
-            _SerialPort = New SerialPort
+            _SerialPort = New RelaySerialPort
 
             If ports.Length = 0 Then
                 menuSerialPort.Text = "(未连接串口)"

@@ -63,7 +63,7 @@ Partial Friend Class frmBillJXCEntryDTHB
     ''' SerialPort raises its events on a worker thread, so any handler must marshal back to the UI
     ''' thread before it touches controls.
     ''' </summary>
-    Private WithEvents _SerialPort As IO.Ports.SerialPort
+    Private WithEvents _SerialPort As RelaySerialPort
     ''' <summary>
     ''' The trailing ! makes the literal a Single, so the delay is five seconds.
     ''' </summary>

@@ -2,7 +2,6 @@ Imports BFO
 Imports BFO.Mdl
 Imports BFO.TOP
 Imports BFO.Common
-Imports BFO.Tbl
 
 Imports PrileRia.Tbl
 

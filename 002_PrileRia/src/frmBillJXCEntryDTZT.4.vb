@@ -10,7 +10,7 @@ Imports BFO.Dsnt
 Imports BFO.Mdl
 Imports PrileRia.MdlMain
 Imports PrileRia.Tbl
-Imports BFO.Tbl
+Imports T_ObjectFunc = BFO.Tbl.T_ObjectFunc
 Imports BFO.DBGridUtil
 
 Partial Friend Class frmBillJXCEntryDTZT
@@ -512,6 +512,7 @@ mExit:
     End Sub
 
     Public Sub RefreshData(Optional prevState As EGxState = EGxState.start)
+        CheckSteps()
         gDictSysICProp.Item("FLastExeSql") = ""
 
         ' The default start value reloads only the first grid. Only a state not listed here

@@ -1,6 +1,6 @@
 Imports BFO
 Imports BFO.Common
-Imports BFO.Tbl
+Imports T_TblListTitle = BFO.Tbl.T_TblListTitle
 Imports System.Runtime.InteropServices
 
 Imports JYPublicBase.TOPERP
@@ -243,7 +243,7 @@ Partial Friend Class frmBillJXCEntryDTZT
             Exit Sub
         End If
 
-        Dim ProductInStockBill As New ICStockBill(2, 0)
+        Dim ProductInStockBill As New BFO.Tbl.ICStockBill(2, 0)
         ProductInStockBill.FInterID = modGenBill.GenBillDataBy99(MyEnv, iMakeBill.FInterID, PackQty, Convert.ToString(TimeNo.FID),
                                                                 ProductInStockBill.FTranType, Nothing, False)
         ' Serial numbers are copied and the bill opened only when a bill was generated.
@@ -253,7 +253,7 @@ Partial Friend Class frmBillJXCEntryDTZT
         End If
     End Sub
 
-    Private Function CopyLotno99to2(ByVal bill99 As ICMakeFlow, ByVal gt As T_GxTime, ByVal bill2 As ICStockBill) As Integer
+    Private Function CopyLotno99to2(ByVal bill99 As ICMakeFlow, ByVal gt As T_GxTime, ByVal bill2 As BFO.Tbl.ICStockBill) As Integer
         Dim sql As String, retVal As Integer
         Dim itemIDs As New List(Of Integer)
         ' Picks the flow order's type 99 serial rows whose FTxt2 matches a serial in this box and

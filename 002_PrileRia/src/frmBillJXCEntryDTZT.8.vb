@@ -382,7 +382,7 @@ Partial Friend Class frmBillJXCEntryDTZT
             lbl_FGXName.Text = dict.Txt("FGXName")
             txt_FJTNumber.Text = dict.Txt("FJTNumber")
 
-            txt_FQtyLP3.Text = dict.Dbl("FQtyLP")
+            If txt_FQtyLP3 IsNot Nothing Then txt_FQtyLP3.Text = dict.Dbl("FQtyLP")
             txt_FMinuteYC.Text = Val(dict("FMinute"))
             txt_FNote.Text = dict.Txt("FPauseyy")
 

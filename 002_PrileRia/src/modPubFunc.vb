@@ -2,6 +2,12 @@ Imports JYPublicBase.Wms
 
 Module modPubFunc
 
+    Public Enum PlayWavTag
+        撤销 = 0
+        铃 = 1
+        红包 = 2
+    End Enum
+
     ''' <summary>
     ''' The report entry points set this to 1. Any nonzero value is passed as a flag to the GUI
     ''' settings routines.

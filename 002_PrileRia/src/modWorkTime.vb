@@ -9,6 +9,8 @@ Public Enum ETimeMode
     Unknown = 0
     Day = 1
     Night = 2
+    working = Day
+    delivery = Night
 End Enum
 
 Public Class modWorkTime

@@ -274,7 +274,7 @@ Public Class T_GxTime
     ''' vtEnd; if vtEnd is Nothing, that open interval is not counted. Example: Start 08:00 and End
     ''' 09:30 give 5400 seconds, so FHourSJ is 1.5.
     ''' </summary>
-    Friend Function CountGxHour(vtEnd As T_GxTime, Optional whereAdd As String = Nothing) As GxHour
+    Friend Function CountGxHour(Optional vtEnd As T_GxTime = Nothing, Optional whereAdd As String = Nothing) As GxHour
         If whereAdd Is Nothing Then whereAdd = GetWhere_Uncompleted()
         Dim sql As String = String.Format("Select FID, FHour, FActionTime, FAction from t_gxtime where {0} order by FActionTime desc", whereAdd)
         Dim xH As New GxHour
@@ -401,9 +401,9 @@ Public Class T_GxTime
                                   FBillNo As String, _
                                   FEmpCode As String, _
                                   FGXCode As String, _
-                                  FSubGroup As String, _
-                                  FSeqNo As String, _
-                                  FIDWG As Integer, FIDCur As Integer) As String
+                                  Optional FSubGroup As String = Nothing, _
+                                  Optional FSeqNo As String = Nothing, _
+                                  Optional FIDWG As Integer = 0, Optional FIDCur As Integer = 0) As String
         Dim where0 As String
 
         ' FIDWG of zero or below is ignored. Unlike GetWhere, there is no extension hook, the
