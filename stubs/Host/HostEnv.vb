@@ -18,13 +18,15 @@ Public Module HostEnv
     ''' <summary>Builds the environment as the host does after its login.</summary>
     Public Function Create(Optional userName As String = Nothing, Optional customer As String = Nothing) As BFO.Env
         Dim conn As New ADODB.Connection(Setting("ERP_DB", DefaultConnection))
-        Dim env As New BFO.Env With {.oConn = conn}
+        Dim env As New BFO.Env With {.oConn = conn, .oSel = New BFO.Common.ReportSelect()}
         BFO.Env.Current = env
         conn.Properties.AcctName = Setting("ERP_ACCT", "erp")
         env.CurrentUser = BFO.Tbl.T_User.Load(conn, If(userName, Setting("ERP_USER", "administrator")))
         For Each r As DataRow In conn.ExecuteTable("select FKey,FValue from t_sysicprop").Rows
             env.oDictSysICProp(r("FKey")) = If(IsDBNull(r("FValue")), "", r("FValue"))
         Next
+        customer = If(customer, Setting("ERP_CUSTOMER", ""))
+        If customer <> "" Then env.oTOPExFunc = BFO.Common.TOPExFunc.Create(customer)
         Return env
     End Function
 
