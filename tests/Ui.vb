@@ -7,6 +7,7 @@ Public Module Ui
     ''' <summary>The environment as the host stand-in builds it, in the users' culture.</summary>
     Public Function HostEnvironment(Optional customer As String = Nothing) As BFO.Env
         Threading.Thread.CurrentThread.CurrentCulture = CultureInfo.GetCultureInfo("zh-CN")
+        Application.SetUnhandledExceptionMode(UnhandledExceptionMode.ThrowException)
         Return Host.HostEnv.Create(Nothing, customer)
     End Function
 
