@@ -87,4 +87,62 @@ Public Module Ui
         Pump(50)
     End Sub
 
+    Private Const AnyMember As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static Or
+        Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.FlattenHierarchy
+
+    ''' <summary>A field or property of a plug-in object, public or not (the forms are Friend classes).</summary>
+    Public Function Member(obj As Object, name As String) As Object
+        Dim t = obj.GetType()
+        Do While t IsNot Nothing
+            Dim f = t.GetField(name, AnyMember)
+            If f IsNot Nothing Then Return f.GetValue(obj)
+            Dim p = t.GetProperty(name, AnyMember)
+            If p IsNot Nothing Then Return p.GetValue(obj)
+            t = t.BaseType
+        Loop
+        Throw New MissingMemberException(obj.GetType.Name, name)
+    End Function
+
+    ''' <summary>Calls a method of a plug-in object, public or not, by name and argument count.</summary>
+    Public Function CallMethod(obj As Object, name As String, ParamArray args As Object()) As Object
+        Dim t = obj.GetType()
+        Do While t IsNot Nothing
+            For Each m In t.GetMethods(AnyMember)
+                If m.Name = name AndAlso m.GetParameters().Length = args.Length Then Return m.Invoke(obj, args)
+            Next
+            t = t.BaseType
+        Loop
+        Throw New MissingMethodException(obj.GetType.Name, name)
+    End Function
+
+    ''' <summary>A key pressed in a control as a user does: KeyDown, KeyPress (Enter, Escape), KeyUp.</summary>
+    Public Sub PressKey(c As Control, key As Keys)
+        Dim e As New KeyEventArgs(key)
+        CallMethod(c, "OnKeyDown", e)
+        If Not e.SuppressKeyPress Then
+            Dim ch = If(key = Keys.Enter, ChrW(13), If(key = Keys.Escape, ChrW(27), ChrW(0)))
+            If ch <> ChrW(0) Then CallMethod(c, "OnKeyPress", New KeyPressEventArgs(ch))
+        End If
+        CallMethod(c, "OnKeyUp", New KeyEventArgs(key))
+        Pump(20)
+    End Sub
+
+    ''' <summary>Types text into a box and presses Enter.</summary>
+    Public Sub Scan(box As TextBox, text As String)
+        box.Focus()
+        box.Text = text
+        PressKey(box, Keys.Enter)
+    End Sub
+
+    ''' <summary>A mouse click on a grid cell (DataGridView or the spread stand-in), 0-based DataGridView indexes.</summary>
+    Public Sub ClickCell(grid As DataGridView, colIndex As Integer, rowIndex As Integer, Optional doubleClick As Boolean = False)
+        Dim r = grid.GetCellDisplayRectangle(colIndex, rowIndex, False)
+        Dim e As New MouseEventArgs(MouseButtons.Left, If(doubleClick, 2, 1), r.X + r.Width \ 2, r.Y + r.Height \ 2, 0)
+        CallMethod(grid, "OnMouseDown", e)
+        CallMethod(grid, "OnMouseUp", e)
+        CallMethod(grid, "OnMouseClick", e)
+        If doubleClick Then CallMethod(grid, "OnMouseDoubleClick", e)
+        Pump(20)
+    End Sub
+
 End Module
