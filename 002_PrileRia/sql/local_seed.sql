@@ -186,6 +186,13 @@ INSERT INTO T_TblListTitle (FRepKey, FRepPage, FRepIndex, FRepFld, FRepCap, FRep
 DELETE FROM T_TblFilter WHERE FRepKey = '28502';
 INSERT INTO T_TblFilter (FRepKey, FIndex, FFld, FCap, FType, FOper, FSelKey, FDefault) VALUES
 ('28502', 1, 't1.FActionTime', '日期', 135, '>=', NULL, NULL),
-('28502', 2, 't1.FEmpCode', '职员代码', 200, '=', NULL, NULL),
-('28502', 3, 't1.FGXCode', '工序代码', 200, '=', NULL, NULL),
+('28502', 2, 't1.FEmpCode', '职员代码', 200, '=', 'SelEmp', NULL),
+('28502', 3, 't1.FGXCode', '工序代码', 200, '=', 'SelItem', NULL),
 ('28502', 4, 't1.FBillNo', '流程单号', 200, 'like', NULL, NULL);
+
+-- T_Select (table of the selector stand-in, stubs/sql/local_tbl.sql): the column of the chosen
+-- row that the filter items' selectors write into the item.
+DELETE FROM T_Select WHERE FSelKey IN ('SelEmp', 'SelItem');
+INSERT INTO T_Select (FSelKey, FSelCodeName) VALUES
+('SelEmp', 'FNumber'),
+('SelItem', 'FNumber');

@@ -225,7 +225,7 @@ Public Class modWorkTime
                 Else
                     lastPauseIndex = PauseIndex
                 End If
-            ElseIf time.Day < end_t.Day Then
+            ElseIf time.Date < end_t.Date Then
                 '比如当前9.18 18:20分, 8.18 18:10  ～ 9.1 18:20, 开始时间改为 8.17:18:10, end_t 改为 8.31 18:20进行判断
                 '那凌晨的情况就进入 inner_t 8.17 与 end_t 8.31比较
                 Dim d11, d22 As Date
