@@ -529,6 +529,7 @@ Inherits SubFunc
     ''' only for GX.002 with no selection.
     ''' </summary>
     Public Overrides Function ScanSaveOne_PrevUncompleted_SaveBefore(ByVal pStep As frmBillJXCEntryDTZT.EntryStep, timeItem As Tbl.T_GxTime, aaa As Vector, ByRef txtscanzj As String, IsBatchAuto As Boolean, ByRef lblGXName As String, ByRef lbl_FQtyDD As String, refreshStartPause As Boolean, presetValue As FrmBatchInput.PresetValue, ByRef ScanRes As Boolean) As Boolean
+        FAction = pStep.FAction
         If timeItem.FGXCode IsNot Nothing Then
             If timeItem.FGXCode = "GX.003" Or timeItem.FGXCode = "GX.004" Or timeItem.FGXCode = "GX.005" Or timeItem.FGXCode = "GX.006" Or timeItem.FGXCode = "GX.007" Or timeItem.FGXCode = "GX.011" Then
 

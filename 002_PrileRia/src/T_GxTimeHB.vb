@@ -243,7 +243,7 @@ Public Class T_GxTimeHB
         Dim c As New T_GxTimeHB With {.FActionTime = _now}
 
         Dim hour As GxHour = CountGxHour(c)
-        Return hour.FHourSJ < C_Min_FHourSJ_Second
+        Return hour.FHourSJ_Second < C_Min_FHourSJ_Second
     End Function
 
     ''' <summary>

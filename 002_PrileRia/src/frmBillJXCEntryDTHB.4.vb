@@ -430,10 +430,8 @@ L0:
             Dim myFQtyYL As Double = 0
             Double.TryParse(txt_FQtyBLP3.Text, myFQtyYL)
 
-            ' A new selection replaces the earlier reasons and defect quantity. It does not add to
-            ' them.
+            ' A new selection replaces the earlier reasons. It does not add to them.
             txt_FBLYY3.Text = strresult
-            txt_FQtyBLP3.Text = strSL
         End If
     End Sub
 

@@ -410,10 +410,10 @@ eventErr:
         _SysICProp.FLastExeSql = sql
 
         Dim rs As ADODB.Recordset = MdlMain.GetDBConn().Execute(sql)
-        ' Fuzzy search is applied afterwards as a Recordset filter over the detail column set, not
-        ' in the SQL. An empty filter string leaves all rows.
+        ' Fuzzy search is applied afterwards as a Recordset filter over the grid's own column set,
+        ' not in the SQL. An empty filter string leaves all rows.
         If txtss.Text <> "" Then
-            Dim search As New FuzzySearch(ADODB.Recordset.ValidLike(txtss.Text), rs, m_ColSet)
+            Dim search As New FuzzySearch(ADODB.Recordset.ValidLike(txtss.Text), rs, If(vsContent Is Me.vsContent, m_ColSet, m_ColSet2))
             Dim plusFilter As String = search.GetPlusFilter
             If plusFilter.Length > 0 Then
                 rs.Filter = plusFilter
@@ -690,6 +690,7 @@ eventErr:
         Dim theFlowEntry = New ICMakeFlowEntryMX With {
             .FID = vsContentNotStart.get_Int("FID", -1),
             .FEntryText1 = vsContentNotStart.get_Txt("FEntryText1", -1),
+            .FItemIDNumber = vsContentNotStart.get_Txt("FItemIDNumber", -1),
             .FDateSt = Date.Now,
             .FBillerID = currentEmp.FItemID,
             .flow = currentFlow,
@@ -752,6 +753,8 @@ eventErr:
 
         Dim theFlowEntry = New ICMakeFlowEntryMX With {
             .FID = vsContentStarted.get_Int("FID", -1),
+            .FEntryText1 = vsContentStarted.get_Txt("FEntryText1", -1),
+            .FItemIDNumber = vsContentStarted.get_Txt("FItemIDNumber", -1),
             .FQtyLP = Val(txt_FQtyLP.Text),
             .FQtyBLP = Val(txt_FQtyBLP.Text),
             .FBLYY = txt_FBLYY.Text,

@@ -199,8 +199,8 @@ MExit:
         Panel_dateRight.Left += moveWidth * 2
     End Sub
 
-    Private Sub PreviewBill()
-        Dim vsCurrent = GetCurrent_vsContent(EGxState.start)
+    Private Sub PreviewBill(Optional state As EGxState = EGxState.start)
+        Dim vsCurrent = GetCurrent_vsContent(state)
         If vsCurrent Is Nothing Then Return
         ' Printing needs at least one data row in the start grid.
         If vsCurrent.DataRowCnt <= 0 Then
@@ -211,7 +211,7 @@ MExit:
         ' No single bill is passed, so the report takes its rows from the print keys cached just
         ' before.
         Dim FInterID As String = String.Empty
-        SetNoteRptFilter()
+        SetNoteRptFilter(state)
         Dim oNotePrint As ISYNotePrintGRP = ReflectionUtil.CreateSYNotePrintGRP()
         Dim tranType As Int32 = GetCompat_FClassTypeID(m_FClassTypeID)
         Dim _para As ISYNotePrintGRP.Para = New ISYNotePrintGRP.Para(Nothing)
@@ -222,12 +222,12 @@ MExit:
         oNotePrint.PrintBill(False)
     End Sub
 
-    Private Sub SetNoteRptFilter()
+    Private Sub SetNoteRptFilter(Optional state As EGxState = EGxState.start)
         On Error GoTo errHandle
         Dim Row As Integer
         Dim oDict As Dictionary = Nothing
 
-        Dim vsCurrent = GetCurrent_vsContent(EGxState.start)
+        Dim vsCurrent = GetCurrent_vsContent(state)
         If vsCurrent Is Nothing Then Exit Sub
 
         ' This user's earlier print cache is cleared first, so the report sees only the current

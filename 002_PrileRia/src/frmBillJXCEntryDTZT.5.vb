@@ -288,10 +288,10 @@ Partial Friend Class frmBillJXCEntryDTZT
                         ' The numbering key combines both bill types: for a type 99 source and a
                         ' type 2 receipt it is 99 * 100 + 2 = 9902.
                         sFHeNo = GetNextFHeNo(bill99.FTranType * 100 + bill2.FTranType, "FHeNo", "ICStockBillEntryLotNo", bill99.FItemID)
-                        sql = String.Format("update {0} set FHeNo='{1}';", tbl1, sFHeNo)
+                        sql = String.Format("update {0} set FHeNo='{1}' where fid>={2};", tbl1, sFHeNo, row("fid"))
                         retVal += MyEnv.oConn.ExecuteNonQuery(sql)
-                        n += 1
                     End If
+                    n += 1
                 Next
                 ' Inserting the serial rows and stamping the box with the receipt id share one
                 ' transaction. A box is marked received only if its serials were copied.

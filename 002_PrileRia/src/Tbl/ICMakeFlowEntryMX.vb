@@ -164,9 +164,9 @@ Namespace Tbl
         End Function
 
         ''' <summary>
-        ''' Start writes FDateSt and Complete writes FDateEd, each together with FBillerID. Any
-        ''' other state changes nothing and returns 0. The log insert reads flow and emp, so both
-        ''' must be set. The return value adds up the affected rows of both statements.
+        ''' Start writes FDateSt and Complete writes FDateEd, the quantities and the defect reasons,
+        ''' each together with FBillerID. Any other state changes nothing and returns 0. The log
+        ''' insert reads flow and emp, so both must be set. The return value adds up the affected rows of both statements.
         ''' </summary>
         Friend Function UpdateOne(ByVal state As Tbl.EGxState) As Integer
             Dim sUpd As String
@@ -192,7 +192,7 @@ Namespace Tbl
                     End If
 
                 Case EGxState.Complete
-                    sUpd = New UpdateBuilder(Me.GetType.Name).Set.Num("FBillerID", FBillerID).Time("FDateEd", FDateEd).Where.Num("FID", FID).ToSQL
+                    sUpd = New UpdateBuilder(Me.GetType.Name).Set.Num("FBillerID", FBillerID).Time("FDateEd", FDateEd).Num("FQtyLP", FQtyLP).Num("FQtyBLP", FQtyBLP).Txt("FBLYY", FBLYY).Where.Num("FID", FID).ToSQL
                     iNum += MyEnv.oConn.ExecuteNonQuery(sUpd)
 
                     '追加到工序时间表

@@ -23,12 +23,13 @@ Namespace BFO
             Return Not s_Loaded.TryGetValue(form, v)
         End Function
 
-        ''' <summary>True for a click that only opens a drop-down, hits a separator or a disabled item.</summary>
+        ''' <summary>True for a click that only opens a drop-down, hits a separator or a disabled item
+        ''' (a split button's own part is a click).</summary>
         Public Shared Function IsMenuIgnoreItemClicked(e As ToolStripItemClickedEventArgs) As Boolean
             Dim item = If(e Is Nothing, Nothing, e.ClickedItem)
             If item Is Nothing OrElse TypeOf item Is ToolStripSeparator OrElse Not item.Enabled Then Return True
             Dim dd = TryCast(item, ToolStripDropDownItem)
-            Return dd IsNot Nothing AndAlso dd.HasDropDownItems
+            Return dd IsNot Nothing AndAlso dd.HasDropDownItems AndAlso Not TypeOf item Is ToolStripSplitButton
         End Function
     End Class
 

@@ -1,0 +1,419 @@
+' Issue 8: the HB scan form (frmBillJXCEntryDTHB), as Rpt28501 opens it when the host's extension
+' object is App_HB: employee-code and serial scanning, cancel and delete, the defect-reason picker,
+' refresh and the relay menu.
+Imports System.Runtime.InteropServices
+Public Class HbTests
+    Implements IDisposable
+
+    Private Const StepId As Integer = 9001
+    Private ReadOnly env As BFO.Env
+    Private ReadOnly sheetId As Integer
+
+    ''' <summary>
+    ''' A team leader E01 named like the signed-in user, with step GX01 (FItemID 9001, price 2.5 on
+    ''' the product), workers W01/W02, and an order UPC1 whose routing sheet MKFL001 is of 10 pieces.
+    ''' </summary>
+    Public Sub New()
+        env = HostEnvironment("App_HB")
+        Clean(env)
+        Dim c = env.oConn
+        c.ExecuteNonQuery("insert into t_submessage(FTypeID,FName) values(0,'组长')")
+        Dim duty = CInt(c.ExecuteScalar("select LAST_INSERT_ID()"))
+        Dim gx = AddStep(env, "GX01", "装配")
+        c.ExecuteNonQuery("update t_icitem set FItemID=@p0 where FItemID=@p1", StepId, gx)
+        c.ExecuteNonQuery($"alter table t_icitem add column if not exists FHBGX{StepId} decimal(28,10) default 0")
+        c.ExecuteNonQuery("update t_emp set FDuty=@p0 where FItemID=@p1", duty, AddEmp(env, "E01", "administrator", "GX01"))
+        AddEmp(env, "W01", "工人一")
+        AddEmp(env, "W02", "工人二")
+        Dim productId = AddItem(env, "P01", "产品")
+        c.ExecuteNonQuery($"update t_icitem set FIsHBDJ=1, FHBGX{StepId}=2.5 where FItemID=@p0", productId)
+        c.ExecuteNonQuery("insert into icmrp(FBillNo) values('MO001')")
+        Dim mo = CInt(c.ExecuteScalar("select LAST_INSERT_ID()"))
+        c.ExecuteNonQuery("insert into icmrpentry(FInterID,FEntryID,FItemID,FUPC,FAuxQty) values(@p0,1,@p1,'UPC1',10)", mo, productId)
+        sheetId = AddSheet(env, "MKFL001", productId, 10, StepId)
+        c.ExecuteNonQuery("update icmakeflow set FUPC='UPC1',FMOInterID=@p0,FMOEntryID=1 where FInterID=@p1", mo, sheetId)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        CloseAll()
+    End Sub
+
+    ''' <summary>Opens the form as the host does and enters the order number.</summary>
+    Private Function OpenHB(Optional order As String = "UPC1") As Form
+        Host.HostEnv.CreateEntry("PrileRia.Rpt28501").Show(env)
+        Pump(100)
+        Dim f = Application.OpenForms.Cast(Of Form).Last(Function(x) x.GetType.Name = "frmBillJXCEntryDTHB")
+        If order IsNot Nothing Then Scan(Ctl(Of TextBox)(f, "txt_BillNoToGX"), order)
+        Return f
+    End Function
+
+    Private Function Grid(f As Form, name As String) As AxFPUSpreadADO.AxfpSpread
+        Return Ctl(Of AxFPUSpreadADO.AxfpSpread)(f, name)
+    End Function
+
+    Private Function Count(sql As String, ParamArray args As Object()) As Integer
+        Return CInt(env.oConn.ExecuteScalar(sql, args))
+    End Function
+
+    ''' <summary>The texts of the toasts now shown.</summary>
+    Private Function Toasts() As List(Of String)
+        Return Application.OpenForms.Cast(Of Form).Where(Function(x) {"error", "warning", "info", "success"}.Contains(x.Text)) _
+            .Select(Function(x) x.Controls(0).Text).ToList()
+    End Function
+
+    Private Sub Radio(f As Form, name As String)
+        Ctl(Of RadioButton)(f, name).Checked = True
+    End Sub
+
+    <Fact>
+    Public Sub B1_opens_with_leader_and_finds_the_sheet_of_an_order_with_the_step_price()
+        Dim f = OpenHB()
+        Assert.Equal("E01", Ctl(Of TextBox)(f, "txtEmpCode").Text)
+        Assert.Equal("administrator", Ctl(Of Label)(f, "lbl_EmpName").Text)
+        Assert.Equal("装配", Ctl(Of ComboBox)(f, "cmb_gx").Text)
+        Assert.Equal("MKFL001", Ctl(Of TextBox)(f, "txt_BillNoToGX").Tag)
+        Assert.Equal(2.5, Val(Ctl(Of TextBox)(f, "txtprice").Text))
+    End Sub
+
+    Private Function Actions(emp As String) As String
+        Dim dt = env.oConn.ExecuteTable("select FAction from t_gxtime where FEmpCode='" & emp & "' and FXLH='' order by FID")
+        Return String.Join(",", dt.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+    End Function
+
+    <Fact>
+    Public Sub B2_worker_code_scan_starts_pauses_and_completes()
+        Dim f = OpenHB()
+        Dim box = Ctl(Of TextBox)(f, "txtscan")
+        Radio(f, "RadioButton3") : Scan(box, "W01") : Scan(box, "W02")
+        Radio(f, "RadioButton2") : Scan(box, "W01")
+        Radio(f, "RadioButton1") : Scan(box, "W02")
+        Assert.Equal("1,2", Actions("W01"))
+        Assert.Equal("1,3", Actions("W02"))
+        Assert.Equal(1, Count("select count(*) from ICMakeFlowEntryMX where FInterID=@p0 and FItemIDNumber='GX01' and FEntryText2='工人二'", sheetId))
+        Dim vs = Grid(f, "vsContent")
+        Assert.Equal("暂停,完工", vs.Txt("FActionName", 1) & "," & vs.Txt("FActionName", 2))
+    End Sub
+
+    <Fact>
+    Public Sub B3_serial_scan_books_a_good_piece_and_Button1_a_defective_one()
+        Dim f = OpenHB()
+        Scan(Ctl(Of TextBox)(f, "txtscan2"), "LBL@SN001")
+        Assert.Equal(1, Count("select count(*) from ICMakeFlowEntryMX where FInterID=@p0 and FXLH='SN001' and FQtyLP=1", sheetId))
+        Assert.Equal("1,3", CStr(env.oConn.ExecuteScalar("select group_concat(FAction order by FID) from t_gxtime where FXLH='SN001'")))
+        Assert.Equal("1", Ctl(Of TextBox)(f, "TextBox1").Text)
+
+        Ctl(Of TextBox)(f, "txt_FQtyBLP3").Text = "SN002"
+        Ctl(Of TextBox)(f, "txt_FBLYY3").Text = "划伤(1)"
+        Ctl(Of Button)(f, "Button1").PerformClick()
+        Pump(50)
+        Assert.Equal(1, Count("select count(*) from ICMakeFlowEntryMX where FInterID=@p0 and FXLH='SN002' and FQtyBLP=1 and FBLYY='划伤(1)'", sheetId))
+        Assert.Equal("1", Ctl(Of TextBox)(f, "TextBox2").Text)
+    End Sub
+
+    ''' <summary>Ticks the FSel box of a row of a grid (1-based), as a click on it does.</summary>
+    Private Sub Tick(vs As AxFPUSpreadADO.AxfpSpread, row As Integer)
+        vs.Rows(row - 1).Cells(vs.GetColOrder("FSel") - 1).Value = True
+    End Sub
+
+    ''' <summary>A minute passes: the scans so far move a minute back (the form orders a worker's rows by time).</summary>
+    Private Sub MinutePasses()
+        env.oConn.ExecuteNonQuery("update t_gxtime set FActionTime=FActionTime - interval 1 minute")
+    End Sub
+
+    Private Sub AnswerYes()
+        AnswerDialog(Sub(dlg) dlg.DialogResult = DialogResult.Yes)
+    End Sub
+
+    <Fact>
+    Public Sub B4_run_ticked_rows_cancel_a_row_and_delete_serials()
+        Dim f = OpenHB()
+        Dim box = Ctl(Of TextBox)(f, "txtscan")
+        Radio(f, "RadioButton3") : Scan(box, "W01") : Scan(box, "W02")
+        MinutePasses()
+        Dim vs = Grid(f, "vsContent")
+        Tick(vs, 1) : Tick(vs, 2)
+        Radio(f, "RadioButton1")
+        Ctl(Of Button)(f, "Button2").PerformClick()
+        Pump(50)
+        Assert.Equal("1,3", Actions("W01"))
+        Assert.Equal("1,3", Actions("W02"))
+        Assert.Equal(2, Count("select count(*) from ICMakeFlowEntryMX where FInterID=@p0", sheetId))
+
+        ' Cancelling a completion also removes its detail row and unlinks the start.
+        Tick(vs, 2)
+        AnswerYes()
+        Ctl(Of Button)(f, "btn_delete").PerformClick()
+        Pump(50)
+        Assert.Equal("1", Actions("W02"))
+        Assert.Equal(0, Count("select FIDWG from t_gxtime where FEmpCode='W02'"))
+        Assert.Equal("工人一", CStr(env.oConn.ExecuteScalar("select group_concat(FEntryText2) from ICMakeFlowEntryMX where FInterID=@p0", sheetId)))
+        Assert.Equal("1,3", Actions("W01"))
+
+        Scan(Ctl(Of TextBox)(f, "txtscan2"), "SN001")
+        Scan(Ctl(Of TextBox)(f, "txtscan2"), "SN002")
+        Ctl(Of TextBox)(f, "txt_FQtyBLP3").Text = "SN003"
+        Ctl(Of Button)(f, "Button1").PerformClick()
+        Pump(50)
+        Dim vs2 = Grid(f, "vsContent2")
+        vs2.SetActiveCell(vs2.GetColOrder("FGXCode"), 1)
+        AnswerYes()
+        Ctl(Of Button)(f, "btn_delete2").PerformClick()
+        Pump(50)
+        Dim vs3 = Grid(f, "vsContent3")
+        vs3.SetActiveCell(vs3.GetColOrder("FGXCode"), 1)
+        AnswerYes()
+        Ctl(Of Button)(f, "btn_delete3").PerformClick()
+        Pump(50)
+        Assert.Equal("SN002", CStr(env.oConn.ExecuteScalar("select group_concat(FXLH) from ICMakeFlowEntryMX where FInterID=@p0", sheetId)))
+        Assert.Equal("SN002,SN002", CStr(env.oConn.ExecuteScalar("select group_concat(FXLH order by FID) from t_gxtime where FXLH<>''")))
+        Assert.Equal(1, CInt(env.oConn.ExecuteScalar("select FQtyLP from ICMakeFlowEntry where FInterID=@p0", sheetId)))
+    End Sub
+
+    ''' <summary>Clicks a menu item as a user does: the item's Click, then its drop-down's ItemClicked.</summary>
+    Private Sub ClickItem(item As ToolStripItem)
+        item.PerformClick()
+        CallMethod(item.Owner, "OnItemClicked", New ToolStripItemClickedEventArgs(item))
+        Pump(20)
+    End Sub
+
+    Private Function MenuItem(parent As ToolStripDropDownItem, text As String) As ToolStripMenuItem
+        Return parent.DropDownItems.OfType(Of ToolStripMenuItem)().First(Function(x) x.Text.StartsWith(text))
+    End Function
+
+    ''' <summary>Answers the next InputBox with a text.</summary>
+    Private Sub AnswerInput(text As String)
+        AnswerDialog(Sub(dlg)
+                         AllControls(dlg).OfType(Of TextBox)().First().Text = text
+                         dlg.DialogResult = DialogResult.OK
+                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub B5_defect_reason_picker_refresh_and_auto_refresh()
+        env.oConn.ExecuteNonQuery("insert into t_item(FItemID,FItemClassID,FNumber,FName,FDetail) values(@p0,4,'GX01','装配',1)", StepId)
+        env.oConn.ExecuteNonQuery("insert into t_itemwb(FItemID,FItemClassID,FName) values(@p0,4,'划伤')", StepId)
+        Dim f = OpenHB()
+        Dim serial = Ctl(Of TextBox)(f, "txt_FQtyBLP3")
+        serial.Text = "SN009"
+        AnswerDialog(Sub(dlg)
+                         Dim dt = CType(CType(dlg, BFO.Common.FrmSelect).Grid.DataSource, DataTable)
+                         dt.Rows(0)("FSel") = True
+                         dt.Rows(0)("FQty") = "2"
+                         dlg.DialogResult = DialogResult.OK
+                     End Sub)
+        PressKey(Ctl(Of TextBox)(f, "txt_FBLYY3"), Keys.F7)
+        Assert.Equal("划伤(2)", Ctl(Of TextBox)(f, "txt_FBLYY3").Text)
+        Assert.Equal("SN009", serial.Text)
+
+        ' Rows booked elsewhere show on 刷新, and by the auto-refresh timer.
+        Dim vs2 = Grid(f, "vsContent2")
+        env.oConn.ExecuteNonQuery("insert into ICMakeFlowEntryMX(FInterID,FItemIDNumber,FXLH,FQtyLP) values(@p0,'GX01','SNX1',1)", sheetId)
+        ClickTool(f, "mnurefresh")
+        Assert.Equal(1, vs2.MaxRows)
+        AnswerInput("1")
+        ClickItem(MenuItem(CType(Tool(f, "mnurefresh"), ToolStripSplitButton), "自动刷新"))
+        env.oConn.ExecuteNonQuery("insert into ICMakeFlowEntryMX(FInterID,FItemIDNumber,FXLH,FQtyLP) values(@p0,'GX01','SNX2',1)", sheetId)
+        Pump(1500)
+        Assert.Equal(2, vs2.MaxRows)
+    End Sub
+
+    Private Const RelayPort As String = "/dev/ttyUSB-hb8"
+
+    <DllImport("libc", SetLastError:=True)>
+    Private Shared Function prctl(opt As Integer, arg2 As IntPtr, arg3 As IntPtr, arg4 As IntPtr, arg5 As IntPtr) As Integer
+    End Function
+
+    ''' <summary>
+    ''' A pseudo-terminal has no modem lines: ioctl TIOCMGET/TIOCMSET fail on it (ENOTTY), and Mono's
+    ''' SerialPort.Open, which sets DTR through them, fails there. A seccomp filter on the calling
+    ''' thread makes just these two ioctls succeed, as on a serial port; nothing else changes.
+    ''' </summary>
+    Private Shared Sub ModemLinesOnThisThread()
+        Dim prog As UInteger(,) = {
+            {&H20, 0, 0, 4},                ' ld arch
+            {&H15, 0, 5, &HC000003EUI},     ' x86-64, else allow
+            {&H20, 0, 0, 0},                ' ld syscall nr
+            {&H15, 0, 3, 16},               ' ioctl, else allow
+            {&H20, 0, 0, 24},               ' ld request (args[1])
+            {&H15, 2, 0, &H5415},           ' TIOCMGET -> succeed
+            {&H15, 1, 0, &H5418},           ' TIOCMSET -> succeed
+            {&H6, 0, 0, &H7FFF0000UI},      ' allow
+            {&H6, 0, 0, &H50000}}           ' errno 0: return 0 without running
+        Dim n = prog.GetLength(0)
+        Dim filter(n * 8 - 1) As Byte
+        For i = 0 To n - 1
+            BitConverter.GetBytes(CUShort(prog(i, 0))).CopyTo(filter, i * 8)
+            filter(i * 8 + 2) = CByte(prog(i, 1))
+            filter(i * 8 + 3) = CByte(prog(i, 2))
+            BitConverter.GetBytes(prog(i, 3)).CopyTo(filter, i * 8 + 4)
+        Next
+        Dim hFilter = GCHandle.Alloc(filter, GCHandleType.Pinned)
+        Dim fprog(15) As Byte
+        BitConverter.GetBytes(CUShort(n)).CopyTo(fprog, 0)
+        BitConverter.GetBytes(hFilter.AddrOfPinnedObject().ToInt64()).CopyTo(fprog, 8)
+        Dim hProg = GCHandle.Alloc(fprog, GCHandleType.Pinned)
+        Try
+            Assert.Equal(0, prctl(38, New IntPtr(1), IntPtr.Zero, IntPtr.Zero, IntPtr.Zero))       ' PR_SET_NO_NEW_PRIVS
+            Assert.Equal(0, prctl(22, New IntPtr(2), hProg.AddrOfPinnedObject(), IntPtr.Zero, IntPtr.Zero)) ' PR_SET_SECCOMP, filter
+        Finally
+            hProg.Free()
+            hFilter.Free()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The relay board: a pseudo-terminal that the form lists as a serial port (link under /dev), whose
+    ''' other side socat writes to a file; the bytes the form sends are read back from it.
+    ''' </summary>
+    Private Class RelayBoard
+        Implements IDisposable
+        Private ReadOnly socat As Process
+        Private ReadOnly file As String = IO.Path.Combine(IO.Path.GetTempPath(), "hb8-relay.bin")
+
+        Public Sub New()
+            IO.File.Delete(file)
+            socat = Process.Start(New ProcessStartInfo("socat", $"-u pty,raw,echo=0,link={RelayPort} OPEN:{file},creat,trunc") With {.UseShellExecute = False})
+            Dim until = DateTime.Now.AddSeconds(5)
+            Do Until IO.File.Exists(RelayPort) OrElse DateTime.Now > until
+                Threading.Thread.Sleep(50)
+            Loop
+        End Sub
+
+        ''' <summary>The bytes received since the last call, as hex ("A0 01 01 A2"), waiting up to 2 s for n bytes.</summary>
+        Private _read As Integer
+        Public Function Frames(n As Integer) As String
+            Dim until = DateTime.Now.AddSeconds(2)
+            Dim data As Byte() = {}
+            Do
+                Pump(50)
+                If IO.File.Exists(file) Then
+                    Using s As New IO.FileStream(file, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
+                        Dim all(CInt(s.Length) - 1) As Byte
+                        s.Read(all, 0, all.Length)
+                        data = all.Skip(_read).ToArray()
+                    End Using
+                End If
+            Loop Until data.Length >= n OrElse DateTime.Now > until
+            _read += data.Length
+            Return String.Join(" ", data.Select(Function(b) b.ToString("X2")))
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            CloseAll()
+            If Not socat.HasExited Then socat.Kill()
+            socat.WaitForExit(2000)
+            socat.Dispose()
+            If IO.File.Exists(RelayPort) Then IO.File.Delete(RelayPort)
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub B5_relay_menu_opens_the_port_and_sends_the_board_frames()
+        Using board As New RelayBoard
+            Dim f = OpenHB()
+            Dim hb = CType(Tool(f, "mnuexit").Owner.Items.OfType(Of ToolStripDropDownButton)().First(Function(x) x.Text = "华邦专用"), ToolStripDropDownButton)
+            Dim ports = MenuItem(hb, "串口")
+            ModemLinesOnThisThread()
+            ClickItem(MenuItem(ports, RelayPort))
+            Assert.True(MenuItem(ports, RelayPort).Checked)
+
+            ' One-way (LCUS_1) is the type ticked at start: A0, address 1, state, sum.
+            ClickItem(MenuItem(hb, "继电器0打开"))
+            Assert.Equal("A0 01 01 A2", board.Frames(4))
+            ClickItem(MenuItem(hb, "继电器0关闭"))
+            Assert.Equal("A0 01 00 A1", board.Frames(4))
+
+            ' Four-way: head 00 5A 53, relay 1, address 0, state, two zero bytes, sum.
+            ClickItem(MenuItem(MenuItem(hb, "继电器类型"), "四路"))
+            ClickItem(MenuItem(hb, "继电器0打开"))
+            Assert.Equal("00 5A 53 01 00 01 00 00 AF", board.Frames(9))
+
+            ' A good serial pulses the relay: on, then off after the delay set in the menu.
+            ClickItem(MenuItem(MenuItem(hb, "继电器类型"), "一路"))
+            AnswerInput("0.5")
+            ClickItem(MenuItem(hb, "常开后延迟常闭时间"))
+            Scan(Ctl(Of TextBox)(f, "txtscan2"), "SN001")
+            Assert.Equal("A0 01 01 A2", board.Frames(4))
+            Assert.Equal("A0 01 00 A1", board.Frames(4))
+            DeleteSetting("PrileRia", "frmBillJXCEntryDTHB")
+
+            ' Closing the form switches the relay off.
+            f.Close()
+            Assert.Equal("A0 01 00 A1", board.Frames(4))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Order_without_a_sheet_gets_a_new_sheet_with_its_steps()
+        env.oConn.ExecuteNonQuery("insert into t_submessage(FTypeID,FName) values(43,'返工流程')")
+        env.oConn.ExecuteNonQuery("insert into icmrpentry(FInterID,FEntryID,FItemID,FUPC,FAuxQty) select FInterID,2,FItemID,'UPC2',4 from icmrpentry where FUPC='UPC1'")
+        Dim f = OpenHB("UPC2")
+        Dim billNo = CStr(Ctl(Of TextBox)(f, "txt_BillNoToGX").Tag)
+        Assert.False(String.IsNullOrEmpty(billNo))
+        Assert.Equal(billNo, CStr(env.oConn.ExecuteScalar("select FBillNo from icmakeflow where FUPC='UPC2'")))
+        Assert.Equal(1, Count("select count(*) from ICMakeFlowEntry e join icmakeflow m on m.FInterID=e.FInterID where m.FUPC='UPC2' and e.FItemID=@p0", StepId))
+        Assert.Equal(4, Val(Ctl(Of TextBox)(f, "textFQtyDD").Text))
+    End Sub
+
+    <Fact>
+    Public Sub Serial_is_refused_when_less_than_one_piece_remains()
+        env.oConn.ExecuteNonQuery("update icmakeflow set FQtyTL=1 where FInterID=@p0", sheetId)
+        Dim f = OpenHB()
+        Scan(Ctl(Of TextBox)(f, "txtscan2"), "SN001")
+        Scan(Ctl(Of TextBox)(f, "txtscan2"), "SN002")
+        Ctl(Of TextBox)(f, "txt_FQtyBLP3").Text = "SN003"
+        Ctl(Of Button)(f, "Button1").PerformClick()
+        Pump(50)
+        Assert.Equal("SN001", CStr(env.oConn.ExecuteScalar("select group_concat(distinct FXLH) from t_gxtime where FXLH<>''")))
+        Assert.Equal(1, Count("select count(*) from ICMakeFlowEntryMX where FInterID=@p0", sheetId))
+        Assert.Contains("单据剩余可生产数量不足1,请检查", Toasts())
+    End Sub
+
+    <Fact>
+    Public Sub Cancel_needs_right_224_and_for_a_plain_user_the_leaders_own_row()
+        env.oConn.ExecuteNonQuery("insert into t_user(FName,FSystem) values('zhang',0)")
+        env.CurrentUser = BFO.Tbl.T_User.Load(env.oConn, "zhang")
+        Dim f = OpenHB(Nothing)
+        Scan(Ctl(Of TextBox)(f, "txtEmpCode"), "E01")
+        Scan(Ctl(Of TextBox)(f, "txt_BillNoToGX"), "UPC1")
+        Dim box = Ctl(Of TextBox)(f, "txtscan")
+        Radio(f, "RadioButton3") : Scan(box, "W01") : Scan(box, "E01")
+        Dim vs = Grid(f, "vsContent")
+        Dim cancel = Sub(row As Integer, rightsBox As Boolean)
+                         Tick(vs, row)
+                         AnswerDialog(Sub(dlg)
+                                          If rightsBox Then AnswerDialog(Sub(box2) box2.DialogResult = DialogResult.OK)
+                                          dlg.DialogResult = DialogResult.Yes
+                                      End Sub)
+                         Ctl(Of Button)(f, "btn_delete").PerformClick()
+                         Pump(300)
+                     End Sub
+
+        ' Without right 224 not even the own row (the rights check says so in a box).
+        cancel(2, True)
+        Assert.Equal("1", Actions("E01"))
+
+        ' With the right: another worker's row is refused, the leader's own row cancelled.
+        env.oConn.ExecuteNonQuery("insert into t_accesscontrol(FUserID,FApp,FFrm,FFunc) values(@p0,'SYERP','224','Delete')", env.CurrentUser.FUserID)
+        cancel(1, False)
+        Assert.Equal("1", Actions("W01"))
+        cancel(2, False)
+        Assert.Equal("", Actions("E01"))
+    End Sub
+
+    <Fact>
+    Public Sub Completion_warns_of_a_short_run_only_under_36_seconds()
+        Dim f = OpenHB()
+        Dim box = Ctl(Of TextBox)(f, "txtscan")
+        Radio(f, "RadioButton3") : Scan(box, "W01")
+        env.oConn.ExecuteNonQuery("update t_gxtime set FActionTime=FActionTime - interval 1 hour")
+        Radio(f, "RadioButton1") : Scan(box, "W01")
+        Assert.Equal("1,3", Actions("W01"))
+        Assert.DoesNotContain("实际工时低于36秒将不统计工时", Toasts())
+
+        Radio(f, "RadioButton3") : Scan(box, "W02")
+        Radio(f, "RadioButton1") : Scan(box, "W02")
+        Assert.Contains("实际工时低于36秒将不统计工时", Toasts())
+    End Sub
+
+End Class

@@ -1,0 +1,355 @@
+' Customer hooks (issue 7, jobs H1-H7): the scan form opened by the host with a customer selected
+' (the host's extension answers TOPExSubFunc = PrileRia.App_<customer>), driven by scans and clicks.
+Public Class HookTests
+    Implements IDisposable
+
+    Private env As BFO.Env
+    Private ReadOnly seen As New List(Of String)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        CloseAll()
+        ResetShared()
+    End Sub
+
+    ''' <summary>
+    ''' The host runs one customer per process, so the plug-in keeps the hook and the named steps
+    ''' (包装/品检/入库) in Shared fields; each test starts from none.
+    ''' </summary>
+    Private Shared Sub ResetShared()
+        Dim asm = Reflection.Assembly.Load("PrileRia")
+        Dim flags = Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
+        asm.GetType("PrileRia.SubFunc").GetField("g_TOPExFunc_SubFunc", flags).SetValue(Nothing, Nothing)
+        For Each name In {"_bz", "_pj", "_rk"}
+            asm.GetType("PrileRia.Tbl.T_ICItem").GetField(name, flags).SetValue(Nothing, Nothing)
+        Next
+    End Sub
+
+    ''' <summary>The host's environment for the customer, with employee E01 (its steps and machines).</summary>
+    Private Sub Init(customer As String, steps As String, Optional machines As String = "")
+        ResetShared()
+        env = HostEnvironment(customer)
+        Clean(env)
+        AddEmp(env, "E01", "张三", steps, machines)
+        For Each m In machines.Split(","c).Where(Function(x) x <> "")
+            AddMachine(env, m, "机台" & m)
+        Next
+    End Sub
+
+    ''' <summary>Opens the scan form as the host does and makes E01 the current employee.</summary>
+    Private Function Open() As Form
+        Host.HostEnv.CreateEntry("PrileRia.Rpt28501").Show(env)
+        Pump(200)
+        Dim f = Application.OpenForms.Cast(Of Form).Last(Function(x) x.GetType.Name = "frmBillJXCEntryDTZT")
+        Scan(Ctl(Of TextBox)(f, "txtEmpCode"), "E01")
+        Return f
+    End Function
+
+    Private Sub SelectStep(f As Form, name As String)
+        Dim c = Ctl(Of ComboBox)(f, "cmb_gx")
+        c.SelectedIndex = c.Items.Cast(Of Object).ToList.FindIndex(Function(i) CStr(Member(i, "Label")) = name)
+        Pump(20)
+    End Sub
+
+    ''' <summary>Scans a sheet in a scan box (txtscan start, txtscan2 pause, txtscan3 complete) with the step selected.</summary>
+    Private Sub ScanAt(f As Form, box As String, stepName As String, bill As String)
+        SelectStep(f, stepName)
+        Scan(Ctl(Of TextBox)(f, box), bill)
+    End Sub
+
+    ''' <summary>Answers the next modal dialog (message box) with the button whose text contains one of the words; records its text.</summary>
+    Private Sub Answer(ParamArray words As String())
+        AnswerDialog(Sub(d)
+                         seen.Add(d.Text & ": " & DialogText(d))
+                         Dim b = AllControls(d).OfType(Of Button)().FirstOrDefault(Function(x) words.Any(Function(w) x.Text.Replace("&", "").IndexOf(w, StringComparison.OrdinalIgnoreCase) >= 0))
+                         If b IsNot Nothing Then b.PerformClick() Else d.Close()
+                     End Sub)
+    End Sub
+
+    ''' <summary>A dialog's texts: its controls' and (a message box draws its message) its own string fields.</summary>
+    Private Shared Function DialogText(d As Form) As String
+        Dim fields = d.GetType.GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) CStr(x.GetValue(d)))
+        Return String.Join(" ", AllControls(d).Select(Function(c) c.Text).Concat(fields))
+    End Function
+
+    ''' <summary>Answers an InputBox with text and OK.</summary>
+    Private Sub AnswerInput(text As String)
+        AnswerDialog(Sub(d)
+                         seen.Add(d.Text)
+                         AllControls(d).OfType(Of TextBox)().First().Text = text
+                         AllControls(d).OfType(Of Button)().First(Function(x) x.Text.Replace("&", "").IndexOf("OK", StringComparison.OrdinalIgnoreCase) >= 0 OrElse x.Text.Contains("确定")).PerformClick()
+                     End Sub)
+    End Sub
+
+    Private Function Count(sql As String, ParamArray args As Object()) As Integer
+        Return CInt(env.oConn.ExecuteScalar("select count(*) from " & sql, args))
+    End Function
+
+    Private Function Value(sql As String, ParamArray args As Object()) As Object
+        Return env.oConn.ExecuteScalar(sql, args)
+    End Function
+
+    Private Function Sheet(bill As String, qty As Double, ParamArray steps As String()) As Integer
+        Dim ids = steps.Select(Function(s, i) AddStep(env, "GX." & (i + 1).ToString("000"), s)).ToArray()
+        Return AddSheet(env, bill, AddItem(env, "CP1", "产品"), qty, ids)
+    End Function
+
+    ' ---------- H7 App_YM, App_EVROBEX ----------
+
+    <Fact>
+    Public Sub H7_YM_and_EVROBEX_scan_start_as_with_no_hook()
+        For Each c In {"App_YM", "App_EVROBEX"}
+            Init(c, "GX.001")
+            Sheet("MKFL001", 10, "车")
+            Dim f = Open()
+            ScanAt(f, "txtscan", "车", "MKFL001")
+            Assert.Equal(1, Count("t_gxtime where FBillNo='MKFL001' and FAction=1 and FEmpCode='E01'"))
+            CloseAll()
+        Next
+    End Sub
+
+    ' ---------- H1 App_BelneNor ----------
+
+    <Fact>
+    Public Sub H1_BelneNor_start_asks_on_remaining_quantity_and_saves_on_yes()
+        Init("App_BelneNor", "GX.001", "JT1")
+        Sheet("MKFL001", 10, "车")
+        Dim f = Open()
+        Answer("Yes", "是")
+        ScanAt(f, "txtscan", "车", "MKFL001")
+        Assert.Contains(seen, Function(s) s.Contains("剩余10"))
+        Assert.Equal(1, Count("t_gxtime where FBillNo='MKFL001' and FAction=1 and FJTNumber='JT1'"))
+    End Sub
+
+    <Fact>
+    Public Sub H1_BelneNor_No_on_remaining_quantity_stops_the_start()
+        Init("App_BelneNor", "GX.001", "JT1")
+        Sheet("MKFL001", 10, "车")
+        Dim f = Open()
+        Answer("No", "否")
+        ScanAt(f, "txtscan", "车", "MKFL001")
+        Assert.Equal(0, Count("t_gxtime"))
+    End Sub
+
+    <Fact>
+    Public Sub H1_BelneNor_refuses_a_machine_busy_on_another_sheet()
+        Init("App_BelneNor", "GX.001", "JT1")
+        Sheet("MKFL001", 10, "车")
+        Dim f = Open()
+        env.oConn.ExecuteNonQuery("insert into t_gxtime(FBillNo,FEmpCode,FGXCode,FJTNumber,FAction,FActionTime,FIsLast,FIDWG) values('MKFL009','E02','GX.001','JT1',1,NOW(),1,0)")
+        Answer("OK", "确定")
+        ScanAt(f, "txtscan", "车", "MKFL001")
+        Assert.Contains(seen, Function(s) s.Contains("此机台已经在启动") AndAlso s.Contains("MKFL009"))
+        Assert.Equal(0, Count("t_gxtime where FBillNo='MKFL001'"))
+    End Sub
+
+    ' ---------- H3 App_DORTATIX ----------
+
+    <Fact>
+    Public Sub H3_DORTATIX_serial_scan_starts_and_completes_one_piece()
+        Init("App_DORTATIX", "GX.001")
+        Dim id = Sheet("MKFL001", 10, "车")
+        Dim f = Open()
+        env.oConn.ExecuteNonQuery("insert into ICStockBillEntryLotNo(FInterID,FEntryID,FItemID,FTxt2,FTranType) values(@p0,0,0,'SN001',99)", id)
+        ScanAt(f, "txtscan", "车", "SN001")
+        IO.File.WriteAllText("/tmp/hk7/dbg.txt", String.Join(vbLf, seen) & vbLf & String.Join(vbLf, env.oConn.ExecuteTable("select FID,FBillNo,FXLH,FAction,FIDWG,FIsLast,FQtyLP,FEntryText3 from t_gxtime").Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray))))
+        Assert.Equal(1, Count("ICMakeFlowEntryMX where FInterID=@p0 and FQtyLP=1", id))
+        Assert.Equal(1, CInt(Value("select FQtyLP from ICMakeFlowEntry where FInterID=@p0", id)))
+        Dim mx = CInt(Value("select FID from ICMakeFlowEntryMX"))
+        Assert.Equal(1, Count("t_gxtime where FAction=1 and FIDWG=@p0 and FIsLast=0", mx))
+        Assert.Equal(1, Count("t_gxtime where FAction=3 and FIDWG=@p0 and FIsLast=1", mx))
+    End Sub
+
+    <Fact>
+    Public Sub H3_DORTATIX_refuses_a_sheet_scan_on_a_sheet_with_serials()
+        Init("App_DORTATIX", "GX.001")
+        Dim id = Sheet("MKFL001", 10, "车")
+        Dim f = Open()
+        env.oConn.ExecuteNonQuery("insert into ICStockBillEntryLotNo(FInterID,FEntryID,FItemID,FTxt2,FTranType) values(@p0,0,0,'SN001',99)", id)
+        Answer("OK", "确定")
+        ScanAt(f, "txtscan", "车", "MKFL001")
+        Assert.Contains(seen, Function(s) s.Contains("请使用序列号扫码"))
+        Assert.Equal(0, Count("t_gxtime"))
+    End Sub
+
+    <Fact>
+    Public Sub H3_DORTATIX_packing_numbers_boxes_by_the_items_box_size()
+        Init("App_DORTATIX", "GX.001,GX.002")
+        Dim id = Sheet("MKFL001", 10, "车", "包装")
+        env.oConn.ExecuteNonQuery("update ICMakeFlow set FUPC='PO1'")
+        env.oConn.ExecuteNonQuery("update t_icitem set FStdFixFeeRate=2 where FNumber='CP1'")
+        For Each sn In {"SN001", "SN002", "SN003"}
+            env.oConn.ExecuteNonQuery("insert into ICStockBillEntryLotNo(FInterID,FEntryID,FItemID,FTxt2,FTranType) values(@p0,0,0,@p1,99)", id, sn)
+        Next
+        Dim f = Open()
+        For Each sn In {"SN001", "SN002", "SN003"}
+            ScanAt(f, "txtscan", "车", sn)
+            ScanAt(f, "txtscan", "包装", sn)
+        Next
+        Dim box = "PO1" & Now.ToString("yyyyMMdd") & "CP1"
+        Dim rows = env.oConn.ExecuteTable("select FXLH,FSeqNoX,FSeqNoI from t_gxtime where FGXCode='GX.002' and FAction=3 order by FID").Rows.Cast(Of DataRow).Select(Function(r) r(0) & " " & r(1) & " " & r(2))
+        Assert.Equal({"SN001 " & box & "001 1", "SN002 " & box & "001 2", "SN003 " & box & "002 1"}, rows)
+        Assert.Equal(3, CInt(Value("select FQtyLP from ICMakeFlowEntry where FInterID=@p0 and FEntryID=2", id)))
+    End Sub
+
+    <Fact>
+    Public Sub H3_DORTATIX_serial_needs_the_previous_step_done()
+        Init("App_DORTATIX", "GX.001,GX.002")
+        Dim id = Sheet("MKFL001", 10, "车", "包装")
+        env.oConn.ExecuteNonQuery("insert into ICStockBillEntryLotNo(FInterID,FEntryID,FItemID,FTxt2,FTranType) values(@p0,0,0,'SN001',99)", id)
+        Dim f = Open()
+        ScanAt(f, "txtscan", "包装", "SN001")
+        Assert.Equal(0, Count("t_gxtime"))
+    End Sub
+
+    <Fact>
+    Public Sub H6_SOLNONIX_material_check_marks_scanned_feeders_and_locks_on_a_miss()
+        Init("App_SOLNONIX", "GX.001")
+        Sheet("MKFL001", 10, "贴片")
+        AddItem(env, "M001", "锡膏")
+        env.oConn.ExecuteNonQuery("insert into XRXFDLog(JobRevision,seqMemo,fsSetPos,FTPStatus) values('MKFL001','M001','A1',0)")
+        Dim f = Open()
+        Dim result As DialogResult
+        AnswerDialog(Sub(d)
+                         Dim ss = Ctl(Of TextBox)(d, "txtss")
+                         AnswerInput("B9")
+                         Scan(ss, "L1/M001/20")
+                         AnswerInput("2887")
+                         AnswerDialog(Sub(d2)
+                                          seen.Add(d2.Text)
+                                          AllControls(d2).OfType(Of TextBox)().First().Text = "A1"
+                                          AllControls(d2).OfType(Of Button)().First(Function(x) x.Text.Contains("OK")).PerformClick()
+                                      End Sub)
+                         Scan(ss, "L1/M001/20")
+                         result = d.DialogResult
+                     End Sub)
+        ScanAt(f, "txtscan", "贴片", "MKFL001")
+        Assert.Equal(3, seen.Count)
+        Assert.Equal(DialogResult.OK, result)
+        Assert.Equal(1, CInt(Value("select FTPStatus from XRXFDLog")))
+    End Sub
+
+    ' ---------- H5 App_PRINETO ----------
+
+    <Fact>
+    Public Sub H5_PRINETO_start_takes_the_employees_free_machine()
+        Init("App_PRINETO", "GX.008", "JT1,JT2")
+        Sheet("MKFL001", 10, "a", "b", "c", "d", "e", "f", "g", "修整")
+        Dim f = Open()
+        env.oConn.ExecuteNonQuery("insert into t_gxtime(FBillNo,FEmpCode,FGXCode,FJTNumber,FAction,FActionTime,FIsLast,FIDWG) values('MKFL009','E01','GX.008','JT1',1,NOW(),1,0)")
+        Ctl(Of ComboBox)(f, "cmb_jt").SelectedIndex = -1
+        ScanAt(f, "txtscan", "修整", "MKFL001")
+        IO.File.WriteAllText("/tmp/hk7/dbg5.txt", String.Join(vbLf, seen) & vbLf & String.Join(vbLf, env.oConn.ExecuteTable("select FID,FBillNo,FJTNumber,FAction,FIDWG,FIsLast from t_gxtime").Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray))))
+        Assert.Equal("JT2", CStr(Value("select FJTNumber from t_gxtime where FBillNo='MKFL001' and FAction=1")))
+    End Sub
+
+    ' ---------- H6 App_SOLNONIX ----------
+
+    <Fact>
+    Public Sub H6_SOLNONIX_start_at_placement_shows_material_check_and_refuses_a_second_start()
+        Init("App_SOLNONIX", "GX.001")
+        Sheet("MKFL001", 10, "贴片")
+        Dim f = Open()
+        Dim dialogs As New List(Of String)
+        AnswerDialog(Sub(d)
+                         dialogs.Add(d.GetType.Name)
+                         d.Close()
+                     End Sub)
+        ScanAt(f, "txtscan", "贴片", "MKFL001")
+        Assert.Equal(1, Count("t_gxtime where FBillNo='MKFL001' and FAction=1"))
+        Assert.Equal({"frmApp_SOLNONIX"}, dialogs)
+        AnswerDialog(Sub(d)
+                         dialogs.Add(d.GetType.Name)
+                         d.Close()
+                     End Sub)
+        ScanAt(f, "txtscan", "贴片", "MKFL001")
+        Assert.Equal(2, dialogs.Count)
+        Assert.Equal(1, Count("t_gxtime where FBillNo='MKFL001'"))
+    End Sub
+
+    ' ---------- H2 App_BelneNorSC2 ----------
+
+    <Fact>
+    Public Sub H2_BelneNorSC2_asks_the_password_on_employee_change()
+        Init("App_BelneNorSC2", "GX.001")
+        env.oConn.ExecuteNonQuery("update t_emp set fmcode='123'")
+        Host.HostEnv.CreateEntry("PrileRia.Rpt28501").Show(env)
+        Pump(200)
+        Dim f = Application.OpenForms.Cast(Of Form).Last(Function(x) x.GetType.Name = "frmBillJXCEntryDTZT")
+        AnswerInput("999")
+        Scan(Ctl(Of TextBox)(f, "txtEmpCode"), "E01")
+        Assert.NotEqual("张三", Ctl(Of Label)(f, "lbl_EmpName").Text)
+        AnswerInput("123")
+        Scan(Ctl(Of TextBox)(f, "txtEmpCode"), "E01")
+        Assert.Equal({"验证密码", "验证密码"}, seen)
+        Assert.Equal("张三", Ctl(Of Label)(f, "lbl_EmpName").Text)
+    End Sub
+
+    <Fact>
+    Public Sub H2_BelneNorSC2_one_scan_step_completes_itself_and_notifies()
+        Init("App_BelneNorSC2", "GX.001")
+        Dim id = Sheet("MKFL001", 10, "完工申请", "包装")
+        env.oConn.ExecuteNonQuery("update t_icitem set FGXOnlyOne=1 where FNumber='GX.001'")
+        env.oConn.ExecuteNonQuery("update ICMakeFlow set FMOInterID=7,FMOEntryID=1,FUPC='PO1'")
+        env.oConn.ExecuteNonQuery("insert into ICBackEntry(FInterID,FEntryID,FItemID,FMOInterID,FMOEntryID,FEntryNum1,FEntryNum2,FAuxQty) values(1,1,0,7,1,5,5,0)")
+        AddEmp(env, "E02", "李四")
+        env.oConn.ExecuteNonQuery("update t_emp set FIsTZZT=1 where FNumber='E02'")
+        Dim f = Open()
+        ScanAt(f, "txtscan", "完工申请", "MKFL001")
+        Assert.Equal(1, Count("t_gxtime where FBillNo='MKFL001' and FAction=1"))
+        Assert.Equal(1, Count("t_gxtime where FBillNo='MKFL001' and FAction=3 and FIDWG>0"))
+        Assert.Equal(1, Count("ICMakeFlowEntryMX where FInterID=@p0", id))
+        Assert.Equal(1, Count("T_TOPWxMes where FUserNameD='李四' and FUserNameS='张三' and FInterID=@p0 and FDesc2='MKFL001'", id))
+    End Sub
+
+    ' ---------- H4 App_LJ ----------
+
+    <Fact>
+    Public Sub H4_LJ_completion_at_CNC_in_asks_frmApp_LJ_and_cancel_stops_it()
+        Init("App_LJ", "GX.001")
+        Sheet("MKFL001", 10, "CNC入库")
+        Dim f = Open()
+        ScanAt(f, "txtscan", "CNC入库", "MKFL001")
+        Answer("Cancel", "取消")
+        ScanAt(f, "txtscan3", "CNC入库", "MKFL001")
+        Assert.Equal(0, Count("t_gxtime where FAction=3"))
+        Answer("OK", "确定")
+        ScanAt(f, "txtscan3", "CNC入库", "MKFL001")
+        Assert.Equal(2, seen.Count)
+        Assert.All(seen, Sub(x) Assert.StartsWith("CNC入库: ", x))
+        Assert.Equal(1, Count("t_gxtime where FAction=3"))
+        Assert.Equal(1, Count("ICMakeFlowEntryMX"))
+    End Sub
+
+    ' ---------- H5 App_PRINETO: completion ----------
+
+    <Fact>
+    Public Sub H5_PRINETO_completion_confirms_the_flow_entry()
+        Init("App_PRINETO", "GX.008")
+        Dim id = Sheet("MKFL001", 10, "a", "b", "c", "d", "e", "f", "g", "修整")
+        Dim f = Open()
+        ScanAt(f, "txtscan", "修整", "MKFL001")
+        Answer("OK")
+        ScanAt(f, "txtscan3", "修整", "MKFL001")
+        IO.File.WriteAllText("/tmp/hk7/dbg5.txt", String.Join(vbLf, seen))
+        Assert.Equal(1, Count("t_gxtime where FAction=3"))
+        Assert.Equal(1, Count("ICMakeFlowEntryMX where FInterID=@p0", id))
+    End Sub
+
+    <Fact>
+    Public Sub ZZ_debug()
+        Init("App_PRINETO", "GX.008")
+        Dim id = Sheet("MKFL001", 10, "a", "b", "c", "d", "e", "f", "g", "修整")
+        Dim f = Open()
+        ScanAt(f, "txtscan", "修整", "MKFL001")
+        Dim stepEnd = Member(f, "stepEnd")
+        Dim msg = ""
+        Try
+            SelectStep(f, "修整")
+            CallMethod(stepEnd, "ScanSaveOne", "修整", Nothing, "MKFL001", "E01", "", "", "", True, Nothing, False, Nothing)
+        Catch ex As Exception
+            msg = ex.ToString
+        End Try
+        IO.File.WriteAllText("/tmp/hk7/dbg6.txt", msg & vbLf & String.Join(vbLf, env.oConn.ExecuteTable("select FID,FBillNo,FGXCode,FJTNumber,FAction,FIDWG,FIsLast from t_gxtime").Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray))))
+    End Sub
+
+End Class
