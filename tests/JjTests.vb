@@ -142,7 +142,7 @@ Public Class JjTests
         ClickListSet(f, "mnugridset")
         Assert.NotEqual("", settings)
 
-        detail.Rows(0).Cells(detail.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.Name = "FSel" OrElse c.DataPropertyName = "FSel").Index).Value = True
+        detail.Rows(0).Cells(ColIndex(detail, "FSel")).Value = True
         ClickListSet(f, "mnunote")
         Assert.Equal(CStr(id), CStr(Db("select group_concat(FID) from t_rptnotefilter where FFlag=28503")))
     End Sub
@@ -162,7 +162,6 @@ Public Class JjTests
                          dlg.Close()
                      End Sub)
         ClickTool(f, "mnuexport")
-        Pump(300)
         Assert.Equal("权限", shown)
     End Sub
 

@@ -166,7 +166,8 @@ Namespace Tbl
         ''' <summary>
         ''' Start writes FDateSt and Complete writes FDateEd, the quantities and the defect reasons,
         ''' each together with FBillerID. Any other state changes nothing and returns 0. The log
-        ''' insert reads flow and emp, so both must be set. The return value adds up the affected rows of both statements.
+        ''' insert reads flow and emp, so both must be set. The return value adds up the affected
+        ''' rows of both statements.
         ''' </summary>
         Friend Function UpdateOne(ByVal state As Tbl.EGxState) As Integer
             Dim sUpd As String
