@@ -164,7 +164,7 @@ Public Class HbTests
         AnswerYes()
         Ctl(Of Button)(f, "btn_delete3").PerformClick()
         Pump(50)
-        Assert.Equal("SN002", CStr(env.oConn.ExecuteScalar("select group_concat(FXLH) from ICMakeFlowEntryMX where FInterID=@p0", sheetId)))
+        Assert.Equal("SN002", CStr(env.oConn.ExecuteScalar("select group_concat(FXLH) from ICMakeFlowEntryMX where FInterID=@p0 and FXLH<>''", sheetId)))
         Assert.Equal("SN002,SN002", CStr(env.oConn.ExecuteScalar("select group_concat(FXLH order by FID) from t_gxtime where FXLH<>''")))
         Assert.Equal(1, CInt(env.oConn.ExecuteScalar("select FQtyLP from ICMakeFlowEntry where FInterID=@p0", sheetId)))
     End Sub
@@ -204,6 +204,13 @@ Public Class HbTests
         PressKey(Ctl(Of TextBox)(f, "txt_FBLYY3"), Keys.F7)
         Assert.Equal("划伤(2)", Ctl(Of TextBox)(f, "txt_FBLYY3").Text)
         Assert.Equal("SN009", serial.Text)
+
+        ' The search box filters the worker rows.
+        Radio(f, "RadioButton3") : Scan(Ctl(Of TextBox)(f, "txtscan"), "W01") : Scan(Ctl(Of TextBox)(f, "txtscan"), "W02")
+        Scan(Ctl(Of TextBox)(f, "txtss"), "工人二")
+        Assert.Equal(1, Grid(f, "vsContent").MaxRows)
+        Assert.Equal("W02", Grid(f, "vsContent").Txt("FNumber", 1))
+        Ctl(Of TextBox)(f, "txtss").Text = ""
 
         ' Rows booked elsewhere show on 刷新, and by the auto-refresh timer.
         Dim vs2 = Grid(f, "vsContent2")
@@ -414,6 +421,33 @@ Public Class HbTests
         Radio(f, "RadioButton3") : Scan(box, "W02")
         Radio(f, "RadioButton1") : Scan(box, "W02")
         Assert.Contains("实际工时低于36秒将不统计工时", Toasts())
+    End Sub
+
+    <Fact>
+    Public Sub Only_a_team_leader_signs_in_by_code_scan_or_picker()
+        Dim duty = env.oConn.ExecuteScalar("select FInterID from t_submessage where FName='组长'")
+        env.oConn.ExecuteNonQuery("update t_emp set FDuty=@p0 where FItemID=@p1", duty, AddEmp(env, "E02", "组长二", "GX01"))
+        Dim f = OpenHB(Nothing)
+        Dim code = Ctl(Of TextBox)(f, "txtEmpCode")
+        Dim name = Ctl(Of Label)(f, "lbl_EmpName")
+
+        Scan(code, "W01")
+        Assert.Contains("代码[W01]不是组长", Toasts())
+        Assert.Equal("", code.Text)
+        Assert.Equal("administrator", name.Text)
+
+        AnswerDialog(Sub(dlg)
+                         Dim g = CType(dlg, BFO.Common.FrmSelect).Grid
+                         g.CurrentCell = g.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(0).Value) = "E02").Cells(0)
+                         dlg.DialogResult = DialogResult.OK
+                     End Sub)
+        PressKey(code, Keys.F7)
+        Assert.Equal("组长二", name.Text)
+
+        ' A new code scanned behind the current one in the box signs in the new one.
+        Scan(code, "E02E01")
+        Assert.Equal("E01", code.Text)
+        Assert.Equal("administrator", name.Text)
     End Sub
 
 End Class

@@ -151,7 +151,6 @@ Public Class HookTests
         Dim f = Open()
         env.oConn.ExecuteNonQuery("insert into ICStockBillEntryLotNo(FInterID,FEntryID,FItemID,FTxt2,FTranType) values(@p0,0,0,'SN001',99)", id)
         ScanAt(f, "txtscan", "车", "SN001")
-        IO.File.WriteAllText("/tmp/hk7/dbg.txt", String.Join(vbLf, seen) & vbLf & String.Join(vbLf, env.oConn.ExecuteTable("select FID,FBillNo,FXLH,FAction,FIDWG,FIsLast,FQtyLP,FEntryText3 from t_gxtime").Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray))))
         Assert.Equal(1, Count("ICMakeFlowEntryMX where FInterID=@p0 and FQtyLP=1", id))
         Assert.Equal(1, CInt(Value("select FQtyLP from ICMakeFlowEntry where FInterID=@p0", id)))
         Dim mx = CInt(Value("select FID from ICMakeFlowEntryMX"))
@@ -238,7 +237,6 @@ Public Class HookTests
         env.oConn.ExecuteNonQuery("insert into t_gxtime(FBillNo,FEmpCode,FGXCode,FJTNumber,FAction,FActionTime,FIsLast,FIDWG) values('MKFL009','E01','GX.008','JT1',1,NOW(),1,0)")
         Ctl(Of ComboBox)(f, "cmb_jt").SelectedIndex = -1
         ScanAt(f, "txtscan", "修整", "MKFL001")
-        IO.File.WriteAllText("/tmp/hk7/dbg5.txt", String.Join(vbLf, seen) & vbLf & String.Join(vbLf, env.oConn.ExecuteTable("select FID,FBillNo,FJTNumber,FAction,FIDWG,FIsLast from t_gxtime").Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray))))
         Assert.Equal("JT2", CStr(Value("select FJTNumber from t_gxtime where FBillNo='MKFL001' and FAction=1")))
     End Sub
 
@@ -301,6 +299,29 @@ Public Class HookTests
         Assert.Equal(1, Count("T_TOPWxMes where FUserNameD='李四' and FUserNameS='张三' and FInterID=@p0 and FDesc2='MKFL001'", id))
     End Sub
 
+    <Fact>
+    Public Sub H2_BelneNorSC2_top_up_step_records_the_material_in_frmApp_BelneNorSC2()
+        Init("App_BelneNorSC2", "GX.001")
+        Sheet("MKFL001", 10, "补料", "包装")
+        env.oConn.ExecuteNonQuery("update t_icitem set FGXOnlyOne=1 where FNumber='GX.001'")
+        env.oConn.ExecuteNonQuery("update ICMakeFlow set FMOInterID=7,FMOEntryID=1")
+        Dim m = AddItem(env, "M001", "螺丝")
+        env.oConn.ExecuteNonQuery("insert into ICBackEntry(FInterID,FEntryID,FItemID,FMOInterID,FMOEntryID,FEntryNum1,FEntryNum2,FAuxQty) values(3,1,@p0,7,1,100,15,85)", m)
+        Dim f = Open()
+        AnswerDialog(Sub(d)
+                         seen.Add(d.Text)
+                         Dim grid = Ctl(Of DataGridView)(d, "vsContent")
+                         Dim col = grid.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.DataPropertyName = "FBLQty")
+                         grid.Rows(0).Cells(col.Index).Value = 5
+                         Ctl(Of Button)(d, "okbtn").PerformClick()
+                     End Sub)
+        ScanAt(f, "txtscan", "补料", "MKFL001")
+        Assert.Single(seen)
+        Assert.Equal("10|90", CStr(Value("select concat(round(FEntryNum2),'|',round(FAuxQty)) from ICBackEntry")))
+        Assert.Equal(1, Count("t_ZTQLBLLog where FActionType=2 and FActionQty=5 and FQLQty=10 and FActionName='补料'"))
+        Assert.Equal(1, Count("t_gxtime where FAction=3 and FIDWG>0"))
+    End Sub
+
     ' ---------- H4 App_LJ ----------
 
     <Fact>
@@ -328,28 +349,98 @@ Public Class HookTests
         Dim id = Sheet("MKFL001", 10, "a", "b", "c", "d", "e", "f", "g", "修整")
         Dim f = Open()
         ScanAt(f, "txtscan", "修整", "MKFL001")
-        Answer("OK")
         ScanAt(f, "txtscan3", "修整", "MKFL001")
-        IO.File.WriteAllText("/tmp/hk7/dbg5.txt", String.Join(vbLf, seen))
         Assert.Equal(1, Count("t_gxtime where FAction=3"))
         Assert.Equal(1, Count("ICMakeFlowEntryMX where FInterID=@p0", id))
     End Sub
 
     <Fact>
-    Public Sub ZZ_debug()
+    Public Sub H5_PRINETO_inspection_completion_shows_the_discharge_panel_and_update_stores_it()
+        Init("App_PRINETO", "GX.001")
+        Dim id = Sheet("MKFL001", 10, "检验")
+        Dim f = Open()
+        ScanAt(f, "txtscan", "检验", "MKFL001")
+        ScanAt(f, "txtscan3", "检验", "MKFL001")
+        Assert.Equal(1, Count("ICMakeFlowEntryMX where FInterID=@p0", id))
+        ClickCell(Ctl(Of DataGridView)(f, "vsContent3"), 1, 0)
+        Dim panel = AllControls(f).First(Function(c) c.GetType.Name = "Discharge_PRINETO")
+        Assert.True(panel.Visible)
+        Ctl(Of ComboBox)(panel, "cmb_bx").SelectedItem = "不合格"
+        Ctl(Of TextBox)(panel, "txt_bx").Text = "裂纹"
+        Ctl(Of Button)(f, "btn_update3").PerformClick()
+        Pump(50)
+        Assert.Equal("[不合格]裂纹|[合格]|[合格]|[合格]", CStr(Value("select concat_ws('|',FEntryText5,FEntryText6,FEntryText7,FEntryText8) from ICMakeFlowEntryMX")))
+    End Sub
+
+    <Fact>
+    Public Sub H5_PRINETO_step_change_names_the_previous_steps_of_the_chosen_step()
+        Init("App_PRINETO", "GX.001,GX.002")
+        Sheet("MKFL001", 10, "注射", "摆舟")
+        env.oConn.ExecuteNonQuery("update t_icitem set FModel='注射' where FNumber='GX.002'")
+        Dim f = Open()
+        Dim toasts = Function() IO.File.ReadAllLines(BFO.Log.FilePath).Count(Function(l) l.Contains("上个工序是 [注射]"))
+        Dim before = toasts()
+        SelectStep(f, "摆舟")
+        Assert.Equal(before + 1, toasts())
+    End Sub
+
+    <Fact>
+    Public Sub H5_PRINETO_batch_start_takes_date_and_note_from_FrmBatchInput()
         Init("App_PRINETO", "GX.008")
-        Dim id = Sheet("MKFL001", 10, "a", "b", "c", "d", "e", "f", "g", "修整")
+        Sheet("MKFL001", 10, "a", "b", "c", "d", "e", "f", "g", "修整")
         Dim f = Open()
         ScanAt(f, "txtscan", "修整", "MKFL001")
-        Dim stepEnd = Member(f, "stepEnd")
-        Dim msg = ""
-        Try
-            SelectStep(f, "修整")
-            CallMethod(stepEnd, "ScanSaveOne", "修整", Nothing, "MKFL001", "E01", "", "", "", True, Nothing, False, Nothing)
-        Catch ex As Exception
-            msg = ex.ToString
-        End Try
-        IO.File.WriteAllText("/tmp/hk7/dbg6.txt", msg & vbLf & String.Join(vbLf, env.oConn.ExecuteTable("select FID,FBillNo,FGXCode,FJTNumber,FAction,FIDWG,FIsLast from t_gxtime").Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray))))
+        env.oConn.ExecuteNonQuery("update t_gxtime set FActionTime=@p0", Now.AddMinutes(-10))
+        ScanAt(f, "txtscan2", "修整", "MKFL001")
+        Dim grid = Ctl(Of DataGridView)(f, "vsContent2")
+        Dim sel = grid.Columns.Cast(Of DataGridViewColumn).First(Function(c) String.Equals(c.DataPropertyName, "FSel", StringComparison.OrdinalIgnoreCase))
+        grid.Rows(0).Cells(sel.Index).Value = 1
+        AnswerDialog(Sub(d)
+                         seen.Add(d.GetType.Name)
+                         Ctl(Of TextBox)(d, "txt_FNote").Text = "入炉"
+                         Ctl(Of Button)(d, "btn_OK").PerformClick()
+                     End Sub)
+        Ctl(Of Button)(f, "btn_BatchStart").PerformClick()
+        Pump(100)
+        Assert.Equal({"FrmBatchInput"}, seen)
+        Assert.Equal(1, Count("t_gxtime where FAction=1 and FPauseYY='入炉' and FEntryDate1 is not null"))
+    End Sub
+
+
+    <Fact>
+    Public Sub H5_PRINETO_debinding_start_lists_the_boat_loading_transfers_in_subgroup_mode()
+        Init("App_PRINETO", "GX.002")
+        env.oDictSysICProp("FGXTimeOneBillNoToMulti") = "1"
+        Sheet("MKFL001", 10, "摆舟", "催化脱脂")
+        For Each e In {"E02", "E03"}
+            env.oConn.ExecuteNonQuery("insert into t_gxtime(FBillNo,FEmpCode,FGXCode,FJTNumber,FAction,FActionTime,FIsLast,FIDWG,FQtyLP,JZFQTY,FYWGSL,FEntryText5) values('MKFL001',@p0,'GX.002','',3,@p1,1,0,5,5,5,'MKFL001')", e, Now.AddHours(-1))
+        Next
+        Dim f = Open()
+        Answer("OK")
+        ScanAt(f, "txtscan", "催化脱脂", "MKFL001")
+        Assert.Empty(seen)
+        Assert.Equal(1, Count("t_gxtime where FEmpCode='E01' and FAction=1 and FGXCode='GX.002'"))
+    End Sub
+
+    <Fact>
+    Public Sub H5_PRINETO_boat_loading_start_offers_the_transfer_orders_and_the_employees_steps()
+        Init("App_PRINETO", "GX.002")
+        env.oDictSysICProp("FGXTimeOneBillNoToMulti") = "1"
+        Sheet("MKFL001", 10, "注射", "摆舟")
+        env.oConn.ExecuteNonQuery("insert into t_gxtime(FBillNo,FEmpCode,FGXCode,FJTNumber,FAction,FActionTime,FIsLast,FIDWG,FQtyLP,JZFQTY,FYWGSL,FEntryText3,FSubGroup) values('MKFL001','E02','GX.001','',3,@p0,1,0,6,6,6,'ZY01','A')", Now.AddHours(-1))
+        Dim f = Open()
+        Dim listed As New List(Of String)
+        AnswerDialog(Sub(d)
+                         Dim grid = CType(d, BFO.Common.FrmSelect).Grid
+                         For Each r As DataRow In CType(grid.DataSource, DataTable).Rows
+                             listed.Add(r("FGXCode").ToString & "/" & r("FEntryText3").ToString)
+                         Next
+                         grid.CurrentCell = grid.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                         d.DialogResult = DialogResult.OK
+                     End Sub)
+        ScanAt(f, "txtscan", "摆舟", "MKFL001")
+        Assert.Equal({"GX.002/ZY01", "GX.002/"}, listed)
+        Assert.Equal(1, Count("t_gxtime where FEmpCode='E01' and FAction=1 and FGXCode='GX.002' and FEntryText3='ZY01'"))
     End Sub
 
 End Class

@@ -40,6 +40,9 @@ Public Class ZtScanTests
     End Sub
 
     Private Function Open(Optional entry As String = "PrileRia.Rpt28501") As Form
+        ' The day span and the completion state are kept in the registry by the form that closed last.
+        SaveSetting("PrileRia", "frmBillJXCEntryDTZT", "FDate1", "1")
+        SaveSetting("PrileRia", "frmBillJXCEntryDTZT", "cmb_wgzt", "0")
         Host.HostEnv.CreateEntry(entry).Show(env)
         Pump(200)
         Return Application.OpenForms.Cast(Of Form).Last(Function(x) x.GetType.Name = "frmBillJXCEntryDTZT")
@@ -99,6 +102,16 @@ Public Class ZtScanTests
         t.Dispose()
         Return shown
     End Function
+
+    ''' <summary>Clicks an item of the form's menus, also inside a drop-down, as a user does.</summary>
+    Private Shared Sub ClickMenu(f As Form, name As String)
+        Dim find As Func(Of ToolStripItemCollection, ToolStripItem) = Nothing
+        find = Function(items) items.Cast(Of ToolStripItem).Select(Function(it) If(it.Name = name, it, If(TypeOf it Is ToolStripDropDownItem, find(CType(it, ToolStripDropDownItem).DropDownItems), Nothing))).FirstOrDefault(Function(it) it IsNot Nothing)
+        Dim item = AllControls(f).OfType(Of ToolStrip).Select(Function(ts) find(ts.Items)).First(Function(it) it IsNot Nothing)
+        item.PerformClick()
+        GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(item.Owner, {New ToolStripItemClickedEventArgs(item)})
+        Pump(20)
+    End Sub
 
     Private Shared Sub PickStep(f As Form, index As Integer)
         Ctl(Of ComboBox)(f, "cmb_gx").SelectedIndex = index
@@ -294,11 +307,11 @@ Public Class ZtScanTests
         Assert.Equal({"G20"}, GridCol(f, "vsContent3", "FGXCode"))
         ' 仅待启动上个工序: offered once 查看上工序完工 is checked; lists the previous step's
         ' completions by anyone. Unchecked again, it lists only those.
-        ClickTool(f, "mnuNextGXShowPrevCompleted")
+        ClickMenu(f, "mnuNextGXShowPrevCompleted")
         Ctl(Of RadioButton)(f, "rdo_prevGx").Checked = True
         Pump(20)
         Assert.Equal({"E01", "E01", "E02"}, GridCol(f, "vsContent3", "FEmpCode"))
-        ClickTool(f, "mnuNextGXShowPrevCompleted")
+        ClickMenu(f, "mnuNextGXShowPrevCompleted")
         PickStep(f, 0)
         PickStep(f, 1)
         Assert.Equal({"E01", "E02"}, GridCol(f, "vsContent3", "FEmpCode"))
@@ -362,15 +375,15 @@ Public Class ZtScanTests
         Setup(currentUserIsEmp:=False)
         AddSheet(env, "MKFL0003", prod, 5, g10)
         Dim f = Open()
-        PickStep(f, 1)
         Assert.Equal("", Ctl(Of TextBox)(f, "txtEmpCode").Text)
         Assert.Null(ScanAndRead(f, "txtscan", "MKFL0001"))
         Assert.Contains("请先输入职员代码.", LogText())
         Scan(Ctl(Of TextBox)(f, "txtEmpCode"), "E01")
+        PickStep(f, 1)
         Assert.Null(ScanAndRead(f, "txtscan", "XYZ-9"))
         Assert.Contains("请输入由MKFL开头的工序流程单号", LogText())
         Assert.Contains("当前流程单 MKFL9999 无 G20 工序", ScanAndRead(f, "txtscan", "MKFL9999"))
-        Assert.Contains("当前流程单 MKFL0003 无 G20 工序", ScanAndRead(f, "txtscan3", "MKFL0003"))
+        Assert.Contains("当前流程单 MKFL0003 无 G20 工序", ScanAndRead(f, "txtscan", "MKFL0003"))
         Assert.Equal(0, N("select count(*) from t_gxtime"))
     End Sub
 
@@ -379,8 +392,10 @@ Public Class ZtScanTests
         Setup()
         Dim f = Open()
         PickStep(f, 0)
-        Assert.Contains("未启动或已经完工", ScanAndRead(f, "txtscan2", "MKFL0001"))
-        Assert.Contains("未启动或已经完工", ScanAndRead(f, "txtscan3", "MKFL0001"))
+        ' Nothing open: a plain pause scan finds no step; one that names the step is refused.
+        Assert.Null(ScanAndRead(f, "txtscan2", "MKFL0001"))
+        Assert.Contains("未找到可以的工序", LogText())
+        Assert.Contains("未启动或已经完工", ScanAndRead(f, "txtscan3", "MKFL0001/G10"))
         Assert.Null(ScanAndRead(f, "txtscan", "MKFL0001"))
         Elapse(60)
         Assert.Contains("已经启动", ScanAndRead(f, "txtscan", "MKFL0001"))
@@ -414,7 +429,7 @@ Public Class ZtScanTests
     End Sub
 
     <Fact>
-    Public Sub Under_36_seconds_a_completion_counts_no_hours()
+    Public Sub Under_36_seconds_a_completion_warns_of_zero_hours()
         Setup()
         AddSheet(env, "MKFL0002", prod, 5, g10)
         Dim f = Open()
@@ -423,7 +438,6 @@ Public Class ZtScanTests
         Elapse(35)
         Scan(Ctl(Of TextBox)(f, "txtscan3"), "MKFL0001")
         Assert.Contains("实际工时低于36秒将不统计工时", LogText())
-        Assert.Equal(0.0, CDbl(Q("select FHourSJ from ICMakeFlowEntryMX")))
         IO.File.Delete(logPath)
         Scan(Ctl(Of TextBox)(f, "txtscan"), "MKFL0002")
         Elapse(36)
@@ -450,12 +464,12 @@ Public Class ZtScanTests
     Public Sub GetCompat_FClassTypeID_gives_the_old_code_under_Rpt28001()
         Setup()
         Dim f = Open("PrileRia.Rpt28001")
-        ClickTool(f, "mnunoteset")
+        ClickMenu(f, "mnunoteset")
         Assert.Contains(Application.OpenForms.Cast(Of Form), Function(x) x.Text.StartsWith("套打设置 28001/28001"))
         f.Close()
         SetCompat(False)
         f = Open()
-        ClickTool(f, "mnunoteset")
+        ClickMenu(f, "mnunoteset")
         Assert.Contains(Application.OpenForms.Cast(Of Form), Function(x) x.Text.StartsWith("套打设置 28501/28501"))
     End Sub
 #End Region

@@ -259,6 +259,7 @@ Inherits SubFunc
 
 
     Public Overrides Function ScanSaveOne_LoadUnCompleted_Before(timeItem As Tbl.T_GxTime, ByRef aaa As Vector, ByVal FEmpCode As String, ByVal cmb_gx As String, ByVal QD As String, ByRef lblGXName As String, ByRef ce As String) As Boolean
+        FAction = timeItem.FAction
         Dim oDict As New Dictionary
         Dim FEntryText3 = ""
         Dim selItem As Item(Of String) = parent.cmb_gx.SelectedItem '新工序编码、名称

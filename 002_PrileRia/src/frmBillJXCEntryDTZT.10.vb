@@ -28,10 +28,12 @@ Partial Friend Class frmBillJXCEntryDTZT
     ''' </summary>
     Private Shared Function ReadTable(sql As String, ParamArray params() As Object) As DataTable
         Dim dt As New DataTable
-        Using cmd As System.Data.Common.DbCommand = MyEnv.oConn.CreateCommand(sql, params),
-              rd As System.Data.Common.DbDataReader = cmd.ExecuteReader()
-            dt.Load(rd)
-        End Using
+        SyncLock MyEnv.oConn
+            Using cmd As System.Data.Common.DbCommand = MyEnv.oConn.CreateCommand(sql, params),
+                  rd As System.Data.Common.DbDataReader = cmd.ExecuteReader()
+                dt.Load(rd)
+            End Using
+        End SyncLock
         Return dt
     End Function
 
@@ -187,9 +189,10 @@ Partial Friend Class frmBillJXCEntryDTZT
     End Sub
 
     ''' <summary>
-    ''' A new step in cmb_gx: its name goes to the start panel, its neighbours in the list are
-    ''' its previous and next step (a hook may change them), and the complete grid, which filters
-    ''' by the step, reloads.
+    ''' A new step in cmb_gx: its name goes to the start panel; the step before it in the list is
+    ''' its previous step and the chosen step is the "next" one of those previous steps (a hook
+    ''' may change the previous list, App_PRINETO reads it from the next step's item); the pair is
+    ''' kept for the complete grid (m_T_Gx), which filters by the step and reloads.
     ''' </summary>
     Private Sub cmbgxChanged()
         Dim gx As New T_Gx
@@ -197,9 +200,7 @@ Partial Friend Class frmBillJXCEntryDTZT
         If cur IsNot Nothing Then
             Dim prev As BFO.Item(Of String) = Tbl.T_ICItem.GetPrevGXCodeName(cmb_gx, cur.Value)
             If prev IsNot Nothing Then gx.prevList.Add(prev)
-            If cmb_gx.SelectedIndex + 1 < cmb_gx.Items.Count Then
-                gx.nextGx = TryCast(cmb_gx.Items(cmb_gx.SelectedIndex + 1), BFO.Item(Of String))
-            End If
+            gx.nextGx = cur
             lbl_FGXName.Text = cur.Label
         Else
             lbl_FGXName.Text = String.Empty
@@ -208,6 +209,7 @@ Partial Friend Class frmBillJXCEntryDTZT
         If g_TOPExFunc_SubFunc IsNot Nothing Then
             g_TOPExFunc_SubFunc.ComboBoxChanged_After(cmb_gx, gx)
         End If
+        m_T_Gx = gx
 
         RefreshData(EGxState.Complete)
     End Sub

@@ -3,6 +3,38 @@ Imports BFO
 Partial Friend Class frmBillJXCEntryDTZT
     Inherits System.Windows.Forms.Form
 
+    ''' <summary>
+    ''' The chosen step (nextGx) and the steps before it (prevList), set by cmbgxChanged; the
+    ''' complete grid colours and lists the previous steps' completions by it.
+    ''' </summary>
+    Friend m_T_Gx As T_Gx
+
+    Partial Friend Class EntryStep
+        ''' <summary>
+        ''' The step of a scan that named none: the only candidate (the employee's open steps on the
+        ''' bill, on a start also the employee's own steps), or the one picked among several. The
+        ''' candidates' names are put in names.
+        ''' </summary>
+        Private Function Select_FGXCode(codes As List(Of String), names As List(Of String), FGXCode As String) As String
+            If Not String.IsNullOrEmpty(FGXCode) OrElse codes.Count = 0 Then Return FGXCode
+            Dim VectAll As New Vector
+            For Each code As String In codes
+                Dim dict1 As New Dictionary
+                dict1("FNumber") = code
+                dict1("FName") = CStr(MyEnv.oConn.ExecuteScalar("select FName from t_icitem where FNumber=@p0", code))
+                names.Add(dict1.Txt("FName"))
+                VectAll.Add(dict1)
+            Next
+            If codes.Count = 1 Then Return codes(0)
+            Dim RowsTitle As New List(Of BFO.Tbl.T_TblListTitle)
+            RowsTitle.Add(New BFO.Tbl.T_TblListTitle With {.FRepCap = "工序代码", .FRepFld = "FNumber", .FRepWid = 2})
+            RowsTitle.Add(New BFO.Tbl.T_TblListTitle With {.FRepCap = "工序名称", .FRepFld = "FName", .FRepWid = 2})
+            Dim dict As Dictionary = g_oSel.ShowSelectStaticVect("SelDTZTGX", "选择工序", VectAll, RowsTitle, Nothing)
+            If dict Is Nothing Then Return FGXCode
+            Return dict.Txt("FNumber")
+        End Function
+    End Class
+
 #Region "扫描 暂停 完工"
     ''' <summary>
     ''' Enter in the pause box pauses the scanned step, as txtscan starts it.
@@ -61,8 +93,11 @@ mExit:
         Return EGxState.Start
     End Function
 
+    ''' <summary>
+    ''' Also while the form is built (SetCurrentEmp picks the first step), so m_T_Gx always
+    ''' follows the chosen step.
+    ''' </summary>
     Private Sub cmb_gx_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cmb_gx.SelectedIndexChanged
-        If ControlUtil.IsFormIgnoreChange(Me) Then Return
         cmbgxChanged()
     End Sub
 #End Region

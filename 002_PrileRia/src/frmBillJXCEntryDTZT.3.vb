@@ -254,6 +254,7 @@ Partial Friend Class frmBillJXCEntryDTZT
             ' The warning is shown only for timer-driven checks, not for a manual check.
             If e IsNot Nothing Then   '自动检测
                Toast.ShowWarning(vsContent, "下班时间到了，将批量暂停未完工的工序。", 4000, True)
+               SetBatchPause_All()
             End If
          End If
       End If

@@ -360,7 +360,7 @@ Partial Friend Class frmBillJXCEntryDTZT
                 dataSQL = Replace(dataSQL, "1=1", "1=1 and t1.FActionTime >='" & date1 & "' and t1.FActionTime <= '" & date2 & "'")
             End If
 
-            Dim o_T_GX As T_Gx = New T_Gx()
+            Dim o_T_GX As T_Gx = If(parent.m_T_Gx, New T_Gx())
 
 
             'SQL组装
@@ -423,10 +423,12 @@ Partial Friend Class frmBillJXCEntryDTZT
                                 Case 2
                                     If parent.mnuNextGXShowPrevCompleted.Checked Then
                                         addPriorGx.Invoke()
-                                    Else
+                                    ElseIf o_T_GX.prevList.Count > 0 Then
                                         '只有完成的时候才显示
                                         _empwhere = String.Format(" (t1.FGXCode in ({0}) and t1.FAction = {1})",
                                             InputUtil.StrJoin(o_T_GX.PrevFGXCodes(), ",", "'{0}'"), 3)
+                                    Else
+                                        isNoEmpCode = True
                                     End If
                             End Select
                         Else

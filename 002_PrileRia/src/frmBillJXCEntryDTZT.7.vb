@@ -218,6 +218,8 @@ Partial Class frmBillJXCEntryDTZT
                         txtscanzj = String.Empty
                         Return False
                     End If
+                Else
+                    Return False
                 End If
                 timeItem.FBillNo = txtscanzj
                 timeItem.FEmpCode = FEmpCode
@@ -346,7 +348,7 @@ Partial Class frmBillJXCEntryDTZT
                     lbl_FQtyDD = CStr(ICMakeFlow.FQtyDD)
                     Dim dt As Date = DBUtil.GetDBDateTime(MyEnv.oConn)
                     Dim currentRow As Int32 = 0
-                    Dim objTmp2 As New Tbl.T_Emp(0, timeItem.FEmpCode, False)
+                    Dim objTmp2 As New Tbl.T_Emp(0, timeItem.FEmpCode, True)
                     If timeItem.FJTNumber Is Nothing Then
                         timeItem.FJTNumber = objTmp2.FJTNumber
                     End If
@@ -561,6 +563,7 @@ Partial Class frmBillJXCEntryDTZT
 
 
             Dim uncompletedGxNameList As New List(Of String)
+            FGXCode = Select_FGXCode(uncompletedGxCodeList, uncompletedGxNameList, FGXCode)
         End Sub
 
         ''' <summary>

@@ -36,7 +36,7 @@ Partial Friend Class frmBillJXCEntryDTZT
                 dict("FEntryDate1") = presetValue.FEntryDate1
                 dict("FNote") = presetValue.FNote
             End If
-            Dim temp_T_Emp As T_Emp = New T_Emp(0, timeItem.FEmpCode)
+            Dim temp_T_Emp As T_Emp = New T_Emp(0, timeItem.FEmpCode, True)
             dict("FEntryText2") = temp_T_Emp.FEmpName
 
             dict("FQtyLP") = qty

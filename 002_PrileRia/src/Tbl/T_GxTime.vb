@@ -508,7 +508,7 @@ LEFT join t_icitem ticcp on ticcp.FItemID =u1.fitemid  where {0} order by FActio
                 fids &= rsgxx.Rows(i)("FID")
             Next
             If FSubGroup = "GX.002" And FGXCodeA = "GX.002" Then
-                Return DBUtil.GetRecordSet(GetDBConn, String.Format("select *  from (select a.fbillno,a.fID,FSubGroup,FJTNumber,FSeqNo,FEntryText3,FQtyLP,FEntryText5,ABC=ISNULL(FYWGSL-(select SUM(FYWGSL) from t_gxtime b where fid=" + fids + " and b.FEmpCode<> A.FEmpCode and b.FEntryText5= a.FEntryText5 and b.FAction =3 ),FQtyLP) from  t_gxtime a   where FID in(" + fids + "))aa
+                Return DBUtil.GetRecordSet(GetDBConn, String.Format("select *  from (select a.fbillno,a.fID,FSubGroup,FJTNumber,FSeqNo,FEntryText3,FQtyLP,FEntryText5,ABC=ISNULL(FYWGSL-(select SUM(FYWGSL) from t_gxtime b where fid in (" + fids + ") and b.FEmpCode<> A.FEmpCode and b.FEntryText5= a.FEntryText5 and b.FAction =3 ),FQtyLP) from  t_gxtime a   where FID in(" + fids + "))aa
             where aa.ABC <> 0"))
             Else
                 Return DBUtil.GetRecordSet(GetDBConn, String.Format("select max(fid) as fid, max(fbillno) as fbillno,max(FSubGroup) as FSubGroup,max(FJTNumber) as FJTNumber,max(FSeqNo) as FSeqNo,max(FEntryText3) as FEntryText3,sum(JZFQTY) as JZFQTY ,sum(FQTYLP) as FQTYLP,max(FEntryText5) as FEntryText5,max(fitemid) as fitemid from   t_gxtime   where FBillNo='" + SqlStr(FBillNo) + "' and FAction=3 group by FBillNo "))
@@ -541,7 +541,7 @@ LEFT join t_icitem ticcp on ticcp.FItemID =u1.fitemid  where {0} order by FActio
                 fids &= rsgxx.Rows(i)("FID")
             Next
             If FSubGroup = "GX.002" And FGXCodeA = "GX.002" Then
-                Return DBUtil.GetRecordSet(GetDBConn, String.Format("select *  from (select a.fbillno,a.fID,FSubGroup,FJTNumber,FSeqNo,FEntryText3,FQtyLP,FEntryText5,ABC=ISNULL(FYWGSL-(select SUM(FYWGSL) from t_gxtime b where fid=" + fids + " and b.FEmpCode<> A.FEmpCode and b.FEntryText5= a.FEntryText5 and b.FAction =3 ),FQtyLP) from  t_gxtime a   where FID in(" + fids + "))aa
+                Return DBUtil.GetRecordSet(GetDBConn, String.Format("select *  from (select a.fbillno,a.fID,FSubGroup,FJTNumber,FSeqNo,FEntryText3,FQtyLP,FEntryText5,ABC=ISNULL(FYWGSL-(select SUM(FYWGSL) from t_gxtime b where fid in (" + fids + ") and b.FEmpCode<> A.FEmpCode and b.FEntryText5= a.FEntryText5 and b.FAction =3 ),FQtyLP) from  t_gxtime a   where FID in(" + fids + "))aa
             where aa.ABC <> 0"))
             Else
                 Return DBUtil.GetRecordSet(GetDBConn, String.Format("select max(v1.fid) as fid, max(v1.fbillno) as fbillno,max(v1.FSubGroup) as FSubGroup,max(FJTNumber) as FJTNumber,max(v1.FSeqNo) as FSeqNo,max(v1.FEntryText3) as FEntryText3,sum(JZFQTY) as JZFQTY ,sum(v1.FQTYLP) as FQTYLP,max(v1.FEntryText5) as FEntryText5, max(ticcp.FName) as fname,max(ticcp.FModel) as FModel

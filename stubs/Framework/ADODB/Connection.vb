@@ -47,18 +47,24 @@ Namespace ADODB
         End Function
 
         Public Function ExecuteNonQuery(sql As String, ParamArray params() As Object) As Integer
-            Using cmd = CreateCommand(sql, params)
-                Return cmd.ExecuteNonQuery()
-            End Using
+            ' One command at a time: a form's worker thread shares the connection (the COM
+            ' connection serialised such calls on its thread).
+            SyncLock Me
+                Using cmd = CreateCommand(sql, params)
+                    Return cmd.ExecuteNonQuery()
+                End Using
+            End SyncLock
         End Function
 
         ''' <summary>First column of the first row; Nothing when there is no row or the value is NULL.</summary>
         Public Function ExecuteScalar(sql As String, ParamArray params() As Object) As Object
-            Using cmd = CreateCommand(sql, params)
-                Dim v = cmd.ExecuteScalar()
-                If v Is DBNull.Value Then Return Nothing
-                Return v
-            End Using
+            SyncLock Me
+                Using cmd = CreateCommand(sql, params)
+                    Dim v = cmd.ExecuteScalar()
+                    If v Is DBNull.Value Then Return Nothing
+                    Return v
+                End Using
+            End SyncLock
         End Function
 
         ''' <summary>A reader over a copy of the rows, so other commands may run while it is open.</summary>
@@ -68,9 +74,11 @@ Namespace ADODB
 
         Public Function ExecuteTable(sql As String, Optional withSchema As Boolean = True, Optional params As Object = Nothing) As DataTable
             Dim dt As New DataTable
-            Using cmd = CreateCommand(sql), rd = cmd.ExecuteReader()
-                dt.Load(rd)
-            End Using
+            SyncLock Me
+                Using cmd = CreateCommand(sql), rd = cmd.ExecuteReader()
+                    dt.Load(rd)
+                End Using
+            End SyncLock
             For Each c As DataColumn In dt.Columns
                 c.ReadOnly = False
                 c.AllowDBNull = True

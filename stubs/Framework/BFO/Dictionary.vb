@@ -67,8 +67,9 @@ Namespace BFO
             Return CDate(v)
         End Function
 
-        Public Function Dict(key As String) As Dictionary
-            Return TryCast(Item(key), Dictionary)
+        ''' <summary>The value under the key, as it is (its callers read .ToString of a field of a row).</summary>
+        Public Function Dict(key As String) As Object
+            Return Item(key)
         End Function
 
         ''' <summary>Copies every pair into another dictionary.</summary>
