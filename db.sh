@@ -14,7 +14,7 @@ if ! $SQL -e 'select 1' >/dev/null 2>&1; then
     mariadb-install-db --no-defaults --datadir="$DATA/db" --user=root --auth-root-authentication-method=normal >"$DATA/install.log" 2>&1
   fi
   mariadbd --no-defaults --datadir="$DATA/db" --socket="$SOCK" --port="$PORT" --bind-address=127.0.0.1 \
-    --user=root --lower-case-table-names=1 --sql-mode=NO_ENGINE_SUBSTITUTION \
+    --user=root --max-connections=2000 --lower-case-table-names=1 --sql-mode=NO_ENGINE_SUBSTITUTION \
     --character-set-server=utf8mb4 --collation-server=utf8mb4_general_ci \
     --pid-file="$DATA/mysqld.pid" >"$DATA/mysqld.log" 2>&1 &
   for i in $(seq 60); do $SQL -e 'select 1' >/dev/null 2>&1 && break; sleep 1; done
