@@ -6,4 +6,5 @@ ROOT=$(cd "$(dirname "$0")" && pwd)
 export MONO_IOMAP=all
 xvfb-run -a dotnet test "$ROOT/tests/Tests.vbproj" "$@" 2>&1 | tee "$ROOT/.data/test.log"
 # The plain closing line: N passed, N failed.
-grep -E "^(Passed|Failed)!" "$ROOT/.data/test.log" | tail -1 | sed -E 's/.*Failed: *([0-9]+), Passed: *([0-9]+).*/\2 passed, \1 failed/'
+grep -E "^(Passed|Failed)!" "$ROOT/.data/test.log" | tail -1 | sed -E 's/.*Failed: *([0-9]+), Passed: *([0-9]+).*/\2 passed, \1 failed/' || true
+

@@ -5,8 +5,12 @@ Public Class HookTests
 
     Private env As BFO.Env
     Private ReadOnly seen As New List(Of String)
+    Private ReadOnly timers As New List(Of Timer)
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        For Each t In timers
+            t.Dispose()
+        Next
         CloseAll()
         ResetShared()
     End Sub
@@ -56,9 +60,27 @@ Public Class HookTests
         Scan(Ctl(Of TextBox)(f, box), bill)
     End Sub
 
+    ''' <summary>
+    ''' As Ui.AnswerDialog (acts on the next modal dialog), keeping the timer so that an answer a
+    ''' test did not need (no dialog came) is dropped in Dispose and cannot answer another test.
+    ''' </summary>
+    Private Sub AnswerNext(act As Action(Of Form))
+        Dim t As New Timer With {.Interval = 200}
+        timers.Add(t)
+        Dim before = Application.OpenForms.Cast(Of Form).ToList()
+        AddHandler t.Tick, Sub()
+                               Dim dlg = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Modal AndAlso Not before.Contains(x))
+                               If dlg IsNot Nothing Then
+                                   t.Stop()
+                                   act(dlg)
+                               End If
+                           End Sub
+        t.Start()
+    End Sub
+
     ''' <summary>Answers the next modal dialog (message box) with the button whose text contains one of the words; records its text.</summary>
     Private Sub Answer(ParamArray words As String())
-        AnswerDialog(Sub(d)
+        AnswerNext(Sub(d)
                          seen.Add(d.Text & ": " & DialogText(d))
                          Dim b = AllControls(d).OfType(Of Button)().FirstOrDefault(Function(x) words.Any(Function(w) x.Text.Replace("&", "").IndexOf(w, StringComparison.OrdinalIgnoreCase) >= 0))
                          If b IsNot Nothing Then b.PerformClick() Else d.Close()
@@ -73,7 +95,7 @@ Public Class HookTests
 
     ''' <summary>Answers an InputBox with text and OK.</summary>
     Private Sub AnswerInput(text As String)
-        AnswerDialog(Sub(d)
+        AnswerNext(Sub(d)
                          seen.Add(d.Text)
                          AllControls(d).OfType(Of TextBox)().First().Text = text
                          AllControls(d).OfType(Of Button)().First(Function(x) x.Text.Replace("&", "").IndexOf("OK", StringComparison.OrdinalIgnoreCase) >= 0 OrElse x.Text.Contains("确定")).PerformClick()
@@ -101,6 +123,7 @@ Public Class HookTests
             Init(c, "GX.001")
             Sheet("MKFL001", 10, "车")
             Dim f = Open()
+            Assert.Equal(c, Member(f, "g_TOPExFunc_SubFunc").GetType.Name)
             ScanAt(f, "txtscan", "车", "MKFL001")
             Assert.Equal(1, Count("t_gxtime where FBillNo='MKFL001' and FAction=1 and FEmpCode='E01'"))
             CloseAll()
@@ -208,12 +231,12 @@ Public Class HookTests
         env.oConn.ExecuteNonQuery("insert into XRXFDLog(JobRevision,seqMemo,fsSetPos,FTPStatus) values('MKFL001','M001','A1',0)")
         Dim f = Open()
         Dim result As DialogResult
-        AnswerDialog(Sub(d)
+        AnswerNext(Sub(d)
                          Dim ss = Ctl(Of TextBox)(d, "txtss")
                          AnswerInput("B9")
                          Scan(ss, "L1/M001/20")
                          AnswerInput("2887")
-                         AnswerDialog(Sub(d2)
+                         AnswerNext(Sub(d2)
                                           seen.Add(d2.Text)
                                           AllControls(d2).OfType(Of TextBox)().First().Text = "A1"
                                           AllControls(d2).OfType(Of Button)().First(Function(x) x.Text.Contains("OK")).PerformClick()
@@ -248,20 +271,39 @@ Public Class HookTests
         Sheet("MKFL001", 10, "贴片")
         Dim f = Open()
         Dim dialogs As New List(Of String)
-        AnswerDialog(Sub(d)
+        AnswerNext(Sub(d)
                          dialogs.Add(d.GetType.Name)
                          d.Close()
                      End Sub)
         ScanAt(f, "txtscan", "贴片", "MKFL001")
         Assert.Equal(1, Count("t_gxtime where FBillNo='MKFL001' and FAction=1"))
         Assert.Equal({"frmApp_SOLNONIX"}, dialogs)
-        AnswerDialog(Sub(d)
+        AnswerNext(Sub(d)
                          dialogs.Add(d.GetType.Name)
                          d.Close()
                      End Sub)
         ScanAt(f, "txtscan", "贴片", "MKFL001")
         Assert.Equal(2, dialogs.Count)
         Assert.Equal(1, Count("t_gxtime where FBillNo='MKFL001'"))
+    End Sub
+
+    <Fact>
+    Public Sub H6_SOLNONIX_completion_at_placement_waits_for_every_material_scanned()
+        Init("App_SOLNONIX", "GX.001")
+        Sheet("MKFL001", 10, "贴片")
+        AddItem(env, "M001", "锡膏")
+        env.oConn.ExecuteNonQuery("insert into XRXFDLog(JobRevision,seqMemo,fsSetPos,FTPStatus) values('MKFL001','M001','A1',0)")
+        env.oConn.ExecuteNonQuery("insert into t_gxtime(FBillNo,FEmpCode,FGXCode,FJTNumber,FAction,FActionTime,FIsLast,FIDWG,FQtyJH) values('MKFL001','E01','GX.001','',1,@p0,1,0,10)", Now.AddMinutes(-30))
+        Dim f = Open()
+        AnswerNext(Sub(d) d.Close())
+        ScanAt(f, "txtscan3", "贴片", "MKFL001")
+        Assert.Equal(0, Count("t_gxtime where FAction=3"))
+        AnswerNext(Sub(d)
+                       AnswerInput("A1")
+                       Scan(Ctl(Of TextBox)(d, "txtss"), "M001")
+                   End Sub)
+        ScanAt(f, "txtscan3", "贴片", "MKFL001")
+        Assert.Equal(1, Count("t_gxtime where FAction=3 and FIDWG>0"))
     End Sub
 
     ' ---------- H2 App_BelneNorSC2 ----------
@@ -308,7 +350,7 @@ Public Class HookTests
         Dim m = AddItem(env, "M001", "螺丝")
         env.oConn.ExecuteNonQuery("insert into ICBackEntry(FInterID,FEntryID,FItemID,FMOInterID,FMOEntryID,FEntryNum1,FEntryNum2,FAuxQty) values(3,1,@p0,7,1,100,15,85)", m)
         Dim f = Open()
-        AnswerDialog(Sub(d)
+        AnswerNext(Sub(d)
                          seen.Add(d.Text)
                          Dim grid = Ctl(Of DataGridView)(d, "vsContent")
                          Dim col = grid.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.DataPropertyName = "FBLQty")
@@ -395,7 +437,7 @@ Public Class HookTests
         Dim grid = Ctl(Of DataGridView)(f, "vsContent2")
         Dim sel = grid.Columns.Cast(Of DataGridViewColumn).First(Function(c) String.Equals(c.DataPropertyName, "FSel", StringComparison.OrdinalIgnoreCase))
         grid.Rows(0).Cells(sel.Index).Value = 1
-        AnswerDialog(Sub(d)
+        AnswerNext(Sub(d)
                          seen.Add(d.GetType.Name)
                          Ctl(Of TextBox)(d, "txt_FNote").Text = "入炉"
                          Ctl(Of Button)(d, "btn_OK").PerformClick()
@@ -430,7 +472,7 @@ Public Class HookTests
         env.oConn.ExecuteNonQuery("insert into t_gxtime(FBillNo,FEmpCode,FGXCode,FJTNumber,FAction,FActionTime,FIsLast,FIDWG,FQtyLP,JZFQTY,FYWGSL,FEntryText3,FSubGroup) values('MKFL001','E02','GX.001','',3,@p0,1,0,6,6,6,'ZY01','A')", Now.AddHours(-1))
         Dim f = Open()
         Dim listed As New List(Of String)
-        AnswerDialog(Sub(d)
+        AnswerNext(Sub(d)
                          Dim grid = CType(d, BFO.Common.FrmSelect).Grid
                          For Each r As DataRow In CType(grid.DataSource, DataTable).Rows
                              listed.Add(r("FGXCode").ToString & "/" & r("FEntryText3").ToString)

@@ -8,6 +8,12 @@ Public Module Ui
     Public Function HostEnvironment(Optional customer As String = Nothing) As BFO.Env
         Threading.Thread.CurrentThread.CurrentCulture = CultureInfo.GetCultureInfo("zh-CN")
         Application.SetUnhandledExceptionMode(UnhandledExceptionMode.ThrowException)
+        ' Each test starts as a new host process does: the previous environment's connection is
+        ' closed and the plug-in's process-wide state (compat mode, customer hook) is cleared.
+        If BFO.Env.Current IsNot Nothing Then BFO.Env.Current.oConn.Close()
+        Dim flags = Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+        Type.GetType("PrileRia.MdlMain, PrileRia").GetField("RightIsCompat", flags).SetValue(Nothing, False)
+        Type.GetType("PrileRia.SubFunc, PrileRia").GetField("g_TOPExFunc_SubFunc", flags).SetValue(Nothing, Nothing)
         Return Host.HostEnv.Create(Nothing, customer)
     End Function
 

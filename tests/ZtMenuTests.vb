@@ -8,6 +8,7 @@ Public Class ZtMenuTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         CloseAll()
+        ResetShared()
         If env IsNot Nothing Then env.oConn.ExecuteNonQuery("delete from t_accesscontrol where FUserID<>16394")
     End Sub
 
@@ -16,7 +17,18 @@ Public Class ZtMenuTests
         Init(Nothing)
     End Sub
 
+    ''' <summary>The plug-in keeps the customer hook and the named steps (包装/品检/入库) in Shared fields (one customer per host process); each test starts from none.</summary>
+    Private Shared Sub ResetShared()
+        Dim asm = Reflection.Assembly.Load("PrileRia")
+        Dim flags = Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
+        asm.GetType("PrileRia.SubFunc").GetField("g_TOPExFunc_SubFunc", flags).SetValue(Nothing, Nothing)
+        For Each name In {"_bz", "_pj", "_rk"}
+            asm.GetType("PrileRia.Tbl.T_ICItem").GetField(name, flags).SetValue(Nothing, Nothing)
+        Next
+    End Sub
+
     Private Sub Init(customer As String, ParamArray steps As String())
+        ResetShared()
         env = HostEnvironment(customer)
         Data.Clean(env)
         env.oConn.ExecuteNonQuery("delete from t_accesscontrol where FUserID<>16394")
@@ -28,11 +40,13 @@ Public Class ZtMenuTests
         sheet = AddSheet(env, "LC001", AddItem(env, "CP1", "产品"), 10, ids.ToArray)
     End Sub
 
-    ''' <summary>The form as the host opens it, with employee E01 entered.</summary>
+    ''' <summary>The form as the host opens it, all completion states listed, with employee E01 entered.</summary>
     Private Function Open() As Form
         Host.HostEnv.CreateEntry("PrileRia.Rpt28501").Show(env)
         Pump(100)
         Dim f = Application.OpenForms.Cast(Of Form).Last(Function(x) x.GetType.Name = "frmBillJXCEntryDTZT")
+        ' The completion-state filter comes back from the last session (the registry); all rows are wanted.
+        Ctl(Of ComboBox)(f, "cmb_wgzt").SelectedIndex = 0
         Scan(Ctl(Of TextBox)(f, "txtEmpCode"), "E01")
         Return f
     End Function

@@ -43,6 +43,8 @@ Public Class ZtScanTests
         ' The day span and the completion state are kept in the registry by the form that closed last.
         SaveSetting("PrileRia", "frmBillJXCEntryDTZT", "FDate1", "1")
         SaveSetting("PrileRia", "frmBillJXCEntryDTZT", "cmb_wgzt", "0")
+        ' The menu checks (查看上工序完工 ...) likewise, in the CtlSetting file.
+        IO.File.Delete(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "BFO", "CtlSetting", "PrileRia.frmBillJXCEntryDTZT.txt"))
         Host.HostEnv.CreateEntry(entry).Show(env)
         Pump(200)
         Return Application.OpenForms.Cast(Of Form).Last(Function(x) x.GetType.Name = "frmBillJXCEntryDTZT")
@@ -216,7 +218,12 @@ Public Class ZtScanTests
         PickStep(f, 0)
         Scan(Ctl(Of TextBox)(f, "txtscan"), "MKFL0001")
         Elapse(60)
-        Scan(Ctl(Of TextBox)(f, "txtscan2"), "MKFL0001")
+        Dim box = Ctl(Of TextBox)(f, "txtscan2")
+        CallMethod(box, "OnEnter", EventArgs.Empty)
+        Assert.Equal(SystemColors.Info, box.BackColor)
+        Scan(box, "MKFL0001")
+        CallMethod(box, "OnLeave", EventArgs.Empty)
+        Assert.Equal(SystemColors.Window, box.BackColor)
         Assert.Equal("1:0,2:1", String.Join(",", Rows("select FAction,FIsLast from t_gxtime order by FID").Cast(Of DataRow).Select(Function(x) x(0) & ":" & x(1))))
         Assert.Equal({"MKFL0001"}, GridCol(f, "vsContent2", "FBillNo"))
         Assert.Equal("切割", Ctl(Of Label)(f, "lbl_FGXName2").Text)
@@ -320,7 +327,7 @@ Public Class ZtScanTests
         Assert.Empty(GridCol(f, "vsContent3", "FEmpCode"))
         Ctl(Of RadioButton)(f, "rdo_allGx").Checked = True
         Pump(20)
-        Assert.Equal(3, GridCol(f, "vsContent3", "FEmpCode").Count)
+        Assert.Equal({"G10", "G20"}, GridCol(f, "vsContent3", "FGXCode"))
     End Sub
 
     <Fact>
@@ -344,6 +351,14 @@ Public Class ZtScanTests
         Assert.Equal("夜班正班", Ctl(Of Label)(f, "lbl_workTime").Text)
         Ctl(Of RadioButton)(f, "radioBtn_timeMode_day").Checked = True
         Pump(20)
+        ' F2 shows the last list SQL.
+        Dim shown As String = Nothing
+        AnswerDialog(Sub(dlg)
+                         shown = String.Join(" ", AllControls(dlg).OfType(Of TextBox).Select(Function(x) x.Text))
+                         dlg.Close()
+                     End Sub)
+        CallMethod(f, "OnKeyDown", New KeyEventArgs(Keys.F2))
+        Assert.Contains("from t_gxtime t1", shown)
         ' Closing time: the timer's toast announces the batch pause, and the pause follows.
         env.oDictSysICProp("FCJYGDoGXStart") = now.AddHours(-3).ToString("H:mm") & "|" & now.AddHours(-3).ToString("H:mm")
         env.oDictSysICProp("FCJYGDoGXEnd") = now.AddHours(-1).ToString("H:mm") & "|" & now.AddHours(-1).ToString("H:mm")
@@ -368,6 +383,25 @@ Public Class ZtScanTests
         Scan(Ctl(Of TextBox)(f, "txtscan"), "SN-001")
         Assert.Equal("MKFL0001:G20:J2,MKFL0002:G10:J1",
                      String.Join(",", Rows("select FBillNo,FGXCode,FJTNumber from t_gxtime order by FID").Cast(Of DataRow).Select(Function(x) String.Join(":", x.ItemArray))))
+    End Sub
+
+    <Fact>
+    Public Sub A_scan_with_no_step_chosen_takes_the_employees_step_or_asks()
+        Setup()
+        AddEmp(env, "E03", "赵六", "G20", "J1")
+        Dim f = Open()
+        ' The employee's first step is chosen at open; with none chosen the scan asks.
+        Assert.Equal("切割", Ctl(Of ComboBox)(f, "cmb_gx").Text)
+        PickStep(f, -1)
+        AnswerDialog(Sub(dlg)
+                         Dim grid = Ctl(Of DataGridView)(dlg, "grid")
+                         grid.CurrentCell = grid.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(0).Value) = "G20").Cells(0)
+                         Ctl(Of Button)(dlg, "btnOK").PerformClick()
+                     End Sub)
+        Scan(Ctl(Of TextBox)(f, "txtscan"), "MKFL0001")
+        Scan(Ctl(Of TextBox)(f, "txtEmpCode"), "E03")
+        Scan(Ctl(Of TextBox)(f, "txtscan"), "MKFL0001")
+        Assert.Equal("E01:G20,E03:G20", String.Join(",", Rows("select FEmpCode,FGXCode from t_gxtime order by FID").Cast(Of DataRow).Select(Function(x) x(0) & ":" & x(1))))
     End Sub
 
     <Fact>

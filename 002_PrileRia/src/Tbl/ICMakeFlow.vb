@@ -57,9 +57,11 @@ Namespace Tbl
         ''' <summary>Reads the first row of sql (the columns of C_Columns, in order) into the fields.</summary>
         Protected Function Load(ByVal conn As ADODB.Connection, ByVal sql As String, ByVal ParamArray params() As Object) As Boolean
             Dim dt As New DataTable
-            Using cmd As DbCommand = conn.CreateCommand(sql, params), rd As DbDataReader = cmd.ExecuteReader()
-                dt.Load(rd)
-            End Using
+            SyncLock conn
+                Using cmd As DbCommand = conn.CreateCommand(sql, params), rd As DbDataReader = cmd.ExecuteReader()
+                    dt.Load(rd)
+                End Using
+            End SyncLock
             If dt.Rows.Count = 0 Then Return False
             Dim r As DataRow = dt.Rows(0)
             FInterID = DBModule.IntD(r, 0, 0)
