@@ -1,5 +1,3 @@
-Imports BFO.Common
-
 ''' <summary>
 ''' The plug-in's entry class that the host calls. Show opens the skin editor; ClientStartUp is the
 ''' host's start-up call that brings this client's theme files up to the published version.

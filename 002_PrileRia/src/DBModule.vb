@@ -1,5 +1,3 @@
-Imports System.Globalization
-
 ''' <summary>
 ''' Typed reads of one column of a DataRow or of the current row of a data reader, by index or by
 ''' name. A NULL (DBNull) or missing value gives the default, which is 0, "" or Date.MinValue when
@@ -146,7 +144,7 @@ Module DBModule
     ''' </summary>
     Public Function DateFmt(value As Date, format As String) As String
         If String.IsNullOrEmpty(format) Then format = "yyyy-MM-dd HH:mm:ss"
-        Return value.ToString(format, CultureInfo.InvariantCulture)
+        Return value.ToString(format, Globalization.CultureInfo.InvariantCulture)
     End Function
 
 End Module

@@ -30,12 +30,7 @@ Public Class frmApp_LJ
     End Sub
 
     Private Function GetTable(sql As String, ParamArray params() As Object) As DataTable
-        Dim dt As New DataTable
-        Using cmd As System.Data.Common.DbCommand = env.oConn.CreateCommand(sql, params),
-              rd As System.Data.Common.DbDataReader = cmd.ExecuteReader()
-            dt.Load(rd)
-        End Using
-        Return dt
+        Return env.oConn.ExecuteTable(sql, True, params)
     End Function
 
     ''' <summary>

@@ -366,11 +366,8 @@ Partial Friend Class frmBillJXCEntryDTHB
                                  ByVal fbillno As String, ByVal FQtyJH As Double, ByVal now As DateTime) As Dictionary
             Dim dictDB As New Dictionary
             Dim billOfItem As String = If(String.IsNullOrEmpty(fbillnoold), fbillno, fbillnoold)
-            Dim dtItem As New DataTable
-            Using cmd As Data.Common.DbCommand = GetDBConn().CreateCommand("select u1.FName,u1.FModel,u1.FItemID from ICMakeFlow v1 inner join t_icitem u1 on v1.FItemID=u1.FItemID where v1.FBillNo=@p0", If(billOfItem, "")),
-                  rd As Data.Common.DbDataReader = cmd.ExecuteReader()
-                dtItem.Load(rd)
-            End Using
+            Dim dtItem As DataTable = GetDBConn().ExecuteTable("select u1.FName,u1.FModel,u1.FItemID from ICMakeFlow v1 inner join t_icitem u1 on v1.FItemID=u1.FItemID where v1.FBillNo=@p0",
+                                                               True, New Object() {If(billOfItem, "")})
             If dtItem.Rows.Count > 0 Then
                 dictDB("FName") = TxtD(dtItem.Rows(0), 0)
                 dictDB("FModel") = TxtD(dtItem.Rows(0), 1)

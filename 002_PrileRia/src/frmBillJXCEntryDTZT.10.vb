@@ -27,14 +27,7 @@ Partial Friend Class frmBillJXCEntryDTZT
     ''' Rows of a query whose values are passed as parameters @p0, @p1...
     ''' </summary>
     Private Shared Function ReadTable(sql As String, ParamArray params() As Object) As DataTable
-        Dim dt As New DataTable
-        SyncLock MyEnv.oConn
-            Using cmd As System.Data.Common.DbCommand = MyEnv.oConn.CreateCommand(sql, params),
-                  rd As System.Data.Common.DbDataReader = cmd.ExecuteReader()
-                dt.Load(rd)
-            End Using
-        End SyncLock
-        Return dt
+        Return MyEnv.oConn.ExecuteTable(sql, True, params)
     End Function
 
     ''' <summary>

@@ -1,5 +1,3 @@
-Imports System.Data.Common
-
 Namespace Tbl
 
     ''' <summary>
@@ -56,12 +54,7 @@ Namespace Tbl
 
         ''' <summary>Reads the first row of sql (the columns of C_Columns, in order) into the fields.</summary>
         Protected Function Load(ByVal conn As ADODB.Connection, ByVal sql As String, ByVal ParamArray params() As Object) As Boolean
-            Dim dt As New DataTable
-            SyncLock conn
-                Using cmd As DbCommand = conn.CreateCommand(sql, params), rd As DbDataReader = cmd.ExecuteReader()
-                    dt.Load(rd)
-                End Using
-            End SyncLock
+            Dim dt As DataTable = conn.ExecuteTable(sql, True, params)
             If dt.Rows.Count = 0 Then Return False
             Dim r As DataRow = dt.Rows(0)
             FInterID = DBModule.IntD(r, 0, 0)

@@ -1,5 +1,3 @@
-Imports System.Data.Common
-
 Namespace Tbl
 
     ''' <summary>
@@ -44,10 +42,7 @@ Namespace Tbl
         End Sub
 
         Private Shared Function ReadRow(ByVal conn As ADODB.Connection, ByVal sql As String, ByVal ParamArray params() As Object) As DataRow
-            Dim dt As New DataTable
-            Using cmd As DbCommand = conn.CreateCommand(sql, params), rd As DbDataReader = cmd.ExecuteReader()
-                dt.Load(rd)
-            End Using
+            Dim dt As DataTable = conn.ExecuteTable(sql, True, params)
             Return If(dt.Rows.Count = 0, Nothing, dt.Rows(0))
         End Function
 

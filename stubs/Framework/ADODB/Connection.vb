@@ -72,35 +72,36 @@ Namespace ADODB
             Return ExecuteTable(sql).CreateDataReader()
         End Function
 
+        ''' <summary>The rows of sql; params, when an Object(), are its values @p0, @p1...</summary>
         Public Function ExecuteTable(sql As String, Optional withSchema As Boolean = True, Optional params As Object = Nothing) As DataTable
             Dim dt As New DataTable
-            SyncLock Me
-                Using cmd = CreateCommand(sql), rd = cmd.ExecuteReader()
-                    dt.Load(rd)
-                End Using
-            End SyncLock
-            For Each c As DataColumn In dt.Columns
-                c.ReadOnly = False
-                c.AllowDBNull = True
-                c.AutoIncrement = False
-                c.MaxLength = -1
-            Next
-            dt.Constraints.Clear()
-            dt.PrimaryKey = Nothing
+            Fill(dt, sql, If(TryCast(params, Object()), New Object() {}))
             Return dt
         End Function
 
         Public Function Execute(sql As String) As Recordset
             Dim rs As New Recordset
-            rs.Load(ExecuteTable(sql).CreateDataReader())
-            For Each c As DataColumn In rs.Columns
-                c.ReadOnly = False
-                c.AllowDBNull = True
-            Next
-            rs.Constraints.Clear()
+            Fill(rs, sql, New Object() {})
             rs.MoveFirst()
             Return rs
         End Function
+
+        ''' <summary>Loads the rows of sql into table, whose columns then take any value (the callers edit them).</summary>
+        Private Sub Fill(table As DataTable, sql As String, params As Object())
+            SyncLock Me
+                Using cmd = CreateCommand(sql, params), rd = cmd.ExecuteReader()
+                    table.Load(rd)
+                End Using
+            End SyncLock
+            For Each c As DataColumn In table.Columns
+                c.ReadOnly = False
+                c.AllowDBNull = True
+                c.AutoIncrement = False
+                c.MaxLength = -1
+            Next
+            table.Constraints.Clear()
+            table.PrimaryKey = Nothing
+        End Sub
 
         Public Sub BeginTrans(Optional name As Object = Nothing, Optional level As IsolationLevel = IsolationLevel.ReadCommitted)
             m_Trans = Db().BeginTransaction(level)

@@ -67,11 +67,8 @@ Namespace BFO
             m_DateFld = Nothing
             m_Table.Controls.Clear()
             m_Table.RowCount = 0
-            Dim dt As New DataTable
-            Using cmd = connLoc.CreateCommand("select FFld,FCap,FType,FOper,FSelKey,FDefault from " & table & " where FRepKey=@p0 order by FIndex",
-                                              CStr(FClassTypeID)), rd = cmd.ExecuteReader()
-                dt.Load(rd)
-            End Using
+            Dim dt = connLoc.ExecuteTable("select FFld,FCap,FType,FOper,FSelKey,FDefault from " & table & " where FRepKey=@p0 order by FIndex",
+                                          True, New Object() {CStr(FClassTypeID)})
             If m_UseDate Then
                 m_Date1.Value = DateTime.Today
                 m_Date2.Value = DateTime.Today

@@ -41,12 +41,8 @@ Namespace BFO
                 Return dt
             End If
             Dim user = TryCast(m_Env.CurrentUser, Tbl.T_User)
-            Dim keys As New DataTable
-            Using cmd = m_Env.oConn.CreateCommand("select FID,FInt1,FInt2,FFlag from t_rptnotefilter where FUserID=@p0 order by FInt1,FInt2,FID",
-                                                  If(user Is Nothing, 0, user.FUserID)), rd = cmd.ExecuteReader()
-                keys.Load(rd)
-            End Using
-            Return keys
+            Return m_Env.oConn.ExecuteTable("select FID,FInt1,FInt2,FFlag from t_rptnotefilter where FUserID=@p0 order by FInt1,FInt2,FID",
+                                            True, New Object() {If(user Is Nothing, 0, user.FUserID)})
         End Function
 
         ''' <summary>Prints (writes each row to the log) or, when not direct, also shows a preview of the rows.</summary>
@@ -91,15 +87,8 @@ Namespace BFO
         Public Sub ShowGuiSet(env As Env, setType As TGUISetType, FClassTypeID As Integer, Optional page As Integer = 0,
                               Optional flag As Integer = 0, Optional owner As Object = Nothing) Implements ITOPGUISelfSet.ShowGuiSet
             Dim conn = Mdl.GUISet.LocConn(env)
-            Dim dt As New DataTable
-            Using cmd = conn.CreateCommand("select FRepPage,FRepFld,FRepCap,FRepWid,FRepHide,FRepIndex,FRepSum from T_TblListTitle where FRepKey=@p0 order by FRepPage,FRepIndex",
-                                           CStr(FClassTypeID)), rd = cmd.ExecuteReader()
-                dt.Load(rd)
-            End Using
-            For Each c As DataColumn In dt.Columns
-                c.ReadOnly = False
-            Next
-            dt.Constraints.Clear()
+            Dim dt = conn.ExecuteTable("select FRepPage,FRepFld,FRepCap,FRepWid,FRepHide,FRepIndex,FRepSum from T_TblListTitle where FRepKey=@p0 order by FRepPage,FRepIndex",
+                                       True, New Object() {CStr(FClassTypeID)})
             dt.AcceptChanges()
             Log.Write("guiset", String.Format("表格设置 {0}: {1} 列", FClassTypeID, dt.Rows.Count))
             Using f As New FrmGuiSet(FClassTypeID, dt)

@@ -10,10 +10,7 @@ Namespace BFO.Common
                                    Optional filter As String = "", Optional reload As Boolean = False, Optional flag As Integer = 0,
                                    Optional defValue As String = "", Optional userID As Integer = 0, Optional flag2 As Integer = 0,
                                    Optional owner As Object = Nothing, Optional para As Object = Nothing) As Dictionary Implements IReportSelect.ShowSelect
-            Dim def As New DataTable
-            Using cmd = conn.CreateCommand("select FTitle,FSql,FCaps,FWidths from t_selectsql where FKey=@p0", selKey), rd = cmd.ExecuteReader()
-                def.Load(rd)
-            End Using
+            Dim def = conn.ExecuteTable("select FTitle,FSql,FCaps,FWidths from t_selectsql where FKey=@p0", True, New Object() {selKey})
             If def.Rows.Count = 0 Then
                 Toast.ShowWarning("没有定义选择器：" & selKey, 3000)
                 Return Nothing

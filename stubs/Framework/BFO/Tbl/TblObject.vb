@@ -47,13 +47,7 @@ Namespace BFO.Tbl
             Dim more As String = ""
             AppendMoreFields(more, Nothing, -1)
             Dim cols = columns.Split(","c)
-            Dim dt As New DataTable
-            SyncLock conn
-                Using cmd = conn.CreateCommand(String.Format("select {0}{1} from {2} where {3} limit 1", columns, If(more, ""), TableName, where), params),
-                      rd = cmd.ExecuteReader()
-                    dt.Load(rd)
-                End Using
-            End SyncLock
+            Dim dt = conn.ExecuteTable(String.Format("select {0}{1} from {2} where {3} limit 1", columns, If(more, ""), TableName, where), True, params)
             If dt.Rows.Count = 0 Then Return False
             For i = 0 To cols.Length - 1
                 SetField(cols(i).Trim, dt.Rows(0)(i))

@@ -7,11 +7,7 @@ Namespace JYPublicBase.TOPERP
 
         ''' <summary>The rows of sql (values as @p0, @p1...).</summary>
         Friend Function ReadRows(conn As ADODB.Connection, sql As String, ParamArray params() As Object) As DataTable
-            Dim dt As New DataTable
-            Using cmd = conn.CreateCommand(sql, params), rd = cmd.ExecuteReader()
-                dt.Load(rd)
-            End Using
-            Return dt
+            Return conn.ExecuteTable(sql, True, params)
         End Function
 
         ''' <summary>Runs an insert (values as @p0, @p1...) and returns the AUTO_INCREMENT id it made.</summary>
