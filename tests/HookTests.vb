@@ -12,25 +12,10 @@ Public Class HookTests
             t.Dispose()
         Next
         CloseAll()
-        ResetShared()
-    End Sub
-
-    ''' <summary>
-    ''' The host runs one customer per process, so the plug-in keeps the hook and the named steps
-    ''' (包装/品检/入库) in Shared fields; each test starts from none.
-    ''' </summary>
-    Private Shared Sub ResetShared()
-        Dim asm = Reflection.Assembly.Load("PrileRia")
-        Dim flags = Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
-        asm.GetType("PrileRia.SubFunc").GetField("g_TOPExFunc_SubFunc", flags).SetValue(Nothing, Nothing)
-        For Each name In {"_bz", "_pj", "_rk"}
-            asm.GetType("PrileRia.Tbl.T_ICItem").GetField(name, flags).SetValue(Nothing, Nothing)
-        Next
     End Sub
 
     ''' <summary>The host's environment for the customer, with employee E01 (its steps and machines).</summary>
     Private Sub Init(customer As String, steps As String, Optional machines As String = "")
-        ResetShared()
         env = HostEnvironment(customer)
         Clean(env)
         AddEmp(env, "E01", "张三", steps, machines)
@@ -447,7 +432,6 @@ Public Class HookTests
         Assert.Equal({"FrmBatchInput"}, seen)
         Assert.Equal(1, Count("t_gxtime where FAction=1 and FPauseYY='入炉' and FEntryDate1 is not null"))
     End Sub
-
 
     <Fact>
     Public Sub H5_PRINETO_debinding_start_lists_the_boat_loading_transfers_in_subgroup_mode()

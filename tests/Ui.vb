@@ -9,11 +9,15 @@ Public Module Ui
         Threading.Thread.CurrentThread.CurrentCulture = CultureInfo.GetCultureInfo("zh-CN")
         Application.SetUnhandledExceptionMode(UnhandledExceptionMode.ThrowException)
         ' Each test starts as a new host process does: the previous environment's connection is
-        ' closed and the plug-in's process-wide state (compat mode, customer hook) is cleared.
+        ' closed and the plug-in's process-wide state (compat mode, customer hook, the named steps
+        ' 包装/品检/入库 the hooks cache) is cleared.
         If BFO.Env.Current IsNot Nothing Then BFO.Env.Current.oConn.Close()
         Dim flags = Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
         Type.GetType("PrileRia.MdlMain, PrileRia").GetField("RightIsCompat", flags).SetValue(Nothing, False)
         Type.GetType("PrileRia.SubFunc, PrileRia").GetField("g_TOPExFunc_SubFunc", flags).SetValue(Nothing, Nothing)
+        For Each name In {"_bz", "_pj", "_rk"}
+            Type.GetType("PrileRia.Tbl.T_ICItem, PrileRia").GetField(name, flags).SetValue(Nothing, Nothing)
+        Next
         Return Host.HostEnv.Create(Nothing, customer)
     End Function
 

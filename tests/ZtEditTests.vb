@@ -8,10 +8,6 @@ Public Class ZtEditTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         CloseAll()
-        ' The customer hook is kept in a Shared field of the plug-in, and each test opens its own
-        ' connection: neither may outlive the test.
-        Type.GetType("PrileRia.SubFunc, PrileRia").GetField("g_TOPExFunc_SubFunc", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).SetValue(Nothing, Nothing)
-        If env IsNot Nothing Then env.oConn.Close()
     End Sub
 
     ''' <summary>Employees E01 张三 (machine JT1) and E02 李四, machines JT1/JT2, sheet MKFL001 of 10 pieces over step GX1 车 and GX9 修.</summary>

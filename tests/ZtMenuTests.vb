@@ -8,7 +8,6 @@ Public Class ZtMenuTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         CloseAll()
-        ResetShared()
         If env IsNot Nothing Then env.oConn.ExecuteNonQuery("delete from t_accesscontrol where FUserID<>16394")
     End Sub
 
@@ -17,18 +16,7 @@ Public Class ZtMenuTests
         Init(Nothing)
     End Sub
 
-    ''' <summary>The plug-in keeps the customer hook and the named steps (包装/品检/入库) in Shared fields (one customer per host process); each test starts from none.</summary>
-    Private Shared Sub ResetShared()
-        Dim asm = Reflection.Assembly.Load("PrileRia")
-        Dim flags = Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
-        asm.GetType("PrileRia.SubFunc").GetField("g_TOPExFunc_SubFunc", flags).SetValue(Nothing, Nothing)
-        For Each name In {"_bz", "_pj", "_rk"}
-            asm.GetType("PrileRia.Tbl.T_ICItem").GetField(name, flags).SetValue(Nothing, Nothing)
-        Next
-    End Sub
-
     Private Sub Init(customer As String, ParamArray steps As String())
-        ResetShared()
         env = HostEnvironment(customer)
         Data.Clean(env)
         env.oConn.ExecuteNonQuery("delete from t_accesscontrol where FUserID<>16394")

@@ -21,7 +21,6 @@ Public Class ZtScanTests
     Public Sub Dispose() Implements IDisposable.Dispose
         CloseAll()
         Environment.SetEnvironmentVariable("HOST_LOG", oldLog)
-        SetCompat(False)
     End Sub
 
 #Region "setup"
