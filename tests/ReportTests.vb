@@ -54,13 +54,6 @@ Public Class ReportTests
         ClickCell(g, g.GetColOrder(fld) - 1, -1, True)
     End Sub
 
-    ''' <summary>Clicks an item of the 列表设置 drop-down as a user does: its Click, then the drop-down's ItemClicked.</summary>
-    Private Shared Sub ClickMenu(f As Form, name As String)
-        Dim item = CType(Member(f, name), ToolStripItem)
-        item.PerformClick()
-        CallMethod(item.Owner, "OnItemClicked", New ToolStripItemClickedEventArgs(item))
-        Pump(20)
-    End Sub
 
     <Fact>
     Public Sub R1_filter_refresh_and_keyword_list_completed_steps_with_a_totals_row()
@@ -168,14 +161,14 @@ Public Class ReportTests
                          seen = d.Text
                          d.Close()
                      End Sub)
-        ClickMenu(f, "mnugridset")
+        ClickTool(f, "mnugridset")
         Assert.Equal("表格设置 - 28502", seen)
 
         ' Rpt28002 maps the template's class to the old code; the active row's FItemID is the key.
         g.SetActiveCell(1, 2)
-        ClickMenu(f, "mnunote")
+        ClickTool(f, "mnunote")
         Assert.Contains(Application.OpenForms.Cast(Of Form), Function(x) x.Text = "套打预览 - 套打 28002/28002: 1 行")
-        ClickMenu(f, "mnunoteset")
+        ClickTool(f, "mnunoteset")
         Dim setup = Application.OpenForms.Cast(Of Form).Single(Function(x) x.Text = "套打设置 28002/28002: 1 行")
         Assert.Equal(CStr(m_ProductId), AllControls(setup).OfType(Of DataGridView).First.Rows(0).Cells("FInterID").Value)
 

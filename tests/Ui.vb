@@ -30,13 +30,23 @@ Public Module Ui
         Return DirectCast(parent.Controls.Find(name, True).First(), T)
     End Function
 
-    ''' <summary>A toolbar item by name, in any ToolStrip of the form.</summary>
+    ''' <summary>A toolbar or menu item by name, in any ToolStrip of the form, drop-downs included.</summary>
     Public Function Tool(form As Form, name As String) As ToolStripItem
         For Each ts In AllControls(form).OfType(Of ToolStrip)()
-            Dim found = ts.Items.Find(name, True)
-            If found.Length > 0 Then Return found(0)
+            Dim found = FindItem(ts.Items, name)
+            If found IsNot Nothing Then Return found
         Next
         Throw New ArgumentException("no tool " & name)
+    End Function
+
+    Private Function FindItem(items As ToolStripItemCollection, name As String) As ToolStripItem
+        For Each it As ToolStripItem In items
+            If it.Name = name Then Return it
+            Dim dd = TryCast(it, ToolStripDropDownItem)
+            Dim found = If(dd Is Nothing, Nothing, FindItem(dd.DropDownItems, name))
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
     End Function
 
     Public Function AllControls(parent As Control) As IEnumerable(Of Control)

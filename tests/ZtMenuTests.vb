@@ -118,36 +118,6 @@ Public Class ZtMenuTests
         Return If(IO.File.Exists(BFO.Log.FilePath), New IO.FileInfo(BFO.Log.FilePath).Length, 0)
     End Function
 
-    ''' <summary>A menu item by name, also inside the drop-down menus of the form's tool bars.</summary>
-    Private Shared Function MenuItem(f As Form, name As String) As ToolStripItem
-        Dim search As Func(Of ToolStripItemCollection, ToolStripItem) = Nothing
-        search = Function(items)
-                     For Each it As ToolStripItem In items
-                         If it.Name = name Then Return it
-                         Dim dd = TryCast(it, ToolStripDropDownItem)
-                         If dd IsNot Nothing Then
-                             Dim found = search(dd.DropDownItems)
-                             If found IsNot Nothing Then Return found
-                         End If
-                     Next
-                     Return Nothing
-                 End Function
-        For Each ts In AllControls(f).OfType(Of ToolStrip)()
-            Dim found = search(ts.Items)
-            If found IsNot Nothing Then Return found
-        Next
-        Throw New ArgumentException("no menu item " & name)
-    End Function
-
-    ''' <summary>Clicks a menu item as a user does: the item's Click, then its menu's ItemClicked.</summary>
-    Private Shared Sub ClickMenu(f As Form, name As String)
-        Dim item = MenuItem(f, name)
-        Dim onItemClicked = GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-        item.PerformClick()
-        onItemClicked.Invoke(item.Owner, {New ToolStripItemClickedEventArgs(item)})
-        Pump(20)
-    End Sub
-
     ' ---- Z13 export / import
 
     <Fact>
@@ -158,7 +128,7 @@ Public Class ZtMenuTests
         Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "zt6_export.csv")
         IO.File.Delete(path)
         AnswerSaveDialog(path)
-        ClickMenu(f, "mnuexport")
+        ClickTool(f, "mnuexport")
         Dim lines = IO.File.ReadAllLines(path)
         Assert.Contains("流程单号", lines(0))
         Assert.Equal(2, lines.Length)
@@ -166,7 +136,7 @@ Public Class ZtMenuTests
 
         IO.File.WriteAllText(path, "流程单号,工序代码" & vbCrLf & "LC009,GX9" & vbCrLf, New Text.UTF8Encoding(True))
         AnswerFileDialog(path)
-        ClickMenu(f, "mnuimport")
+        ClickTool(f, "mnuimport")
         Assert.Equal({"LC001", "LC009"}, Column(Grid(f, "vsContent"), "FBillNo"))
     End Sub
 
@@ -181,18 +151,18 @@ Public Class ZtMenuTests
         Dim f = Open()
         SetSplit(f, False)
         Tick(Grid(f, "vsContent"), 0, 2)
-        ClickMenu(f, "mnunote")
+        ClickTool(f, "mnunote")
         Dim keys = Table("select FID,FFlag,FInt1,FInt2 from t_rptnotefilter where FUserID=16394 order by FInt1")
         Assert.Equal({a, c}, keys.Rows.Cast(Of DataRow).Select(Function(r) CInt(r("FID"))))
         Assert.All(keys.Rows.Cast(Of DataRow), Sub(r) Assert.Equal(28501, CInt(r("FFlag"))))
         Assert.Contains(Application.OpenForms.Cast(Of Form), Function(x) x.Text.StartsWith("套打预览") AndAlso x.Text.Contains("2 行"))
 
-        ClickMenu(f, "mnunoteset")
+        ClickTool(f, "mnunoteset")
         Assert.Contains(Application.OpenForms.Cast(Of Form), Function(x) x.Text.StartsWith("套打设置") AndAlso x.Text.Contains("2 行"))
     End Sub
 
     Private Shared Sub SetSplit(f As Form, wanted As Boolean)
-        If CType(MenuItem(f, "mnuPrintSplit"), ToolStripMenuItem).Checked <> wanted Then ClickMenu(f, "mnuPrintSplit")
+        If CType(Tool(f, "mnuPrintSplit"), ToolStripMenuItem).Checked <> wanted Then ClickTool(f, "mnuPrintSplit")
     End Sub
 
     <Fact>
@@ -205,7 +175,7 @@ Public Class ZtMenuTests
         SetSplit(f, True)
         Try
             Tick(Grid(f, "vsContent"), 0, 1)
-            ClickMenu(f, "mnunote")
+            ClickTool(f, "mnunote")
         Finally
             SetSplit(f, False)
         End Try
@@ -234,7 +204,7 @@ Public Class ZtMenuTests
                              t.Select("FRepPage=0 and FRepFld='FGXName'")(0)("FRepCap") = "工序名Z"
                              CType(dlg, BFO.FrmGuiSet).btnOK.PerformClick()
                          End Sub)
-            ClickMenu(f, "mnugridset")
+            ClickTool(f, "mnugridset")
             f.Close()
             Pump(50)
 
@@ -261,7 +231,7 @@ Public Class ZtMenuTests
         Dim done = AddTime("GX1", 3, minutesAgo:=0)
         Dim f = Open()
         AnswerBox(DialogResult.OK, Nothing, 2)
-        ClickMenu(f, "mnurepairMxRow")
+        ClickTool(f, "mnurepairMxRow")
         Dim fidwg = CInt(Scalar("select FIDWG from t_gxtime where FID=@p0", done))
         Assert.True(fidwg > 0)
         Assert.Equal("GX1", Scalar("select FItemIDNumber from ICMakeFlowEntryMX where FID=@p0", fidwg))
@@ -276,7 +246,7 @@ Public Class ZtMenuTests
         AddTime("GX1", 3, fidwg:=mx, minutesAgo:=0)
         Dim f = Open()
         AnswerBox(DialogResult.OK)
-        ClickMenu(f, "mnuReCalMxHour")
+        ClickTool(f, "mnuReCalMxHour")
         Assert.Equal(1.5, Convert.ToDouble(Scalar("select FHourSJ from ICMakeFlowEntryMX where FID=@p0", mx)), 2)
     End Sub
 
@@ -312,7 +282,7 @@ Public Class ZtMenuTests
         Dim f = OpenOnCompletion(rk)
         Dim seen As New List(Of String)
         AnswerBox(DialogResult.OK, seen)
-        ClickMenu(f, "mnuGenBill2")
+        ClickTool(f, "mnuGenBill2")
         Assert.Equal({"将产品入库的数量"}, seen)
         Dim bill = CInt(Scalar("select max(FInterID) from ICStockBill where FTranType=2"))
         Assert.Equal(3.0, Convert.ToDouble(Scalar("select sum(FAuxQty) from ICStockBillEntry where FInterID=@p0", bill)))
@@ -333,7 +303,7 @@ Public Class ZtMenuTests
         Dim f = OpenOnCompletion(rk)
         Dim mark = LogMark()
         AnswerBox(DialogResult.OK)
-        ClickMenu(f, "mnuGenBill2")
+        ClickTool(f, "mnuGenBill2")
         Assert.Contains("已经入库 10", LogSince(mark))
         Assert.Equal(1L, Convert.ToInt64(Scalar("select count(*) from ICStockBill")))
         Assert.Equal(0L, Convert.ToInt64(Scalar("select count(*) from t_gxtime where FInterIDRK>0")))
@@ -352,14 +322,14 @@ Public Class ZtMenuTests
         Dim seen As New List(Of String)
         Dim mark = LogMark()
         AnswerBox(DialogResult.OK, seen)
-        ClickMenu(f, "mnuexport")
+        ClickTool(f, "mnuexport")
         Assert.Equal({"权限"}, seen)
         Assert.Contains("用户 op 没有【28501.Export】的权限", LogSince(mark))
 
         Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "zt6_import.csv")
         IO.File.WriteAllText(path, "流程单号" & vbCrLf & "LC009" & vbCrLf, New Text.UTF8Encoding(True))
         AnswerFileDialog(path)
-        ClickMenu(f, "mnuimport")
+        ClickTool(f, "mnuimport")
         Assert.Contains("LC009", Column(Grid(f, "vsContent"), "FBillNo"))
     End Sub
 
@@ -372,7 +342,7 @@ Public Class ZtMenuTests
         Dim f = Open()
         Dim mark = LogMark()
         AnswerBox(DialogResult.OK, Nothing, 2)
-        ClickMenu(f, "mnurepairMxRow")
+        ClickTool(f, "mnurepairMxRow")
         Dim log = LogSince(mark)
         Assert.Contains("完工记录都正常", log)
         Assert.DoesNotContain("不正常", log)
@@ -381,7 +351,7 @@ Public Class ZtMenuTests
         AddTime("GX1", 3, minutesAgo:=0)
         mark = LogMark()
         AnswerBox(DialogResult.Cancel)
-        ClickMenu(f, "mnurepairMxRow")
+        ClickTool(f, "mnurepairMxRow")
         Assert.Contains("有 1 条完工记录不正常", LogSince(mark))
         Assert.Equal(1L, Convert.ToInt64(Scalar("select count(*) from ICMakeFlowEntryMX")))
     End Sub
@@ -392,7 +362,7 @@ Public Class ZtMenuTests
         Dim rk = AddBox(201)
         Dim f = OpenOnCompletion(rk)
         AnswerBox(DialogResult.OK)
-        ClickMenu(f, "mnuGenBill2")
+        ClickTool(f, "mnuGenBill2")
         Dim lots = Table("select FHeNo,count(*) as n from ICStockBillEntryLotNo where FTranType=2 group by FHeNo order by min(FID)")
         Assert.Equal({200L, 1L}, lots.Rows.Cast(Of DataRow).Select(Function(x) Convert.ToInt64(x("n"))))
     End Sub

@@ -104,15 +104,6 @@ Public Class ZtScanTests
         Return shown
     End Function
 
-    ''' <summary>Clicks an item of the form's menus, also inside a drop-down, as a user does.</summary>
-    Private Shared Sub ClickMenu(f As Form, name As String)
-        Dim find As Func(Of ToolStripItemCollection, ToolStripItem) = Nothing
-        find = Function(items) items.Cast(Of ToolStripItem).Select(Function(it) If(it.Name = name, it, If(TypeOf it Is ToolStripDropDownItem, find(CType(it, ToolStripDropDownItem).DropDownItems), Nothing))).FirstOrDefault(Function(it) it IsNot Nothing)
-        Dim item = AllControls(f).OfType(Of ToolStrip).Select(Function(ts) find(ts.Items)).First(Function(it) it IsNot Nothing)
-        item.PerformClick()
-        GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(item.Owner, {New ToolStripItemClickedEventArgs(item)})
-        Pump(20)
-    End Sub
 
     Private Shared Sub PickStep(f As Form, index As Integer)
         Ctl(Of ComboBox)(f, "cmb_gx").SelectedIndex = index
@@ -313,11 +304,11 @@ Public Class ZtScanTests
         Assert.Equal({"G20"}, GridCol(f, "vsContent3", "FGXCode"))
         ' 仅待启动上个工序: offered once 查看上工序完工 is checked; lists the previous step's
         ' completions by anyone. Unchecked again, it lists only those.
-        ClickMenu(f, "mnuNextGXShowPrevCompleted")
+        ClickTool(f, "mnuNextGXShowPrevCompleted")
         Ctl(Of RadioButton)(f, "rdo_prevGx").Checked = True
         Pump(20)
         Assert.Equal({"E01", "E01", "E02"}, GridCol(f, "vsContent3", "FEmpCode"))
-        ClickMenu(f, "mnuNextGXShowPrevCompleted")
+        ClickTool(f, "mnuNextGXShowPrevCompleted")
         PickStep(f, 0)
         PickStep(f, 1)
         Assert.Equal({"E01", "E02"}, GridCol(f, "vsContent3", "FEmpCode"))
@@ -497,12 +488,12 @@ Public Class ZtScanTests
     Public Sub GetCompat_FClassTypeID_gives_the_old_code_under_Rpt28001()
         Setup()
         Dim f = Open("PrileRia.Rpt28001")
-        ClickMenu(f, "mnunoteset")
+        ClickTool(f, "mnunoteset")
         Assert.Contains(Application.OpenForms.Cast(Of Form), Function(x) x.Text.StartsWith("套打设置 28001/28001"))
         f.Close()
         SetCompat(False)
         f = Open()
-        ClickMenu(f, "mnunoteset")
+        ClickTool(f, "mnunoteset")
         Assert.Contains(Application.OpenForms.Cast(Of Form), Function(x) x.Text.StartsWith("套打设置 28501/28501"))
     End Sub
 #End Region
