@@ -201,21 +201,26 @@ Public Class ZtEditTests
     End Sub
 
     <Fact>
-    Public Sub Z9_repair_list_restarts_the_chosen_item_on_the_repair_step()
+    Public Sub Z9_repair_list_saves_the_reasons_and_restarts_the_chosen_items_on_the_repair_step()
         Init()
         env.oDictSysICProp("FGXFixTargetNumber") = "GX9"
-        env.oConn.ExecuteNonQuery("update ICMakeFlowEntry set FQtyJH=10 where FInterID=@p0", sheetId)
         AddCompleted(qtyBLP:=2)
-        env.oConn.ExecuteNonQuery("update ICMakeFlowEntry set FQtyLP=8 where FInterID=@p0", sheetId)
+        Dim id2 = AddSheet(env, "MKFL002", AddItem(env, "CP2", "产品二"), 10, gx1, gx9)
+        env.oConn.ExecuteNonQuery("insert into ICMakeFlowEntryMX(FInterID,FEntryID,FItemIDNumber,FItemIDName,FQtyLP,FQtyBLP,FEntryText2) values(@p0,1,'GX1','车',8,2,'张三')", id2)
+        env.oConn.ExecuteNonQuery("update ICMakeFlowEntry set FQtyLP=8 where FEntryID=1")
         Dim f = Open()
         AnswerDialog(Sub(d)
                          Dim g = Ctl(Of AxFPUSpreadADO.AxfpSpread)(d, "vsContent")
-                         g.Int("FSel", 1) = 1
+                         For r = 1 To 2
+                             g.Int("FSel", r) = 1
+                             g.Txt("FBLYY", r) = "划伤"
+                         Next
                          Ctl(Of Button)(d, "Button1").PerformClick()
                      End Sub)
         Click(f, "btnFixList")
         Pump(200)
-        Assert.Equal(1L, CLng(Scalar("select count(*) from t_gxtime where FGXCode='GX9' and FAction=1 and FEmpCode='E01' and FBillNo='MKFL001'")))
+        Assert.Equal(2L, CLng(Scalar("select count(*) from ICMakeFlowEntryMX where FBLYY='划伤'")))
+        Assert.Equal(2L, CLng(Scalar("select count(*) from t_gxtime where FGXCode='GX9' and FAction=1 and FEmpCode='E01' and FBillNo in ('MKFL001','MKFL002')")))
     End Sub
 
     <Fact>

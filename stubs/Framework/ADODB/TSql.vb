@@ -8,8 +8,25 @@ Namespace ADODB
 
     Public Module TSql
 
+        ''' <summary>
+        ''' A batch of statements set one a line, which SQL Server runs in turn, becomes statements
+        ''' joined by ";" (MariaDB runs them in turn); each statement is rewritten on its own.
+        ''' </summary>
         Public Function Rewrite(sql As String) As String
             If String.IsNullOrEmpty(sql) Then Return sql
+            Dim parts As New List(Of String)
+            Dim last = 0
+            For Each m As Match In Regex.Matches(sql, "\n\s*(?=(update|insert|delete)\b)", RegexOptions.IgnoreCase)
+                If m.Index > last AndAlso DepthAt(sql, m.Index) = 0 Then
+                    parts.Add(sql.Substring(last, m.Index - last))
+                    last = m.Index
+                End If
+            Next
+            parts.Add(sql.Substring(last))
+            Return String.Join(";", parts.Select(AddressOf RewriteOne))
+        End Function
+
+        Private Function RewriteOne(sql As String) As String
             Dim s = sql
             s = Regex.Replace(s, "\bisnull\s*\(", "IFNULL(", RegexOptions.IgnoreCase)
             s = Regex.Replace(s, "\bgetdate\s*\(\s*\)", "NOW()", RegexOptions.IgnoreCase)
