@@ -1,7 +1,6 @@
 ' Issue 8: the HB scan form (frmBillJXCEntryDTHB), as Rpt28501 opens it when the host's extension
 ' object is App_HB: employee-code and serial scanning, cancel and delete, the defect-reason picker,
 ' refresh and the relay menu.
-Imports System.Runtime.InteropServices
 Public Class HbTests
     Implements IDisposable
 
@@ -225,128 +224,57 @@ Public Class HbTests
     End Sub
 
     Private Const RelayPort As String = "/dev/ttyUSB-hb8"
+    Private _relayRead As Integer
 
-    <DllImport("libc", SetLastError:=True)>
-    Private Shared Function prctl(opt As Integer, arg2 As IntPtr, arg3 As IntPtr, arg4 As IntPtr, arg5 As IntPtr) As Integer
+    ''' <summary>The bytes the relay board stand-in logged since the last call, as hex ("A0 01 01 A2"), waiting up to 2 s for n bytes.</summary>
+    Private Function Frames(n As Integer) As String
+        Dim until = DateTime.Now.AddSeconds(2)
+        Dim data As String() = {}
+        Do
+            Pump(50)
+            If IO.File.Exists(BFO.Log.FilePath) Then
+                data = IO.File.ReadAllLines(BFO.Log.FilePath).Where(Function(l) l.Contains("[relay] " & RelayPort & " ")) _
+                    .SelectMany(Function(l) l.Substring(l.IndexOf(RelayPort) + RelayPort.Length).Split({" "c}, StringSplitOptions.RemoveEmptyEntries)) _
+                    .Skip(_relayRead).ToArray()
+            End If
+        Loop Until data.Length >= n OrElse DateTime.Now > until
+        _relayRead += data.Length
+        Return String.Join(" ", data)
     End Function
-
-    ''' <summary>
-    ''' A pseudo-terminal has no modem lines: ioctl TIOCMGET/TIOCMSET fail on it (ENOTTY), and Mono's
-    ''' SerialPort.Open, which sets DTR through them, fails there. A seccomp filter on the calling
-    ''' thread makes just these two ioctls succeed, as on a serial port; nothing else changes.
-    ''' </summary>
-    Private Shared Sub ModemLinesOnThisThread()
-        Dim prog As UInteger(,) = {
-            {&H20, 0, 0, 4},                ' ld arch
-            {&H15, 0, 5, &HC000003EUI},     ' x86-64, else allow
-            {&H20, 0, 0, 0},                ' ld syscall nr
-            {&H15, 0, 3, 16},               ' ioctl, else allow
-            {&H20, 0, 0, 24},               ' ld request (args[1])
-            {&H15, 2, 0, &H5415},           ' TIOCMGET -> succeed
-            {&H15, 1, 0, &H5418},           ' TIOCMSET -> succeed
-            {&H6, 0, 0, &H7FFF0000UI},      ' allow
-            {&H6, 0, 0, &H50000}}           ' errno 0: return 0 without running
-        Dim n = prog.GetLength(0)
-        Dim filter(n * 8 - 1) As Byte
-        For i = 0 To n - 1
-            BitConverter.GetBytes(CUShort(prog(i, 0))).CopyTo(filter, i * 8)
-            filter(i * 8 + 2) = CByte(prog(i, 1))
-            filter(i * 8 + 3) = CByte(prog(i, 2))
-            BitConverter.GetBytes(prog(i, 3)).CopyTo(filter, i * 8 + 4)
-        Next
-        Dim hFilter = GCHandle.Alloc(filter, GCHandleType.Pinned)
-        Dim fprog(15) As Byte
-        BitConverter.GetBytes(CUShort(n)).CopyTo(fprog, 0)
-        BitConverter.GetBytes(hFilter.AddrOfPinnedObject().ToInt64()).CopyTo(fprog, 8)
-        Dim hProg = GCHandle.Alloc(fprog, GCHandleType.Pinned)
-        Try
-            Assert.Equal(0, prctl(38, New IntPtr(1), IntPtr.Zero, IntPtr.Zero, IntPtr.Zero))       ' PR_SET_NO_NEW_PRIVS
-            Assert.Equal(0, prctl(22, New IntPtr(2), hProg.AddrOfPinnedObject(), IntPtr.Zero, IntPtr.Zero)) ' PR_SET_SECCOMP, filter
-        Finally
-            hProg.Free()
-            hFilter.Free()
-        End Try
-    End Sub
-
-    ''' <summary>
-    ''' The relay board: a pseudo-terminal that the form lists as a serial port (link under /dev), whose
-    ''' other side socat writes to a file; the bytes the form sends are read back from it.
-    ''' </summary>
-    Private Class RelayBoard
-        Implements IDisposable
-        Private ReadOnly socat As Process
-        Private ReadOnly file As String = IO.Path.Combine(IO.Path.GetTempPath(), "hb8-relay.bin")
-
-        Public Sub New()
-            IO.File.Delete(file)
-            socat = Process.Start(New ProcessStartInfo("socat", $"-u pty,raw,echo=0,link={RelayPort} OPEN:{file},creat,trunc") With {.UseShellExecute = False})
-            Dim until = DateTime.Now.AddSeconds(5)
-            Do Until IO.File.Exists(RelayPort) OrElse DateTime.Now > until
-                Threading.Thread.Sleep(50)
-            Loop
-        End Sub
-
-        ''' <summary>The bytes received since the last call, as hex ("A0 01 01 A2"), waiting up to 2 s for n bytes.</summary>
-        Private _read As Integer
-        Public Function Frames(n As Integer) As String
-            Dim until = DateTime.Now.AddSeconds(2)
-            Dim data As Byte() = {}
-            Do
-                Pump(50)
-                If IO.File.Exists(file) Then
-                    Using s As New IO.FileStream(file, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
-                        Dim all(CInt(s.Length) - 1) As Byte
-                        s.Read(all, 0, all.Length)
-                        data = all.Skip(_read).ToArray()
-                    End Using
-                End If
-            Loop Until data.Length >= n OrElse DateTime.Now > until
-            _read += data.Length
-            Return String.Join(" ", data.Select(Function(b) b.ToString("X2")))
-        End Function
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            CloseAll()
-            If Not socat.HasExited Then socat.Kill()
-            socat.WaitForExit(2000)
-            socat.Dispose()
-            If IO.File.Exists(RelayPort) Then IO.File.Delete(RelayPort)
-        End Sub
-    End Class
 
     <Fact>
     Public Sub B5_relay_menu_opens_the_port_and_sends_the_board_frames()
-        Using board As New RelayBoard
+        Using board As New Host.RelayBoard(RelayPort)
+            Frames(0) ' what earlier runs logged is passed over
             Dim f = OpenHB()
             Dim hb = CType(Tool(f, "mnuexit").Owner.Items.OfType(Of ToolStripDropDownButton)().First(Function(x) x.Text = "华邦专用"), ToolStripDropDownButton)
             Dim ports = MenuItem(hb, "串口")
-            ModemLinesOnThisThread()
             ClickItem(MenuItem(ports, RelayPort))
             Assert.True(MenuItem(ports, RelayPort).Checked)
 
             ' One-way (LCUS_1) is the type ticked at start: A0, address 1, state, sum.
             ClickItem(MenuItem(hb, "继电器0打开"))
-            Assert.Equal("A0 01 01 A2", board.Frames(4))
+            Assert.Equal("A0 01 01 A2", Frames(4))
             ClickItem(MenuItem(hb, "继电器0关闭"))
-            Assert.Equal("A0 01 00 A1", board.Frames(4))
+            Assert.Equal("A0 01 00 A1", Frames(4))
 
             ' Four-way: head 00 5A 53, relay 1, address 0, state, two zero bytes, sum.
             ClickItem(MenuItem(MenuItem(hb, "继电器类型"), "四路"))
             ClickItem(MenuItem(hb, "继电器0打开"))
-            Assert.Equal("00 5A 53 01 00 01 00 00 AF", board.Frames(9))
+            Assert.Equal("00 5A 53 01 00 01 00 00 AF", Frames(9))
 
             ' A good serial pulses the relay: on, then off after the delay set in the menu.
             ClickItem(MenuItem(MenuItem(hb, "继电器类型"), "一路"))
             AnswerInput("0.5")
             ClickItem(MenuItem(hb, "常开后延迟常闭时间"))
             Scan(Ctl(Of TextBox)(f, "txtscan2"), "SN001")
-            Assert.Equal("A0 01 01 A2", board.Frames(4))
-            Assert.Equal("A0 01 00 A1", board.Frames(4))
+            Assert.Equal("A0 01 01 A2", Frames(4))
+            Assert.Equal("A0 01 00 A1", Frames(4))
             DeleteSetting("PrileRia", "frmBillJXCEntryDTHB")
 
             ' Closing the form switches the relay off.
             f.Close()
-            Assert.Equal("A0 01 00 A1", board.Frames(4))
+            Assert.Equal("A0 01 00 A1", Frames(4))
         End Using
     End Sub
 

@@ -1,4 +1,5 @@
 ' Stand-in for the host ERP program's start: Host.exe <entry class> [--customer App_X] [--user name].
+' ERP_RELAY (environment) names a serial port for the relay board stand-in, started first.
 Imports System.Globalization
 
 Module Program
@@ -18,6 +19,8 @@ Module Program
             If args(i) = "--customer" Then customer = args(i + 1)
             If args(i) = "--user" Then user = args(i + 1)
         Next
+        Dim relayPort = Environment.GetEnvironmentVariable("ERP_RELAY")
+        Dim relay = If(String.IsNullOrEmpty(relayPort), Nothing, New RelayBoard(relayPort))
         Dim env = HostEnv.Create(user, customer)
         HostEnv.StartUp(env)
         HostEnv.CreateEntry(args(0)).Show(env)
@@ -30,6 +33,7 @@ Module Program
                               End Sub
         poll.Start()
         Application.Run(ctx)
+        relay?.Dispose()
     End Sub
 
 End Module

@@ -14,10 +14,13 @@ Namespace BFO
         Public Shared Sub Write(kind As String, text As String)
             Dim line = $"{DateTime.Now:yyyy-MM-dd HH:mm:ss} [{kind}] {text}"
             Console.Error.WriteLine(line)
-            Try
-                IO.File.AppendAllText(FilePath, line & Environment.NewLine)
-            Catch
-            End Try
+            ' One writer at a time: a device stand-in writes from its own thread.
+            SyncLock GetType(Log)
+                Try
+                    IO.File.AppendAllText(FilePath, line & Environment.NewLine)
+                Catch
+                End Try
+            End SyncLock
         End Sub
 
         Public Shared Sub Info(text As String)
