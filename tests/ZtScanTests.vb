@@ -349,10 +349,15 @@ Public Class ZtScanTests
                      End Sub)
         CallMethod(f, "OnKeyDown", New KeyEventArgs(Keys.F2))
         Assert.Contains("from t_gxtime t1", shown)
-        ' Closing time: the timer's toast announces the batch pause, and the pause follows.
-        env.oDictSysICProp("FCJYGDoGXStart") = now.AddHours(-3).ToString("H:mm") & "|" & now.AddHours(-3).ToString("H:mm")
-        env.oDictSysICProp("FCJYGDoGXEnd") = now.AddHours(-1).ToString("H:mm") & "|" & now.AddHours(-1).ToString("H:mm")
+        ' The shift ends at the next whole minute: the timer's check at the end sees closing time,
+        ' its toast announces the batch pause, and the pause follows.
+        Dim t = Date.Now.AddSeconds(3)
+        Dim endAt = t.Date.AddHours(t.Hour).AddMinutes(t.Minute + 1)
+        env.oDictSysICProp("FCJYGDoGXEnd") = endAt.ToString("H:mm") & "|" & endAt.ToString("H:mm")
         CallMethod(f, "Timer_pause_Tick", timer, EventArgs.Empty)
+        Do While Ctl(Of Label)(f, "lbl_workTime").Text <> "下班时间" AndAlso Date.Now < endAt.AddSeconds(5)
+            Pump(200)
+        Loop
         Assert.Equal("下班时间", Ctl(Of Label)(f, "lbl_workTime").Text)
         Dim sunday = Date.Now.DayOfWeek = DayOfWeek.Sunday
         Assert.Equal(Not sunday, LogText().Contains("将批量暂停未完工的工序"))

@@ -8,7 +8,7 @@ Namespace BFO
 
         ''' <summary>The database server's clock.</summary>
         Public Shared Function GetDBDateTime(conn As ADODB.Connection) As DateTime
-            Dim v = conn.ExecuteScalar("select NOW()")
+            Dim v = conn.ExecuteScalar("select NOW(3)")
             If TypeOf v Is MySqlConnector.MySqlDateTime Then Return CType(v, MySqlConnector.MySqlDateTime).GetDateTime()
             Return CDate(v)
         End Function
