@@ -53,8 +53,6 @@ Public Class AutoPauseTests
         Assert.Equal("上班时间", Ctl(Of GroupBox)(f, "GroupBox_mode").Text)
         Assert.Equal(n.AddMinutes(30).ToString("HH:mm"), Ctl(Of Label)(f, "lbl_nextTime").Text)
         Assert.Matches("^00:(2[89]|30):\d\d$", Ctl(Of Label)(f, "lbl_endSpan").Text)
-        ' The count the form shows each minute: the running steps only.
-        Assert.Equal(2, CallMethod(f, "RefreshCount", Date.Now))
 
         ' The shift's end passes: the next tick is closing time and pauses the running steps.
         m_Env.oDictSysICProp("FCJYGDoGXEnd") = n.AddMinutes(-1).ToString("H:mm")
@@ -65,6 +63,8 @@ Public Class AutoPauseTests
         ' Sunday counts as the end of the work week: nothing is paused then.
         Assert.Equal(If(Date.Today.DayOfWeek = DayOfWeek.Sunday, {}, {"E01/GX01", "E02/GX01"}), paused)
         Assert.Equal(If(Date.Today.DayOfWeek = DayOfWeek.Sunday, 5, 7), CInt(m_Env.oConn.ExecuteScalar("select count(*) from t_gxtime")))
+        ' The count the form shows each minute: the running steps only.
+        Assert.Equal(If(Date.Today.DayOfWeek = DayOfWeek.Sunday, 2, 0), CallMethod(f, "RefreshCount", Date.Now))
     End Sub
 
     <Fact>

@@ -66,6 +66,7 @@ JmpCheck:
 
         If IsWorking And doBatchPause Then
             Toast.ShowWarning(Me, "下班时间到了，将批量暂停未完工的工序。", 4000, True)
+            RefreshCount(now)
             Me.frm.SetBatchPause_All()
             lbl_count.Text = "0"
         End If
