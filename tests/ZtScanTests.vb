@@ -403,6 +403,7 @@ Public Class ZtScanTests
     Public Sub Scan_refusals_before_the_state_check_write_nothing()
         Setup(currentUserIsEmp:=False)
         AddSheet(env, "MKFL0003", prod, 5, g10)
+        AddEmp(env, "E03", "赵六")
         Dim f = Open()
         Assert.Equal("", Ctl(Of TextBox)(f, "txtEmpCode").Text)
         Assert.Null(ScanAndRead(f, "txtscan", "MKFL0001"))
@@ -413,6 +414,10 @@ Public Class ZtScanTests
         Assert.Contains("请输入由MKFL开头的工序流程单号", LogText())
         Assert.Contains("当前流程单 MKFL9999 无 G20 工序", ScanAndRead(f, "txtscan", "MKFL9999"))
         Assert.Contains("当前流程单 MKFL0003 无 G20 工序", ScanAndRead(f, "txtscan", "MKFL0003"))
+        ' An employee with no steps does not take the step picked for the one before.
+        Scan(Ctl(Of TextBox)(f, "txtEmpCode"), "E03")
+        Assert.Null(ScanAndRead(f, "txtscan", "MKFL0001"))
+        Assert.Contains("未找到可以的工序，请先为职员配置默认工序代码或直接指定", LogText())
         Assert.Equal(0, N("select count(*) from t_gxtime"))
     End Sub
 
