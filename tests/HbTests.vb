@@ -100,6 +100,9 @@ Public Class HbTests
         Assert.Equal(1, Count("select count(*) from ICMakeFlowEntryMX where FInterID=@p0 and FXLH='SN001' and FQtyLP=1", sheetId))
         Assert.Equal("1,3", CStr(env.oConn.ExecuteScalar("select group_concat(FAction order by FID) from t_gxtime where FXLH='SN001'")))
         Assert.Equal("1", Ctl(Of TextBox)(f, "TextBox1").Text)
+        ' A serial typed without "@" after a scan follows the line break that Enter left in the box.
+        Scan(Ctl(Of TextBox)(f, "txtscan2"), vbLf & "SN003")
+        Assert.Equal(1, Count("select count(*) from ICMakeFlowEntryMX where FInterID=@p0 and FXLH='SN003'", sheetId))
 
         Ctl(Of TextBox)(f, "txt_FQtyBLP3").Text = "SN002"
         Ctl(Of TextBox)(f, "txt_FBLYY3").Text = "划伤(1)"

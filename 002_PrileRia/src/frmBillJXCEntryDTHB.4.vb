@@ -210,7 +210,7 @@ L0:
     Private Sub txtscan2_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles txtscan2.KeyDown
         If e.KeyCode <> Keys.Enter Then Exit Sub
         Dim txt = DirectCast(sender, TextBox)
-        Dim txtNum = Trim(Replace(txt.Text, vbCrLf, ""))
+        Dim txtNum = Trim(Replace(txt.Text, Environment.NewLine, ""))
         If String.IsNullOrEmpty(txtNum) Then
             Exit Sub
         End If

@@ -55,7 +55,7 @@ Partial Friend Class frmBillJXCEntryDTHB
                                        ByVal timeItem As T_GxTimeHB) As Boolean
             Me.FAction = FAction
             If timeItem Is Nothing Then timeItem = New T_GxTimeHB
-            FXLH = Trim(Replace(If(FXLH, ""), vbCrLf, ""))
+            FXLH = Trim(Replace(If(FXLH, ""), Environment.NewLine, ""))
             If FXLH = "" Then
                 PlayWavSound(0)
                 Toast.ShowError("序列号不能为空", 1500, True)
