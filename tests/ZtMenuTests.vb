@@ -195,9 +195,14 @@ Public Class ZtMenuTests
             Dim f = Open()
             Dim g = Grid(f, "vsContent2")
             g.Columns("FBillNo").Width = 222
-            g.Columns("FEmpCode").DisplayIndex = 0
+            ' The fourth title shown is dragged onto the second.
+            Dim cols = g.Columns.Cast(Of DataGridViewColumn).Where(Function(x) x.Visible).OrderBy(Function(x) x.DisplayIndex).ToList()
+            Dim from = g.GetCellDisplayRectangle(cols(3).Index, -1, False)
+            Dim onto = g.GetCellDisplayRectangle(cols(1).Index, -1, False)
+            CallMethod(g, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, from.X + from.Width \ 2, from.Y + from.Height \ 2, 0))
+            CallMethod(g, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, onto.X + onto.Width \ 2, onto.Y + onto.Height \ 2, 0))
             Dim shown = g.Columns.Cast(Of DataGridViewColumn).OrderBy(Function(x) x.DisplayIndex).Select(Function(x) x.Name).ToList()
-            Assert.Equal(1, shown.IndexOf("FEmpCode"))
+            Assert.Equal({cols(0).Name, cols(3).Name, cols(1).Name, cols(2).Name}, shown.Take(4))
             AnswerDialog(Sub(dlg)
                              Dim dg = AllControls(dlg).OfType(Of DataGridView).First()
                              Dim t = CType(dg.DataSource, DataTable)

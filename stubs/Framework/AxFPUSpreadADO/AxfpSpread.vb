@@ -14,6 +14,7 @@ Namespace AxFPUSpreadADO
         Private _opMode As FPUSpreadADO.OperationModeConstants
         Private _editPermanent As Boolean
         Private _cellClicked As Boolean      ' the grid raised a cell click for the current mouse press
+        Private _dragCol As Integer = -1     ' the column whose title the mouse pressed (Mono's grid drags no titles)
 
         Public Event ClickEvent(sender As Object, e As _DSpreadEvents_ClickEvent)
         Public Event DblClick(sender As Object, e As _DSpreadEvents_DblClickEvent)
@@ -412,19 +413,50 @@ Namespace AxFPUSpreadADO
 
         Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
             _cellClicked = False
+            Dim hit = HitTest(e.X, e.Y)
+            _dragCol = If(hit.Type = DataGridViewHitTestType.ColumnHeader AndAlso e.Button = MouseButtons.Left, hit.ColumnIndex, -1)
             MyBase.OnMouseDown(e)
         End Sub
 
-        ''' <summary>A click on a header raises ClickEvent too (row 0 / col 0) when the grid gave no cell click.</summary>
+        ''' <summary>
+        ''' A column title let go on another column's title moves the column there (BeforeColMove);
+        ''' a click on a header raises ClickEvent too (row 0 / col 0) when the grid gave no cell click.
+        ''' </summary>
         Protected Overrides Sub OnMouseUp(e As MouseEventArgs)
+            Dim hit = HitTest(e.X, e.Y)
+            Dim dragCol = _dragCol
+            _dragCol = -1
             MyBase.OnMouseUp(e)
+            If dragCol >= 0 AndAlso hit.Type = DataGridViewHitTestType.ColumnHeader AndAlso hit.ColumnIndex <> dragCol AndAlso AllowUserToOrderColumns Then
+                MoveCol(dragCol, Columns(hit.ColumnIndex).DisplayIndex)
+                Return
+            End If
             If _cellClicked OrElse e.Button <> MouseButtons.Left Then Return
             _cellClicked = True
-            Dim hit = HitTest(e.X, e.Y)
             Select Case hit.Type
                 Case DataGridViewHitTestType.ColumnHeader, DataGridViewHitTestType.RowHeader, DataGridViewHitTestType.TopLeftHeader
                     RaiseEvent ClickEvent(Me, New _DSpreadEvents_ClickEvent(hit.ColumnIndex + 1, hit.RowIndex + 1))
             End Select
+        End Sub
+
+        ''' <summary>
+        ''' Moves a column to a display position as the spread does: BeforeColMove first, which may
+        ''' cancel. Mono's grid puts a column set onto a taken place beside its holder, so each
+        ''' column in turn is sent to the end, in the new order.
+        ''' </summary>
+        Private Sub MoveCol(index As Integer, position As Integer)
+            Dim a As New _DSpreadEvents_BeforeColMoveEvent(index + 1, position + 1, False)
+            RaiseEvent BeforeColMove(Me, a)
+            If a.Cancel Then Return
+            Dim order = Columns.Cast(Of DataGridViewColumn).OrderBy(Function(c) c.DisplayIndex).ToList()
+            order.Remove(Columns(index))
+            order.Insert(position, Columns(index))
+            Quietly(Sub()
+                        For Each c In order
+                            c.DisplayIndex = ColumnCount
+                        Next
+                    End Sub)
+            Invalidate()
         End Sub
 
         ''' <summary>A click on a button cell raises ButtonClicked; a check box takes its new value at once.</summary>
