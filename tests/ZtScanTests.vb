@@ -190,9 +190,10 @@ Public Class ZtScanTests
         Dim f = Open()
         PickStep(f, 0)
         Scan(Ctl(Of TextBox)(f, "txtscan"), "MKFL0001")
-        Dim r = Rows("select FAction,FEmpCode,FGXCode,FJTNumber,FIsLast,FIDWG from t_gxtime")
+        Dim r = Rows("select FAction,FEmpCode,FGXCode,FJTNumber,FIsLast,FIDWG,cast(FQtyJH as signed) from t_gxtime")
         Assert.Equal(1, r.Count)
-        Assert.Equal({"1", "E01", "G10", "J1", "1", "0"}, r(0).ItemArray.Select(Function(x) CStr(x)))
+        ' The planned quantity of the first step is what is left of the sheet's entry.
+        Assert.Equal({"1", "E01", "G10", "J1", "1", "0", "10"}, r(0).ItemArray.Select(Function(x) CStr(x)))
         Assert.Equal("切割", Ctl(Of Label)(f, "lbl_FGXName").Text)
         Assert.Equal("", Ctl(Of TextBox)(f, "txtscan").Text)
         ' The 派工 view of the start grid lists the scanned (unplanned) starts.
@@ -472,6 +473,7 @@ Public Class ZtScanTests
         Elapse(35)
         Scan(Ctl(Of TextBox)(f, "txtscan3"), "MKFL0001")
         Assert.Contains("实际工时低于36秒将不统计工时", LogText())
+        Assert.Equal(0.0, CDbl(Q("select FHourSJ from ICMakeFlowEntryMX")))
         IO.File.Delete(logPath)
         Scan(Ctl(Of TextBox)(f, "txtscan"), "MKFL0002")
         Elapse(36)

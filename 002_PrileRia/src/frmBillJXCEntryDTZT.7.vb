@@ -405,7 +405,7 @@ Partial Class frmBillJXCEntryDTZT
                         FQtyDD = Math.Max(entry.FQtyJH - entry.FQtyLP, 0)
                     End If
                     Dim dict As Dictionary = _SaveOne(vsContent, Nothing, 0, Nothing, timeItem, objTmp2, entry.Gx.FGXName, timeItem.FBillNo, timeItem.FBillNo,
-                                                      timeItem.FQtyJH, dt, currentRow, presetValue)
+                                                      FQtyDD, dt, currentRow, presetValue)
                     ret_success = True
                     If FAction = 3 Then
                         ' With FGxTimeCompletedConfirm on, a finish only saves the time entry, and
