@@ -31,9 +31,9 @@ Namespace BFO
             Return String.Join(sep, items.Select(Function(x) If(String.IsNullOrEmpty(fmt), Convert.ToString(x), String.Format(fmt, x))))
         End Function
 
-        ''' <summary>The value rounded to the host's decimal places for amounts and hours (2).</summary>
+        ''' <summary>The value cut to the host's decimal places for amounts and hours (2): 35 seconds are 0 hours, 36 are 0.01.</summary>
         Public Function GetDecimalFmt(v As Decimal) As Decimal
-            Return Math.Round(v, 2, MidpointRounding.AwayFromZero)
+            Return Math.Truncate(v * 100) / 100
         End Function
     End Module
 
