@@ -168,6 +168,10 @@ Public Class ReportTests
         g.SetActiveCell(1, 2)
         ClickTool(f, "mnunote")
         Assert.Contains(Application.OpenForms.Cast(Of Form), Function(x) x.Text = "套打预览 - 套打 28002/28002: 1 行")
+        ' The toolbar's 预览 previews the same way.
+        Application.OpenForms.Cast(Of Form).Single(Function(x) x.Text.StartsWith("套打预览")).Close()
+        ClickTool(f, "mnupreview")
+        Assert.Contains(Application.OpenForms.Cast(Of Form), Function(x) x.Text = "套打预览 - 套打 28002/28002: 1 行")
         ClickTool(f, "mnunoteset")
         Dim setup = Application.OpenForms.Cast(Of Form).Single(Function(x) x.Text = "套打设置 28002/28002: 1 行")
         Assert.Equal(CStr(m_ProductId), AllControls(setup).OfType(Of DataGridView).First.Rows(0).Cells("FInterID").Value)

@@ -87,7 +87,7 @@ Friend Class frmListRpt28002
                 Call SetListHide()
             Case mnunoteset.Name
                 Call NoteSet()
-            Case mnunote.Name
+            Case mnunote.Name, mnupreview.Name
                 Call PreviewBill()
             Case mnuexit.Name
                 Me.Close()
