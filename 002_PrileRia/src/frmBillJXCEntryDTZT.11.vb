@@ -261,7 +261,7 @@ Partial Friend Class frmBillJXCEntryDTZT
 #Region "任务"
     ''' <summary>
     ''' 任务列表: the completions handed to the current employee (FJSR); the one picked becomes the
-    ''' task the next scan works on.
+    ''' task that 任务转送 (btn_JsChange) hands on, and the label shows it.
     ''' </summary>
     Private Sub btn_EmpJsCount_Click(sender As Object, e As EventArgs) Handles btn_EmpJsCount.Click
         Dim sql As String = "select mx.FID, v1.FBillNo, mx.FItemIDNumber as FGXCode, mx.FItemIDName as FGXName, mx.FQtyLP, mx.FEntryText2 as FEmpName, mx.FDateJS" &
