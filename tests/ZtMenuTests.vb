@@ -123,7 +123,7 @@ Public Class ZtMenuTests
     <Fact>
     Public Sub Z13_export_writes_the_grid_and_import_reads_a_file_back()
         Init()
-        AddTime("GX1", 1)
+        AddTime("GX1", 2)
         Dim f = Open()
         Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "zt6_export.csv")
         IO.File.Delete(path)
@@ -189,14 +189,23 @@ Public Class ZtMenuTests
     <Fact>
     Public Sub Z15_grid_settings_width_and_order_come_back_when_reopened()
         Init()
+        AddTime("GX1", 1)
         Dim loc = BFO.DBUtil.GetMDBConn("PrileRia.db")
         Dim saved = loc.ExecuteTable("select FRepPage,FRepFld,FRepCap,FRepWid,FRepHide,FRepIndex,FRepSum from T_TblListTitle where FRepKey='28501'")
         Try
             Dim f = Open()
-            Dim g = Grid(f, "vsContent2")
-            g.Columns("FBillNo").Width = 222
-            ' The fourth title shown is dragged onto the second.
+            Dim g = Grid(f, "vsContent")
+            ' The border of 流程单号's title is dragged 60 px to the right, over the next title: wider, and in its place.
             Dim cols = g.Columns.Cast(Of DataGridViewColumn).Where(Function(x) x.Visible).OrderBy(Function(x) x.DisplayIndex).ToList()
+            Dim wide = g.Columns("FBillNo").Width + 60
+            Dim border = g.GetCellDisplayRectangle(g.Columns("FBillNo").Index, -1, False)
+            CallMethod(g, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, border.Right - 1, border.Y + border.Height \ 2, 0))
+            Dim release = New MouseEventArgs(MouseButtons.Left, 1, border.Right + 59, border.Y + border.Height \ 2, 0)
+            CallMethod(g, "OnMouseMove", release)
+            CallMethod(g, "OnMouseUp", release)
+            Assert.Equal(wide, g.Columns("FBillNo").Width)
+            Assert.Equal(cols, g.Columns.Cast(Of DataGridViewColumn).Where(Function(x) x.Visible).OrderBy(Function(x) x.DisplayIndex))
+            ' The fourth title shown is dragged onto the second.
             Dim from = g.GetCellDisplayRectangle(cols(3).Index, -1, False)
             Dim onto = g.GetCellDisplayRectangle(cols(1).Index, -1, False)
             CallMethod(g, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, from.X + from.Width \ 2, from.Y + from.Height \ 2, 0))
@@ -214,11 +223,11 @@ Public Class ZtMenuTests
             Pump(50)
 
             Dim f2 = Open()
-            Dim g2 = Grid(f2, "vsContent2")
-            Assert.Equal(222, g2.Columns("FBillNo").Width)
+            Dim g2 = Grid(f2, "vsContent")
+            Assert.Equal(wide, g2.Columns("FBillNo").Width)
             Assert.Equal(shown, g2.Columns.Cast(Of DataGridViewColumn).Select(Function(x) x.Name))
             Assert.Equal("工序名Z", g2.Columns("FGXName").HeaderText)
-            Assert.Equal("工序名Z", Grid(f2, "vsContent").Columns("FGXName").HeaderText)
+            Assert.Equal("工序名Z", Grid(f2, "vsContent2").Columns("FGXName").HeaderText)
         Finally
             For Each r As DataRow In saved.Rows
                 loc.ExecuteNonQuery("update T_TblListTitle set FRepCap=@p0,FRepWid=@p1,FRepHide=@p2,FRepIndex=@p3,FRepSum=@p4 where FRepKey='28501' and FRepPage=@p5 and FRepFld=@p6",

@@ -419,14 +419,15 @@ Namespace AxFPUSpreadADO
         End Sub
 
         ''' <summary>
-        ''' A column title let go on another column's title moves the column there (BeforeColMove);
+        ''' A column title let go on another column's title moves the column there (BeforeColMove),
+        ''' unless the press was on its border and widened it (Mono's grid sets the width on this release);
         ''' a click on a header raises ClickEvent too (row 0 / col 0) when the grid gave no cell click.
         ''' </summary>
         Protected Overrides Sub OnMouseUp(e As MouseEventArgs)
             Dim hit = HitTest(e.X, e.Y)
+            MyBase.OnMouseUp(e)
             Dim dragCol = _dragCol
             _dragCol = -1
-            MyBase.OnMouseUp(e)
             If dragCol >= 0 AndAlso hit.Type = DataGridViewHitTestType.ColumnHeader AndAlso hit.ColumnIndex <> dragCol AndAlso AllowUserToOrderColumns Then
                 MoveCol(dragCol, Columns(hit.ColumnIndex).DisplayIndex)
                 Return
@@ -486,6 +487,7 @@ Namespace AxFPUSpreadADO
 
         Protected Overrides Sub OnColumnWidthChanged(e As DataGridViewColumnEventArgs)
             MyBase.OnColumnWidthChanged(e)
+            _dragCol = -1   ' a title's border was dragged: the width changes, the column stays
             If _quiet = 0 Then RaiseEvent ColWidthChange(Me, New _DSpreadEvents_ColWidthChangeEvent(e.Column.Index + 1, e.Column.Index + 1))
         End Sub
 
