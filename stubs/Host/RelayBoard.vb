@@ -46,10 +46,13 @@ Public Class RelayBoard
     ''' </summary>
     Private Shared Sub ModemLinesOnThisThread()
         Dim prog As UInteger(,) = {
-            {&H20, 0, 0, 4},                ' ld arch
-            {&H15, 0, 5, &HC000003EUI},     ' x86-64, else allow
             {&H20, 0, 0, 0},                ' ld syscall nr
-            {&H15, 0, 3, 16},               ' ioctl, else allow
+            {&H15, 0, 2, 16},               ' ioctl on x86-64?
+            {&H20, 0, 0, 4},                ' ld arch
+            {&H15, 3, 6, &HC000003EUI},     ' x86-64, else allow
+            {&H15, 0, 5, 29},               ' ioctl on aarch64?, else allow
+            {&H20, 0, 0, 4},                ' ld arch
+            {&H15, 0, 3, &HC00000B7UI},     ' aarch64, else allow
             {&H20, 0, 0, 24},               ' ld request (args[1])
             {&H15, 2, 0, &H5415},           ' TIOCMGET -> succeed
             {&H15, 1, 0, &H5418},           ' TIOCMSET -> succeed
