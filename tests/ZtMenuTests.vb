@@ -123,7 +123,7 @@ Public Class ZtMenuTests
     <Fact>
     Public Sub Z13_export_writes_the_grid_and_import_reads_a_file_back()
         Init()
-        AddTime("GX1", 2)
+        AddTime("GX1", 1)
         Dim f = Open()
         Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "zt6_export.csv")
         IO.File.Delete(path)
