@@ -143,8 +143,12 @@ Public Class HookTests
         Init("App_BelneNor", "GX.001", "JT1")
         Sheet("MKFL001", 10, "车")
         Dim f = Open()
+        ' a sheet finished on the machine before (grouped first), then the one running on it
+        For Each action In {1, 3}
+            env.oConn.ExecuteNonQuery("insert into t_gxtime(FBillNo,FEmpCode,FGXCode,FJTNumber,FAction,FActionTime,FIsLast,FIDWG) values('MKFL008','E02','GX.001','JT1',@p0,NOW(),1,0)", action)
+        Next
         env.oConn.ExecuteNonQuery("insert into t_gxtime(FBillNo,FEmpCode,FGXCode,FJTNumber,FAction,FActionTime,FIsLast,FIDWG) values('MKFL009','E02','GX.001','JT1',1,NOW(),1,0)")
-        Answer("OK", "确定")
+        Answer("OK", "确定", "否")
         ScanAt(f, "txtscan", "车", "MKFL001")
         Assert.Contains(seen, Function(s) s.Contains("此机台已经在启动") AndAlso s.Contains("MKFL009"))
         Assert.Equal(0, Count("t_gxtime where FBillNo='MKFL001'"))
@@ -214,23 +218,33 @@ Public Class HookTests
         Sheet("MKFL001", 10, "贴片")
         AddItem(env, "M001", "锡膏")
         env.oConn.ExecuteNonQuery("insert into XRXFDLog(JobRevision,seqMemo,fsSetPos,FTPStatus) values('MKFL001','M001','A1',0)")
+        env.oDictSysICProp("FGXScanUnlockKey") = "5501"
         Dim f = Open()
+        ' Each prompt (feeder position, unlock key) is answered in turn: a miss locks, only the key
+        ' the administrator set unlocks.
+        Dim answers As New Dictionary(Of String, Queue(Of String)) From {
+            {"站位", New Queue(Of String)({"B9", "A1", "A1"})}, {"密钥", New Queue(Of String)({"2887", "5501"})}}
+        Dim prompts As New Timer With {.Interval = 200}
+        timers.Add(prompts)
+        AddHandler prompts.Tick, Sub()
+                                     Dim box = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Modal AndAlso x.Text = "扫码输入" AndAlso x.Visible)
+                                     If box Is Nothing Then Return
+                                     Dim key = answers.Keys.First(Function(k) DialogText(box).Contains(k))
+                                     seen.Add(key)
+                                     AllControls(box).OfType(Of TextBox)().First().Text = answers(key).Dequeue()
+                                     AllControls(box).OfType(Of Button)().First(Function(x) x.Text.Contains("OK") OrElse x.Text.Contains("确定")).PerformClick()
+                                 End Sub
+        prompts.Start()
         Dim result As DialogResult
         AnswerNext(Sub(d)
-                         Dim ss = Ctl(Of TextBox)(d, "txtss")
-                         AnswerInput("B9")
-                         Scan(ss, "L1/M001/20")
-                         AnswerInput("2887")
-                         AnswerNext(Sub(d2)
-                                          seen.Add(d2.Text)
-                                          AllControls(d2).OfType(Of TextBox)().First().Text = "A1"
-                                          AllControls(d2).OfType(Of Button)().First(Function(x) x.Text.Contains("OK")).PerformClick()
-                                      End Sub)
-                         Scan(ss, "L1/M001/20")
+                         For i = 1 To 3
+                             Scan(Ctl(Of TextBox)(d, "txtss"), "L1/M001/20")
+                         Next
                          result = d.DialogResult
+                         d.Close()
                      End Sub)
         ScanAt(f, "txtscan", "贴片", "MKFL001")
-        Assert.Equal(3, seen.Count)
+        Assert.Equal({"站位", "密钥", "密钥", "站位"}, seen)
         Assert.Equal(DialogResult.OK, result)
         Assert.Equal(1, CInt(Value("select FTPStatus from XRXFDLog")))
     End Sub
@@ -327,6 +341,19 @@ Public Class HookTests
     End Sub
 
     <Fact>
+    Public Sub H2_BelneNorSC2_completion_application_of_a_plan_without_material_is_refused()
+        Init("App_BelneNorSC2", "GX.001")
+        Sheet("MKFL001", 10, "完工申请", "包装")
+        env.oConn.ExecuteNonQuery("update t_icitem set FGXOnlyOne=1 where FNumber='GX.001'")
+        env.oConn.ExecuteNonQuery("update ICMakeFlow set FMOInterID=7,FMOEntryID=1")
+        Dim f = Open()
+        Answer("OK", "确定")
+        ScanAt(f, "txtscan", "完工申请", "MKFL001")
+        Assert.Contains(seen, Function(s) s.Contains("无备料"))
+        Assert.Equal(0, Count("t_gxtime where FAction=3"))
+    End Sub
+
+    <Fact>
     Public Sub H2_BelneNorSC2_top_up_step_records_the_material_in_frmApp_BelneNorSC2()
         Init("App_BelneNorSC2", "GX.001")
         Sheet("MKFL001", 10, "补料", "包装")
@@ -347,6 +374,27 @@ Public Class HookTests
         Assert.Equal("10|90", CStr(Value("select concat(round(FEntryNum2),'|',round(FAuxQty)) from ICBackEntry")))
         Assert.Equal(1, Count("t_ZTQLBLLog where FActionType=2 and FActionQty=5 and FQLQty=10 and FActionName='补料'"))
         Assert.Equal(1, Count("t_gxtime where FAction=3 and FIDWG>0"))
+    End Sub
+
+    <Fact>
+    Public Sub H2_BelneNorSC2_issue_step_records_the_shortage_of_the_entered_rows_only()
+        Init("App_BelneNorSC2", "GX.001")
+        Sheet("MKFL001", 10, "发料", "包装")
+        env.oConn.ExecuteNonQuery("update t_icitem set FGXOnlyOne=1 where FNumber='GX.001'")
+        env.oConn.ExecuteNonQuery("update ICMakeFlow set FMOInterID=7,FMOEntryID=1")
+        env.oConn.ExecuteNonQuery("insert into ICBackEntry(FInterID,FEntryID,FItemID,FMOInterID,FMOEntryID,FEntryNum1,FEntryNum2,FAuxQty) values(3,1,@p0,7,1,100,15,80)", AddItem(env, "M001", "螺丝"))
+        env.oConn.ExecuteNonQuery("insert into ICBackEntry(FInterID,FEntryID,FItemID,FMOInterID,FMOEntryID,FEntryNum1,FEntryNum2,FAuxQty) values(3,2,@p0,7,1,50,0,50)", AddItem(env, "M002", "垫片"))
+        Dim f = Open()
+        AnswerNext(Sub(d)
+                         Dim grid = Ctl(Of DataGridView)(d, "vsContent")
+                         Dim col = Function(name As String) grid.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.DataPropertyName = name).Index
+                         Dim row = grid.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(col("FNumber")).Value) = "M002")
+                         row.Cells(col("FEntryNum2")).Value = 5
+                         Ctl(Of Button)(d, "okbtn").PerformClick()
+                     End Sub)
+        ScanAt(f, "txtscan", "发料", "MKFL001")
+        Assert.Equal({"15|80", "5|45"}, env.oConn.ExecuteTable("select concat(round(FEntryNum2),'|',round(FAuxQty)) from ICBackEntry order by FEntryID").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+        Assert.Equal(1, Count("t_ZTQLBLLog"))
     End Sub
 
     ' ---------- H4 App_LJ ----------

@@ -34,6 +34,8 @@ INSERT IGNORE INTO t_sysicprop (FKey, FValue) VALUES
 ('FGXPriceFromItem', '0'),
 -- Completing the stock-in step leaves the production order line alone (1).
 ('FGXRKNoUpdateMRP', '0'),
+-- The key that unlocks the material check of the placement step (App_SOLNONIX); empty: none does.
+('FGXScanUnlockKey', ''),
 -- Step code that repaired pieces go back to (repair list).
 ('FGXFixTargetNumber', ''),
 -- Number of the item group that holds the process steps.

@@ -45,6 +45,7 @@ Friend Class App_BelneNor : Inherits SubFunc
                 strSql = String.Format("Select FInterID From ICMakeFlow " + "Where FBillNo='" + sFBillNo.Replace("'", "''") + "'")
                 rs = MyEnv.oConn.Execute(strSql)
                 dFInterID = rs.Int("FInterID")
+                rs.Dispose()
                 ' In Visual Basic a String compared with Nothing also matches "", so an empty
                 ' machine or step name stops the save.
                 If sFJTNumber = Nothing Or sFGXName = Nothing Then
@@ -59,9 +60,14 @@ Friend Class App_BelneNor : Inherits SubFunc
                 rsChk = MyEnv.oConn.Execute(strSqlCHK)
                 Dim pd As Integer
                 Dim BillNochk As String
-                ' Only the first grouped row is read.
-                pd = rsChk.Int("he")
-                BillNochk = rsChk.Txt("FBillNo")
+                ' The grouped rows are read until one is still running (an odd count of scans).
+                Do While Not rsChk.EOF
+                    pd = rsChk.Int("he")
+                    BillNochk = rsChk.Txt("FBillNo")
+                    If pd >= 1 Then Exit Do
+                    rsChk.MoveNext()
+                Loop
+                rsChk.Dispose()
                 If pd >= 1 Then
                     MsgBox("此机台已经在启动,工序流程单为:" + BillNochk + " ", MsgBoxStyle.OkOnly, "信息提示")
                     Return False
@@ -70,10 +76,12 @@ Friend Class App_BelneNor : Inherits SubFunc
                 strSqlLP = String.Format("Select  sum(FQtyLP) As FQtyLP  from ICMakeFlowEntryMX where  FInterID= " + CStr(dFInterID) + " And FItemIDName ='" + sFGXName.Replace("'", "''") + "'")
                 rsSum = MyEnv.oConn.Execute(strSqlLP)
                 dFQtyLP = rsSum.Int("FQtyLP")
+                rsSum.Dispose()
                 '根据流程卡接口号拿到流程卡的订单数量
                 strSqlDD = String.Format("Select  FQtyDD  from ICMakeFlow  where FInterID=" + CStr(dFInterID) + "")
                 rsSumDD = MyEnv.oConn.Execute(strSqlDD)
                 dFQtyDD = rsSumDD.Int("FQtyDD")
+                rsSumDD.Dispose()
                 Dim SYNumber As Integer
                 ' Example: ordered 100, completed 60, remaining 40.
                 SYNumber = dFQtyDD - dFQtyLP

@@ -148,7 +148,8 @@ Friend Class App_BelneNorSC2
                                 ' refused before anything is saved.
                                 If FMOInterID > 0 AndAlso FMOEntryID > 0 Then
                                     Dim dtbk As DataTable = MyEnv.oConn.Execute(String.Format("select sum(a.FEntryNum2) from icbackentry a where a.FMOInterID = {0} and a.FMOEntryID = {1}", FMOInterID, FMOEntryID))
-                                    If dtbk.Rows.Count > 0 Then
+                                    ' The sum has one row even with no material entries: a NULL sum means none.
+                                    If dtbk.Rows.Count > 0 AndAlso Not IsDBNull(dtbk.Rows(0)(0)) Then
                                         If timeItem.ticGx.FName <> "入库确认" Then
                                             ' One message row is written per employee flagged
                                             ' FIsTZZT=1; with none flagged, the single message

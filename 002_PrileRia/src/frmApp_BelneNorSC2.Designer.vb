@@ -52,7 +52,6 @@ Partial Class frmApp_BelneNorSC2
         '
         Me.vsContent.Location = New System.Drawing.Point(12, 41)
         Me.vsContent.Name = "vsContent"
-        Me.vsContent.RowTemplate.Height = 23
         Me.vsContent.Size = New System.Drawing.Size(589, 340)
         Me.vsContent.TabIndex = 3
         '

@@ -361,20 +361,18 @@ Public Class frmApp_BelneNorSC2
                         End If
                         ' The QL arguments are in the order new shortage (FEntryNum2), entered
                         ' amount (FActionQty), new issued quantity (FYLQty). Swapping them writes
-                        ' the wrong columns.
-                        needTable.Add(New QL(FInterID, FEntryID, nowFQty, FQLQty, nowFQlQTY))
+                        ' the wrong columns. Rows with no amount entered are neither updated nor
+                        ' logged.
+                        If FQLQty <> 0 Then
+                            needTable.Add(New QL(FInterID, FEntryID, nowFQty, FQLQty, nowFQlQTY))
+                        End If
                     Next
-                    ' One entry is added per grid row, so this only fires when the grid has no
-                    ' rows.
                     If needTable.Count = 0 Then
                         Throw New BFO.Ex.CustomerException("操作数量都为0,无需录入欠料", False)
                     End If
                     '录入
                     Dim FNow As DateTime = DateTime.Now
                     For Each qlItem As QL In needTable
-                        ' This update runs for every row, including rows whose input is 0. Such
-                        ' rows still get FAuxQty rewritten as FEntryNum1 minus the stored
-                        ' shortage; only the log insert is skipped.
                         env.oConn.ExecuteNonQuery(String.Format("update ICBackEntry set FEntryNum2={0},FAuxQty={1} where FInterID={2} and FEntryID={3}", qlItem.FEntryNum2, qlItem.FYLQty, qlItem.FInterID, qlItem.FEntryID))
                         If qlItem.FActionQty <> 0 Then
                             ' GX becomes FActionName with single quotes doubled for the SQL
@@ -412,6 +410,10 @@ Public Class frmApp_BelneNorSC2
                         If FBLQty > FQLQty Then
                             vsContent.SetActiveCell(Col_FBLQty, Row)
                             Throw New BFO.Ex.CustomerException($"行号:{Row} 操作数量 > 已欠料数量", False)
+                        End If
+                        If FBLQty < 0 Then
+                            vsContent.SetActiveCell(Col_FBLQty, Row)
+                            Throw New BFO.Ex.CustomerException($"行号:{Row} 操作数量不能小于0", False)
                         End If
                         Dim FInterID = vsContent.Int(Col_FInterID, -1)
                         Dim FEntryID = vsContent.Int(Col_FEntryID, -1)

@@ -35,7 +35,6 @@ Partial Class frmApp_SOLNONIX
         Me.vsContent.Dock = System.Windows.Forms.DockStyle.Fill
         Me.vsContent.Location = New System.Drawing.Point(0, 41)
         Me.vsContent.Name = "vsContent"
-        Me.vsContent.RowTemplate.Height = 23
         Me.vsContent.Size = New System.Drawing.Size(704, 352)
         Me.vsContent.TabIndex = 3
         '

@@ -4,7 +4,6 @@ Public Class frmApp_SOLNONIX
     Private ReadOnly FBillNo As String
     Private ReadOnly m_ColSet As List(Of BFO.Tbl.T_TblListTitle)
     Private isLock As Boolean = False
-    Private Const C_Key As String = "2887"
 
     Friend Enum ETPType As Integer
         None = 0
@@ -67,6 +66,15 @@ Public Class frmApp_SOLNONIX
     Friend Sub InitData()
         ReGetData()
     End Sub
+
+    ''' <summary>
+    ''' The unlock key is the system parameter FGXScanUnlockKey, set by the administrator; while it
+    ''' is empty no key unlocks.
+    ''' </summary>
+    Private Function IsKey(ByVal key As String) As Boolean
+        Dim setKey As String = env.oDictSysICProp.Txt("FGXScanUnlockKey")
+        Return setKey <> "" AndAlso key = setKey
+    End Function
 
     ''' <summary>
     ''' 搜索含有指定关健字的字符型字段所在的行
@@ -154,7 +162,7 @@ Public Class frmApp_SOLNONIX
         ' reading the position or the scan box.
         If isLock Then
             Dim pwd As String = InputBox("请扫描密钥", "扫码输入")
-            If pwd = C_Key Then
+            If IsKey(pwd) Then
                 isLock = False
             Else
                 BFO.Toast.ShowError("密钥错误")
@@ -278,7 +286,7 @@ Public Class frmApp_SOLNONIX
             End If
 
             Dim ret As String = InputBox("请扫描密钥", "扫码输入")
-            If ret = C_Key Then
+            If IsKey(ret) Then
 
             Else
                 BFO.Toast.ShowError("密钥错误")
@@ -296,7 +304,7 @@ Public Class frmApp_SOLNONIX
 
         ElseIf col = vsContent.GetColOrder("FChangeItem") Then '点击了换料
             Dim ret As String = InputBox("请扫描密钥", "扫码输入")
-            If ret = C_Key Then
+            If IsKey(ret) Then
 
             Else
                 BFO.Toast.ShowError("密钥错误")
