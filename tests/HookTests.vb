@@ -171,6 +171,25 @@ Public Class HookTests
     End Sub
 
     <Fact>
+    Public Sub H3_DORTATIX_quick_completion_from_the_start_grid_checks_the_step_of_the_form()
+        Init("App_DORTATIX", "GX.001")
+        Sheet("MKFL001", 10, "车")
+        ' every piece of the step is done already
+        env.oConn.ExecuteNonQuery("update ICMakeFlowEntry set FQtyLP=10")
+        env.oConn.ExecuteNonQuery("insert into t_gxtime(FBillNo,FEmpCode,FGXCode,FJTNumber,FAction,FActionTime,FIsLast,FIDWG,FFPType,FFPTime,FQtyJH) values('MKFL001','E01','GX.001','',1,@p0,1,0,1,@p0,10)", Now.AddMinutes(-60))
+        Dim f = Open()
+        SelectStep(f, "车")
+        Dim vs = Ctl(Of AxFPUSpreadADO.AxfpSpread)(f, "vsContent")
+        AnswerNext(Sub(d)
+                         Ctl(Of TextBox)(d, "lpqty").Text = "1"
+                         Ctl(Of Button)(d, "btnok").PerformClick()
+                     End Sub)
+        ClickCell(vs, vs.GetColOrder("FStartKG") - 1, 0)
+        Pump(300)
+        Assert.Equal(0, Count("t_gxtime where FAction=3"))
+    End Sub
+
+    <Fact>
     Public Sub H3_DORTATIX_refuses_a_sheet_scan_on_a_sheet_with_serials()
         Init("App_DORTATIX", "GX.001")
         Dim id = Sheet("MKFL001", 10, "车")
@@ -257,9 +276,12 @@ Public Class HookTests
         Sheet("MKFL001", 10, "a", "b", "c", "d", "e", "f", "g", "修整")
         Dim f = Open()
         env.oConn.ExecuteNonQuery("insert into t_gxtime(FBillNo,FEmpCode,FGXCode,FJTNumber,FAction,FActionTime,FIsLast,FIDWG) values('MKFL009','E01','GX.008','JT1',1,NOW(),1,0)")
+        ' 4 of the step's 10 pieces moved on already: the start plans the other 6
+        env.oConn.ExecuteNonQuery("update ICMakeFlowEntry set FQtyLP=4 where FEntryID=8")
         Ctl(Of ComboBox)(f, "cmb_jt").SelectedIndex = -1
         ScanAt(f, "txtscan", "修整", "MKFL001")
         Assert.Equal("JT2", CStr(Value("select FJTNumber from t_gxtime where FBillNo='MKFL001' and FAction=1")))
+        Assert.Equal(6, CInt(Value("select FQtyJH from t_gxtime where FBillNo='MKFL001' and FAction=1")))
     End Sub
 
     ' ---------- H6 App_SOLNONIX ----------
@@ -493,6 +515,39 @@ Public Class HookTests
         Answer("OK")
         ScanAt(f, "txtscan", "催化脱脂", "MKFL001")
         Assert.Empty(seen)
+        Assert.Equal(1, Count("t_gxtime where FEmpCode='E01' and FAction=1 and FGXCode='GX.002'"))
+    End Sub
+
+    <Fact>
+    Public Sub H5_PRINETO_sintering_start_after_the_previous_step_plans_what_is_left()
+        Init("App_PRINETO", "GX.005")
+        Sheet("MKFL001", 10, "注射", "摆舟", "催化脱脂", "热脱脂", "烧结")
+        env.oConn.ExecuteNonQuery("update ICMakeFlowEntry set FQtyLP=3 where FEntryID=5")
+        env.oConn.ExecuteNonQuery("insert into t_gxtime(FBillNo,FEmpCode,FGXCode,FJTNumber,FAction,FActionTime,FIsLast,FIDWG,FQtyLP,FEntryText3) values('MKFL001','E02','GX.004','',3,@p0,1,1,10,'')", Now.AddHours(-1))
+        Dim f = Open()
+        Answer("OK", "确定")
+        ScanAt(f, "txtscan", "烧结", "MKFL001")
+        Assert.Empty(seen)
+        Assert.Equal(7, CInt(Value("select FQtyJH from t_gxtime where FBillNo='MKFL001' and FAction=1 and FGXCode='GX.005'")))
+    End Sub
+
+    <Fact>
+    Public Sub H5_PRINETO_boat_loading_start_with_no_finished_injection_offers_the_employees_steps()
+        Init("App_PRINETO", "GX.002")
+        env.oDictSysICProp("FGXTimeOneBillNoToMulti") = "1"
+        Sheet("MKFL001", 10, "注射", "摆舟")
+        Dim f = Open()
+        Dim listed As New List(Of String)
+        AnswerNext(Sub(d)
+                         Dim grid = CType(d, BFO.Common.FrmSelect).Grid
+                         For Each r As DataRow In CType(grid.DataSource, DataTable).Rows
+                             listed.Add(r("FGXCode").ToString)
+                         Next
+                         grid.CurrentCell = grid.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                         d.DialogResult = DialogResult.OK
+                     End Sub)
+        ScanAt(f, "txtscan", "摆舟", "MKFL001")
+        Assert.Equal({"GX.002"}, listed)
         Assert.Equal(1, Count("t_gxtime where FEmpCode='E01' and FAction=1 and FGXCode='GX.002'"))
     End Sub
 

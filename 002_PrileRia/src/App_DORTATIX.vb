@@ -227,7 +227,7 @@ Class App_DORTATIX
         If String.IsNullOrEmpty(lgx) Then
             lgx = parent.cmb_gx.Text
         End If
-        Dim ticGx As New Tbl.T_ICItem(0, Nothing, cmb_gx, Nothing)
+        Dim ticGx As New Tbl.T_ICItem(0, Nothing, lgx, Nothing)
         If ticGx.LoadOne(MyEnv.oConn) Then
             timeItem.ticGx = ticGx
         End If
@@ -637,6 +637,7 @@ Class App_DORTATIX
             rk1 = GetDBConn().Execute(strSql1)
             Dim sl As String
             sl = rk1.Txt("sl")
+            rk1.Dispose()
             Dim snNextID As String = String.Format("update ICMakeFlowEntry set FQtyLP='" + sl + "'" +
           " where FInterID=" & fid1 & " and FItemID=" & timeItem.ticGx.FItemID & "", 0)
             GetDBConn().Execute(snNextID)
@@ -664,9 +665,9 @@ Class App_DORTATIX
             End If
             Dim strSqlTime As String = splitBuilder.ToSQL
             Dim incTime As New AutoIncrement("T_GxTime") With {.FMKey = "FID"}
-            Dim splitCount As Integer = DBUtil.ExecuteInsert(MyEnv.oConn, strSqlTime, inc)
+            Dim splitCount As Integer = DBUtil.ExecuteInsert(MyEnv.oConn, strSqlTime, incTime)
 
-            Dim savedFID1 As Integer = inc.LastInsertInt
+            Dim savedFID1 As Integer = incTime.LastInsertInt
             ' The new completion row is marked as the last row, and the row it completes (maxFID)
             ' is cleared of FIsLast. Both point to the detail row qzx. This keeps exactly one
             ' FIsLast = 1 row in the pair.

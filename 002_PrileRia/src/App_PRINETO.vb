@@ -284,7 +284,7 @@ Inherits SubFunc
                 Dim aa = ""
                 parent.Invoke(New frmBillJXCEntryDTZT.UpdateTextBox(AddressOf parent.UpdateTX), aa)
             Else
-                Dim aa As String = aaa.List(0).Dict("JZFQty").ToString
+                Dim aa As String = aaa.List(0).Txt("JZFQty")
                 parent.Invoke(New frmBillJXCEntryDTZT.UpdateTextBox(AddressOf parent.UpdateTX), aa)
             End If
         End If
@@ -507,16 +507,15 @@ Inherits SubFunc
 
 
     Public Shared Function Get_FEntryID_GX_FQtyJH_FQtyLP(ByVal Fbillno As String, ByVal FGXCode As String) As ICMakeFlowEntry
-        ' Sums FQtyLP over this bill's FAction = 3 records for the process.
+        ' Sums FQtyLP over this bill's FAction = 3 records for the process. The sum is the only
+        ' column, so the entry carries the step code passed in and no entry id or plan.
         Dim sql = String.Format("select SUM(FQtyLP) as FQtyLP  from  t_gxtime where  FBillNo='" + SqlStr(Fbillno) + "' and FAction=3 and FGXCode='" + SqlStr(FGXCode) + "'")
 
         Using dr = GetDataReader(GetDBConn(), sql, False)
             If dr.Read Then
                 Dim t As New ICMakeFlowEntry
-                t.FEntryID = IntD(dr, 0, 0) '注射单分录内码
-                t.Gx = New T_Item With {.FGXCode = TxtD(dr, 1, Nothing), .FGXName = TxtD(dr, 2, Nothing)}
-                t.FQtyJH = DecD(dr, 3, 0D)
-                t.FQtyLP = DecD(dr, 4, 0D)
+                t.Gx = New T_Item With {.FGXCode = FGXCode}
+                t.FQtyLP = DecD(dr, 0, 0D)
 
                 Return t
             End If
@@ -585,13 +584,12 @@ Inherits SubFunc
                         If tGxTimePrev IsNot Nothing Then
                             If parent._customSet IsNot Nothing AndAlso parent._customSet.IsLinkPrevGx("FEntryText3") Then timeItem.FEntryText3 = tGxTimePrev.FEntryText3 '上道工是()转移单
 
-                            ' aaa must hold at least one row here, because item 0 is read before
-                            ' the empty check further down. A start takes the previous step's
-                            ' completed quantity (JZFQTY) when one is present. Otherwise it takes
-                            ' the plan minus the quantity already moved, floored at 0. For
-                            ' example, plan 100 and moved 30 give 70; moved 120 gives 0.
+                            ' A start takes the previous step's completed quantity (JZFQTY) of the
+                            ' first selected row when one is present. Otherwise it takes the plan
+                            ' minus the quantity already moved, floored at 0. For example, plan 100
+                            ' and moved 30 give 70; moved 120 gives 0.
                             If FAction = EGxState.启动 Then
-                                If aaa.List(0).Dict("JZFQTY").ToString <> "" Then
+                                If aaa IsNot Nothing AndAlso aaa.List.Count > 0 AndAlso aaa.List(0).Dict("JZFQTY").ToString <> "" Then
                                     FQtyLP = aaa.List(0).Dbl("JZFQTY") '上道工是()完成数
                                 Else
                                     FQtyLP = Math.Max(o.FQtyJH - o.FQtyLP, 0) '注射单分录流转数少于计划数时，数量默认值取计划数和流转数的差值；否则取0
@@ -630,6 +628,8 @@ Inherits SubFunc
                         End If
 
                         For Each billNo As String In vdtBillNo
+                            ' Blank lines, such as one left by a trailing CRLF, are skipped.
+                            If billNo = "" Then Continue For
                             Dim new_Dict = pStep._SaveOne(pStep.vsContent, Nothing, In_FQtyLP, sbillno, timeItem, t_Emp, o.Gx.FGXName, timeItem.FEntryText3, billNo, FQtyLP, FActionTime, vRow, presetValue)
                             ScanRes = True
                             If FAction = EGxState.完工 Then
@@ -705,7 +705,7 @@ Inherits SubFunc
                             If timeItem.FJTNumber Is Nothing Then timeItem.FJTNumber = t_Emp.FJTNumber
                             timeItem.FJTNumber = pStep.Check_Emp_Next_FJTNumber(timeItem.FEmpCode, timeItem.FJTNumber, FAction)
                             If FAction = EGxState.完工 Then
-                                Dim saveZeroItem = timeItem.IsZeroHour_GxHour_FHourSJ(Date.Now)
+                                Dim saveZeroItem = timeItem.IsZeroHour_GxHour_FHourSJ(FActionTime)
                                 If saveZeroItem Then
                                     Toast.ShowWarning("实际工时低于36秒将不统计工时", 4000, True)
                                 End If
@@ -731,7 +731,7 @@ Inherits SubFunc
                             End If
                             Dim new_Dict = New Dictionary
 
-                            new_Dict = pStep._SaveOne(pStep.vsContent, Nothing, JZFQty, Nothing, timeItem, t_Emp, o.Gx.FGXName, timeItem.FBillNo, billNo, FQtyDD, FActionTime, vRow, presetValue)
+                            new_Dict = pStep._SaveOne(pStep.vsContent, Nothing, JZFQty, Nothing, timeItem, t_Emp, o.Gx.FGXName, timeItem.FEntryText3, billNo, FQtyLP, FActionTime, vRow, presetValue)
                             ScanRes = True
                             If FAction = EGxState.完工 Then
                                 If Tbl.T_GxTime.FGxTimeCompletedConfirm Then

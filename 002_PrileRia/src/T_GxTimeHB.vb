@@ -515,6 +515,7 @@ LEFT join t_icitem ticcp on ticcp.FItemID =u1.fitemid  where {0} order by FActio
         Dim rslasg As ADODB.Recordset = GetDBConn.Execute(sqllasg)
         '退料
         Dim FGXCODEif As String = rslasg.Txt("FGXCode")
+        rslasg.Dispose()
         Dim sqlIDif As String
         Dim rsIDif As ADODB.Recordset
         Dim FCUST = "GX.002"
@@ -524,6 +525,7 @@ LEFT join t_icitem ticcp on ticcp.FItemID =u1.fitemid  where {0} order by FActio
         ' With no FAction 3 row of step GX.002 for this bill, the user sees a message and the
         ' caller gets Nothing.
         If rsIDif.RecordCount = 0 Then
+            rsIDif.Dispose()
             MsgBox("工序已流转，请输入正确的工序流程转！", MsgBoxStyle.OkOnly, "信息提示")
             Return Nothing
         End If
@@ -538,9 +540,10 @@ LEFT join t_icitem ticcp on ticcp.FItemID =u1.fitemid  where {0} order by FActio
             End If
             strid1 = strid1 & rsIDif.Rows(i).Item("FID")
         Next
+        rsIDif.Dispose()
         If FSubGroup = "GX.002" And FGXCODEif = "GX.002" Then
 
-            Return BFO.DBUtil.GetRecordSet(GetDBConn, String.Format("select *  from (select a.fbillno,a.fID,FSubGroup,FJTNumber,FSeqNo,FEntryText3,FQtyLP,FEntryText5,ABC=ISNULL(FYWGSL-(select SUM(FYWGSL) from T_GxTime b where fid=" & strid1 & " and b.FEmpCode<> A.FEmpCode and b.FEntryText5= a.FEntryText5 and b.FAction =3 ),FQtyLP) from  T_GxTime a   where FID in(" & strid1 & "))aa
+            Return BFO.DBUtil.GetRecordSet(GetDBConn, String.Format("select *  from (select a.fbillno,a.fID,FSubGroup,FJTNumber,FSeqNo,FEntryText3,FQtyLP,FEntryText5,ABC=ISNULL(FYWGSL-(select SUM(FYWGSL) from T_GxTime b where fid in (" & strid1 & ") and b.FEmpCode<> A.FEmpCode and b.FEntryText5= a.FEntryText5 and b.FAction =3 ),FQtyLP) from  T_GxTime a   where FID in(" & strid1 & "))aa
             where aa.ABC <> 0"), wantBreak:=False)
         Else
             ' Groups into one row per bill, summing JZFQTY and FQTYLP and taking the largest value
@@ -584,7 +587,7 @@ LEFT join t_icitem ticcp on ticcp.FItemID =u1.fitemid  where {0} order by FActio
         Next
         If FSubGroup = "GX.002" And FGXCODEifId = "GX.002" Then
 
-            Return BFO.DBUtil.GetRecordSet(GetDBConn, String.Format("select *  from (select a.fbillno,a.fID,FSubGroup,FJTNumber,FSeqNo,FEntryText3,FQtyLP,FEntryText5,ABC=ISNULL(FYWGSL-(select SUM(FYWGSL) from T_GxTime b where fid=" & strid1 & " and b.FEmpCode<> A.FEmpCode and b.FEntryText5= a.FEntryText5 and b.FAction =3 ),FQtyLP) from  T_GxTime a   where FID in(" & strid1 & "))aa
+            Return BFO.DBUtil.GetRecordSet(GetDBConn, String.Format("select *  from (select a.fbillno,a.fID,FSubGroup,FJTNumber,FSeqNo,FEntryText3,FQtyLP,FEntryText5,ABC=ISNULL(FYWGSL-(select SUM(FYWGSL) from T_GxTime b where fid in (" & strid1 & ") and b.FEmpCode<> A.FEmpCode and b.FEntryText5= a.FEntryText5 and b.FAction =3 ),FQtyLP) from  T_GxTime a   where FID in(" & strid1 & "))aa
             where aa.ABC <> 0"), wantBreak:=False)
         Else
             ' Same grouping as above, but matched on FEntryText5 and with the item name and model
@@ -609,7 +612,6 @@ LEFT join t_icitem ticcp on ticcp.FItemID =u1.fitemid where v1.FEntryText5='" & 
         Dim FCUST = "GX.001"
         sqlIDif = String.Format("select  FID from T_GxTime where FGXCode='" & FCUST & "' and FAction=3   and  FBillNo='" & SqlStr(FBillNo) & "'")
         rsIDif = GetDBConn.Execute(sqlIDif)
-        ' With no matching rows, the list stays empty.
         For i = 0 To rsIDif.RecordCount - 1
 
 
@@ -619,6 +621,8 @@ LEFT join t_icitem ticcp on ticcp.FItemID =u1.fitemid where v1.FEntryText5='" & 
             End If
             strid1 = strid1 & rsIDif.Rows(i).Item("FID")
         Next
+        ' With no such record the list matches no row (an empty IN list is not valid SQL).
+        If strid1 = "" Then strid1 = "0"
 
         Return BFO.DBUtil.GetRecordSet(GetDBConn, String.Format("select *  from (select a.fID,jzfqty,FSubGroup,FJTNumber,FSeqNo,FEntryText3,FQtyLP,ABC=ISNULL(FYWGSL-(select SUM(FYWGSL) from T_GxTime b where FBillNo='" & SqlStr(FBillNo) & "' and b.FEmpCode<> A.FEmpCode and a.FSubGroup<>b.FSubGroup and b.FEntryText3= a.FEntryText3 and b.FAction =3 ),FQtyLP) from  T_GxTime a   where FID in(" & strid1 & "))aa
 where aa.ABC <> 0"), wantBreak:=False)

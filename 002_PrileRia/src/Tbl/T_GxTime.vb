@@ -572,6 +572,8 @@ LEFT join t_icitem ticcp on ticcp.FItemID =u1.fitemid where v1.FEntryText5='" + 
             If fids <> "" Then fids &= ","
             fids &= rsgx.Rows(i)("FID")
         Next
+        ' With no such record the list matches no row (an empty IN list is not valid SQL).
+        If fids = "" Then fids = "0"
         ' ABC is FYWGSL less other workers' FYWGSL on the same FEntryText3, or FQtyLP when that
         ' sum is null. Rows where ABC is zero are dropped.
         Return DBUtil.GetRecordSet(GetDBConn, String.Format("select *  from (select a.fID,jzfqty,FSubGroup,FJTNumber,FSeqNo,FEntryText3,FQtyLP,ABC=ISNULL(FYWGSL-(select SUM(FYWGSL) from t_gxtime b where FBillNo='" + SqlStr(FBillNo) + "' and b.FEmpCode<> A.FEmpCode and a.FSubGroup<>b.FSubGroup and b.FEntryText3= a.FEntryText3 and b.FAction =3 ),FQtyLP) from  t_gxtime a   where FID in(" + fids + "))aa
