@@ -81,12 +81,15 @@ Public Class HbTests
 
     <Fact>
     Public Sub B2_worker_code_scan_starts_pauses_and_completes()
+        env.oConn.ExecuteNonQuery("update t_emp set FJTNumber='JT7' where FNumber='W01'")
         Dim f = OpenHB()
         Dim box = Ctl(Of TextBox)(f, "txtscan")
         Radio(f, "RadioButton3") : Scan(box, "W01") : Scan(box, "W02")
         Radio(f, "RadioButton2") : Scan(box, "W01")
         Radio(f, "RadioButton1") : Scan(box, "W02")
         Assert.Equal("1,2", Actions("W01"))
+        ' a scan with no machine takes the worker's own
+        Assert.Equal("JT7", CStr(env.oConn.ExecuteScalar("select FJTNumber from t_gxtime where FEmpCode='W01' and FAction=1")))
         Assert.Equal("1,3", Actions("W02"))
         Assert.Equal(1, Count("select count(*) from ICMakeFlowEntryMX where FInterID=@p0 and FItemIDNumber='GX01' and FEntryText2='工人二'", sheetId))
         Dim vs = Grid(f, "vsContent")
@@ -227,6 +230,7 @@ Public Class HbTests
     End Sub
 
     Private Const RelayPort As String = "/dev/ttyUSB-hb8"
+    Private Const SparePort As String = "/dev/ttyUSB-hb9"
     Private _relayRead As Integer
 
     ''' <summary>The bytes the relay board stand-in logged since the last call, as hex ("A0 01 01 A2"), waiting up to 2 s for n bytes.</summary>
@@ -249,6 +253,7 @@ Public Class HbTests
     Public Sub B5_relay_menu_opens_the_port_and_sends_the_board_frames()
         Using board As New Host.RelayBoard(RelayPort)
             Frames(0) ' what earlier runs logged is passed over
+            Dim spare As New Host.RelayBoard(SparePort)
             Dim f = OpenHB()
             Dim hb = CType(Tool(f, "mnuexit").Owner.Items.OfType(Of ToolStripDropDownButton)().First(Function(x) x.Text = "华邦专用"), ToolStripDropDownButton)
             Dim ports = MenuItem(hb, "串口")
@@ -274,6 +279,16 @@ Public Class HbTests
             Assert.Equal("A0 01 01 A2", Frames(4))
             Assert.Equal("A0 01 00 A1", Frames(4))
             DeleteSetting("PrileRia", "frmBillJXCEntryDTHB")
+
+            ' A port that fails to open (its board unplugged) keeps its name and opens on a later click.
+            spare.Dispose()
+            ClickItem(MenuItem(ports, SparePort))
+            Assert.False(MenuItem(ports, SparePort).Checked)
+            Using spare2 As New Host.RelayBoard(SparePort)
+                ClickItem(MenuItem(ports, SparePort))
+                Assert.True(MenuItem(ports, SparePort).Checked)
+                ClickItem(MenuItem(ports, RelayPort))
+            End Using
 
             ' Closing the form switches the relay off.
             f.Close()

@@ -300,6 +300,23 @@ Public Class JjTests
     End Sub
 
     <Fact>
+    Public Sub Upper_lists_keep_the_formats_of_their_own_columns_on_refresh()
+        AddRow("LC001", "GX1", "张三")
+        Dim loc = BFO.DBUtil.GetMDBConn("PrileRia.db")
+        Const Fmt = "update T_TblListTitle set FRepFormat=@p0 where FRepKey='28503' and FRepPage=@p1 and FRepFld='FQtyLP'"
+        Try
+            loc.ExecuteNonQuery(Fmt, "0.0", 2)
+            loc.ExecuteNonQuery(Fmt, "0.00", 0)
+            Dim f = Open()
+            Dim upper = Grid(f, "vsContentNotStart")
+            Assert.Equal("0.0", CStr(upper.Rows(0).Cells(ColIndex(upper, "FQtyLP")).FormattedValue))
+        Finally
+            loc.ExecuteNonQuery(Fmt, Nothing, 2)
+            loc.ExecuteNonQuery(Fmt, Nothing, 0)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Detail_column_width_and_order_are_saved_and_a_header_double_click_sorts()
         AddRow("LC001", "GX2", "张三")
         AddRow("", "GX1", "张三")

@@ -210,11 +210,12 @@ Partial Friend Class frmBillJXCEntryDTHB
     End Sub
     Private Sub SerialPort_DropDownItemClicked(sender As Object, e As ToolStripItemClickedEventArgs)
         Dim menu_actSerialPort As ToolStripMenuItem = DirectCast(e.ClickedItem, ToolStripMenuItem)
-        ' Clicking the port that is already open closes it and leaves it closed. Clicking another
-        ' port clears the ticks and opens the new one.
+        ' Clicking the port that is already open closes it, unticked, and leaves it closed. Clicking
+        ' another port clears the ticks and opens the new one.
         If _SerialPort.IsOpen Then
             _SerialPort.Close()
             If _SerialPort.PortName = menu_actSerialPort.Text Then
+                menu_actSerialPort.Checked = False
                 Return
             Else
                 Dim portMenu As ToolStripMenuItem = DirectCast(menu_actSerialPort.OwnerItem, ToolStripMenuItem)
@@ -243,8 +244,9 @@ Partial Friend Class frmBillJXCEntryDTHB
             menu_actSerialPort.Checked = True
             Toast.ShowSuccess($"串口{ _SerialPort.PortName }已打开", 2000, True)
         Catch ex As Exception
-            ' On failure the error is shown in the menu item's own text instead of a dialog.
-            e.ClickedItem.Text = $"串口{ menu_actSerialPort.Text }打开异常，请检查是否已经打开：{ex.Message}"
+            ' On failure the error is shown as a toast instead of a dialog; the item keeps its port
+            ' name, so a later click tries the port again.
+            Toast.ShowError($"串口{ menu_actSerialPort.Text }打开异常，请检查是否已经打开：{ex.Message}", 5000, True)
         End Try
     End Sub
     ''' <summary>
@@ -607,7 +609,7 @@ L0:
         If Not String.IsNullOrEmpty(sGXZDDepartMentToEmp) Then
             ' Only employees in sub-departments whose number starts with the setting and a dot are
             ' listed: "01" matches "01.02" but not "01" itself.
-            Dim selDict As Dictionary = g_oSel.ShowSelectStatic(MyEnv.oConn, "SelEmpBindGX", "当前工序职员", $"select a.fnumber,a.fname,tdp.fname as FDeptIDName,tdp.fname as FDeptIDNumber from t_emp a inner join t_Department tdp on a.FDepartmentID = tdp.FItemID and tdp.fnumber like '{Replace(sGXZDDepartMentToEmp, "'", "''")}.%'", "编码,姓名,部门名称,部门编码", "1000,1000,1000,1000", True, "", 0, "", 0, Nothing)
+            Dim selDict As Dictionary = g_oSel.ShowSelectStatic(MyEnv.oConn, "SelEmpBindGX", "当前工序职员", $"select a.fnumber,a.fname,tdp.fname as FDeptIDName,tdp.fnumber as FDeptIDNumber from t_emp a inner join t_Department tdp on a.FDepartmentID = tdp.FItemID and tdp.fnumber like '{Replace(sGXZDDepartMentToEmp, "'", "''")}.%'", "编码,姓名,部门名称,部门编码", "1000,1000,1000,1000", True, "", 0, "", 0, Nothing)
             If selDict IsNot Nothing Then
                 SetCurrentEmp(selDict("FNumber"))
             End If

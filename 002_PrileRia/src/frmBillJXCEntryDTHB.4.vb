@@ -241,7 +241,7 @@ L0:
             data.FQtyJH = FQtyTL
             Dim icmakeflowInterID = IntD(dr, 1)
             Dim sql1 = "select sum(fqtylp+FQtyBLP+FQtyBLPTZ) from ICMakeFlowEntryMX where finterid =" & icmakeflowInterID & " and fitemidnumber = '" & Replace(FItemNumber, "'", "''") & "'"
-            Dim FQtyYP As Double = CDbl(MyEnv.oConn.ExecuteScalar(sql1))
+            Dim FQtyYP As Double = InputUtil.ToDbl(MyEnv.oConn.ExecuteScalar(sql1))
 
             data.ToMX = New T_GxTimeHB.ConfirmData
             ' Remaining quantity = order quantity minus good, defective and adjusted defective

@@ -349,7 +349,7 @@ order by t1.FID", FInterID, If(isHFData, "and FQtyLP>0", "and FQtyBLP>0"), sGxCo
                     ' Times come from the database server so records from different terminals
                     ' share one clock.
                     Dim dtNow As DateTime = BFO.DBUtil.GetDBDateTime(MyEnv.oConn)
-                    Dim oEmp As New Tbl.T_Emp(0, timeItem.FEmpCode, False)
+                    Dim oEmp As New Tbl.T_Emp(0, timeItem.FEmpCode, True)
                     ' The employee's default machine is used only when the scan gave none. The
                     ' result still passes through Check_Emp_Next_FJTNumber for this action.
                     If timeItem.FJTNumber Is Nothing Then

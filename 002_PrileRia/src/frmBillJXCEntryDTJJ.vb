@@ -422,7 +422,7 @@ eventErr:
 
         Dim oData As Vector = DBUtil.PackageRecordset(rs, Nothing)
 
-        MdlBase.SetGridData(vsContent, oData, m_ColSet)
+        MdlBase.SetGridData(vsContent, oData, If(vsContent Is Me.vsContent, m_ColSet, m_ColSet2))
     End Sub
 
     ''' <summary>

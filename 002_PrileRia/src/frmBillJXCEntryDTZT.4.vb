@@ -369,7 +369,7 @@ mExit:
         If Not String.IsNullOrEmpty(FGXZDDepartMentCode) Then
             ' Quotes are doubled for the SQL literal. The pattern matches only sub-departments
             ' under the configured code, not the department itself.
-            Dim strSql As String = $"select a.fnumber,a.fname,tdp.fname as FDeptIDName,tdp.fname as FDeptIDNumber from t_emp a inner join t_Department tdp on a.FDepartmentID = tdp.FItemID and tdp.fnumber like '{FGXZDDepartMentCode.Replace("'", "''")}.%'"
+            Dim strSql As String = $"select a.fnumber,a.fname,tdp.fname as FDeptIDName,tdp.fnumber as FDeptIDNumber from t_emp a inner join t_Department tdp on a.FDepartmentID = tdp.FItemID and tdp.fnumber like '{FGXZDDepartMentCode.Replace("'", "''")}.%'"
 
             Dim selDict As Dictionary = g_oSel.ShowSelectStatic(MyEnv.oConn, "SelEmpBindGX", "当前工序职员", strSql, "编码,姓名,部门名称,部门编码", "1000,1000,1000,1000", True)
 

@@ -37,7 +37,7 @@ Public Class frmWGInput
             tccount.Text = fqtytl.ToString()
             Dim finterid = IntD(dr, 1)
             '已完工数量sumliang
-            Dim sumliang = CDbl(MyEnv.oConn.ExecuteScalar("select sum(fqtylp+FQtyBLP+FQtyBLPTZ) from ICMakeFlowEntryMX where finterid =" & CStr(finterid) & " and fitemidnumber = '" & Replace(gxnumber, "'", "''") & "'"))
+            Dim sumliang = InputUtil.ToDbl(MyEnv.oConn.ExecuteScalar("select sum(fqtylp+FQtyBLP+FQtyBLPTZ) from ICMakeFlowEntryMX where finterid =" & CStr(finterid) & " and fitemidnumber = '" & Replace(gxnumber, "'", "''") & "'"))
             '可生产数=生产数-已完工数量
             Dim dt2 = MyEnv.oConn.Execute("select FQtyJH,fentryid from icmakeflowentry u1 inner join t_icitem tic on u1.fitemid=tic.fitemid where u1.finterid=" & CStr(finterid) & " and tic.fnumber='" & Replace(gxnumber, "'", "''") & "'")
             If dt2.Rows.Count > 0 Then
@@ -100,10 +100,9 @@ Public Class frmWGInput
     End Function
 
     Friend Function AutoOK() As Boolean
-        ' The scrap box is left as it is, so a non-zero scrap count pushes the total over the
-        ' limit.
         lpqty.Text = cansccount.Text  '良品数量=可生产数
         blpqty.Text = 0.ToString()    '不良数量=0
+        blpqtytz.Text = 0.ToString()
         Return OkClick()
     End Function
 
