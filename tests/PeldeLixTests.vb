@@ -149,6 +149,12 @@ Public Class PeldeLixTests
         Assert.True(File.Exists(Path.Combine(themes, "TOPLOGIN.png")))
         Assert.True(File.Exists(Path.Combine(themes, "WEBLogo.png")))
         Assert.Equal("3", GetSetting("PeldeLix", "FrmSkin", "SkinVersion"))
+        ' a slot cleared before the next version loses its file
+        SelectSlot(f, 7)
+        ClickTool(f, "mnudelete")
+        ClickTool(f, "mnuStart")
+        Assert.True(File.Exists(Path.Combine(themes, "TOPLOGIN.png")))
+        Assert.False(File.Exists(Path.Combine(themes, "WEBLogo.png")))
     End Sub
 
     <Fact>

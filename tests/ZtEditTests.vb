@@ -110,6 +110,27 @@ Public Class ZtEditTests
     End Sub
 
     <Fact>
+    Public Sub Z6_moving_a_start_to_another_subgroup_gives_its_old_group_back_its_pause()
+        Init()
+        env.oDictSysICProp("FGXTimeOneBillNoToMulti") = "1"
+        AddTime("MKFL001", "GX1", 1, minutesAgo:=60, isLast:=0)
+        Dim paused = AddTime("MKFL001", "GX1", 2, minutesAgo:=40, isLast:=0)
+        Dim started = AddTime("MKFL001", "GX1", 1, minutesAgo:=20)
+        env.oConn.ExecuteNonQuery("update t_gxtime set FSubGroup='A'")
+        Dim f = Open()
+        ShowAll(f)
+        Ctl(Of RadioButton)(f, "rdo_pg").Checked = True
+        Pump(50)
+        Dim vs = Grid(f, "vsContent")
+        ClickCell(vs, vs.GetColOrder("FBillNo") - 1, 0)
+        Ctl(Of TextBox)(f, "txt_FSubGroup1").Text = "B"
+        Click(f, "btn_update")
+        Assert.Equal("B", CStr(Scalar("select FSubGroup from t_gxtime where FID=@p0", started)))
+        Assert.Equal(1, CInt(Scalar("select FIsLast from t_gxtime where FID=@p0", paused)))
+        Assert.Equal(1, Grid(f, "vsContent2").DataRowCnt)
+    End Sub
+
+    <Fact>
     Public Sub Z6_delete_on_the_complete_grid_cancels_the_completion()
         Init()
         Dim mx = AddCompleted()

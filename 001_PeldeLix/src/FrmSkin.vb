@@ -174,6 +174,7 @@ Public Class FrmSkin
 
         If row IsNot Nothing Then
             Dim bytes = LoadRowFile(row)
+            If pic_Preview.Image IsNot Nothing Then pic_Preview.Image.Dispose()
             If bytes Is Nothing Then
                 pic_Preview.Image = Nothing
             Else
@@ -394,6 +395,40 @@ Public Class FrmSkin
         ' Work is done only when the versions differ, so an unchanged skin costs one query.
         If ver <> clientVer Then
             Dim themedir As String = System.IO.Path.Combine(Application.StartupPath, "Themes")
+            Dim hadIcon As Boolean = System.IO.File.Exists(System.IO.Path.Combine(themedir, "desktop.ico"))
+            ' Every theme file goes first, so a slot cleared since the last version leaves no file
+            ' behind; a new version then writes the slots it holds. Each file is removed from both
+            ' the Themes folder and the startup folder. Delete errors are ignored so a locked file
+            ' does not stop the rest.
+            Dim fnDelete As Action(Of String) =
+                Sub(shortName As String)
+                    Dim targetPath = System.IO.Path.Combine(themedir, shortName)
+                    If System.IO.File.Exists(targetPath) Then
+                        Try
+                            System.IO.File.Delete(targetPath)
+                        Catch ex As Exception
+                        End Try
+                    End If
+                    targetPath = System.IO.Path.Combine(Application.StartupPath, shortName)
+                    If System.IO.File.Exists(targetPath) Then
+                        Try
+                            System.IO.File.Delete(targetPath)
+                        Catch ex As Exception
+                        End Try
+                    End If
+                End Sub
+
+            fnDelete("TITLE_LEFT.png")
+            fnDelete("TITLE_RIGHT.png")
+            fnDelete("TITLE_FILL.png")
+            fnDelete("TOPLOGIN.png")
+            fnDelete("desktop.ico")
+            fnDelete("WEBLogo.png")
+
+            fnDelete("TopLoginCompany.png")
+            fnDelete("TopLoginWelcome.png")
+            fnDelete("TopLoginQrCode.png")
+            fnDelete("TopLeftTopLogo.png")
             If ver > 0 Then
                 If Not Directory.Exists(themedir) Then Directory.CreateDirectory(themedir)
                 Dim sql = $"select FID,FIndex from t_attachfile where FTypeID={m_Template.FTypeID} and FInterID={m_Template.FInterID} and FIndex<>{1} order by FIndex"
@@ -443,39 +478,12 @@ Public Class FrmSkin
                         End If
                     End If
                 Next
+                ' A cleared icon slot gives the shortcut the program's own icon back.
+                If hadIcon AndAlso Not System.IO.File.Exists(System.IO.Path.Combine(themedir, "desktop.ico")) Then
+                    Dim shortcut As New Shortcut
+                    shortcut.RepairMainShortcut()
+                End If
             Else
-                ' Each file is removed from both the Themes folder and the startup folder. Delete
-                ' errors are ignored so a locked file does not stop the rest.
-                Dim fnDelete As Action(Of String) =
-                    Sub(shortName As String)
-                        Dim targetPath = System.IO.Path.Combine(themedir, shortName)
-                        If System.IO.File.Exists(targetPath) Then
-                            Try
-                                System.IO.File.Delete(targetPath)
-                            Catch ex As Exception
-                            End Try
-                        End If
-                        targetPath = System.IO.Path.Combine(Application.StartupPath, shortName)
-                        If System.IO.File.Exists(targetPath) Then
-                            Try
-                                System.IO.File.Delete(targetPath)
-                            Catch ex As Exception
-                            End Try
-                        End If
-                    End Sub
-
-                fnDelete("TITLE_LEFT.png")
-                fnDelete("TITLE_RIGHT.png")
-                fnDelete("TITLE_FILL.png")
-                fnDelete("TOPLOGIN.png")
-                fnDelete("desktop.ico")
-                fnDelete("WEBLogo.png")
-
-                fnDelete("TopLoginCompany.png")
-                fnDelete("TopLoginWelcome.png")
-                fnDelete("TopLoginQrCode.png")
-                fnDelete("TopLeftTopLogo.png")
-
                 Dim shortcut As New Shortcut
                 shortcut.RepairMainShortcut()
             End If

@@ -3,7 +3,7 @@
 -- connection rewrites ISNULL, CONVERT, "alias=expr" for MariaDB). The forms add their filters by
 -- replacing the one "1=1" of the SQL ("1=1 and ..."), so each SQL has exactly one; the start/pause/
 -- complete grids of 28501 count their rows by swapping the text between the first "select " and
--- the first "from " and cutting at the last "order by", so those stay lower case and plain.
+-- the first "from " and cutting at the last "order by", so those stay plain.
 -- T_TblListTitle (table of the GUI stand-in, stubs/sql/local_gui.sql): the columns of each list.
 -- FRepPage 0 is the grid; 28501 pages 11/12/13 are the edit panels of the start/pause/complete
 -- steps (FStartKG on 11 and FQtyJHEnd on 13 are the button columns of those grids); 28503 page 2

@@ -304,7 +304,11 @@ Partial Friend Class frmBillJXCEntryDTZT
                 tblTrans.DropTemporaryTables()
             Catch ex As Exception
                 MyEnv.oConn.RollbackTrans()
+                tblTrans.DropTemporaryTables()
                 Log.Error(ex, "复制工序流程扫描记录到产品入库异常")
+                ' The failure goes on to the menu's error message, so the receipt is not opened as
+                ' if its box had been received.
+                Throw
             End Try
         End If
         Return retVal

@@ -78,7 +78,7 @@ Partial Class frmBillJXCEntryDTZT
                     Dim str_select As String = strSql.Substring(0, idx1 + "select ".Length)
                     Dim str_from As String = strSql.Substring(idx2)
                     strSql = str_select + " count(1) " + str_from
-                    Dim idx3 As Integer = strSql.LastIndexOf("order by")
+                    Dim idx3 As Integer = strSql.ToLower().LastIndexOf("order by")
                     If idx3 > 0 Then
                         strSql = strSql.Substring(0, idx3)
                     End If

@@ -286,6 +286,7 @@ Partial Friend Class frmBillJXCEntryDTZT
                     dictDB("FModel") = rs.Txt("FModel")
                     dictDB("FItemID") = rs.Int("FItemID")
                 End If
+                rs.Dispose()
             End If
             '设置基础的字段值
             dictDB("fqtyLP") = fqtyLP

@@ -52,9 +52,9 @@ Partial Friend Class frmBillJXCEntryDTZT
             Dim isCurrentSeqNo As Boolean = txt_FSeqNo_new.Equals(FSeqNo, StringComparison.OrdinalIgnoreCase)
 
             Dim oStartRowState As EGxState
-            ' The step-order checks run only when the step code or sequence number differs from
-            ' the grid row. A change of subgroup alone skips them.
-            If Not isCurrentRow OrElse Not isCurrentSeqNo Then
+            ' The step-order checks run only when the step code, subgroup or sequence number
+            ' differs from the grid row.
+            If Not isCurrentRow OrElse Not isCurrentSubGroup OrElse Not isCurrentSeqNo Then
                 '校验 当前行已开始
                 Dim oCheckOK As Boolean = _CheckUnallowUpdate(FGXCode, oGridDict.Txt("FJTNumber"), oGridDict.Txt("FBillNo"), oGridDict.Txt("FEmpCode"),
                                                              FSubGroup, FSeqNo, oGridDict.Txt("FGXName"), oGridDict.Int("FID"), False)

@@ -277,6 +277,7 @@ Err_:
 
 ErrHandle:
         MsgBox(Err.Description, MsgBoxStyle.OkOnly, "信息提示")
+        DBUtil.DisposeRecordset(rs)
     End Sub
 
 

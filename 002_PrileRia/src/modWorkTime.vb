@@ -238,7 +238,7 @@ Public Class modWorkTime
         End Function
         ' An end time pushed to the next day is moved back, so it falls on now's date.
         Dim set_same_day As Func(Of Date, Date, Date) = Function(time As Date, end_t As Date) As Date
-                                                            If time.Day < end_t.Day Then Return DateUtil.AddDay(end_t, -1)
+                                                            If time.Date < end_t.Date Then Return DateUtil.AddDay(end_t, -1)
                                                             Return end_t
                                                         End Function
         Dim bool As Boolean
