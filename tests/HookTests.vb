@@ -87,6 +87,18 @@ Public Class HookTests
                      End Sub)
     End Sub
 
+    ''' <summary>Answers the next pick list of transfer orders with its first row; listed gets each row's step/transfer order.</summary>
+    Private Sub PickFirstTransfer(listed As List(Of String))
+        AnswerNext(Sub(d)
+                         Dim grid = CType(d, BFO.Common.FrmSelect).Grid
+                         For Each r As DataRow In CType(grid.DataSource, DataTable).Rows
+                             listed.Add(r("FGXCode").ToString & "/" & r("FEntryText3").ToString)
+                         Next
+                         grid.CurrentCell = grid.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                         d.DialogResult = DialogResult.OK
+                     End Sub)
+    End Sub
+
     Private Function Count(sql As String, ParamArray args As Object()) As Integer
         Return CInt(env.oConn.ExecuteScalar("select count(*) from " & sql, args))
     End Function
@@ -538,16 +550,9 @@ Public Class HookTests
         Sheet("MKFL001", 10, "注射", "摆舟")
         Dim f = Open()
         Dim listed As New List(Of String)
-        AnswerNext(Sub(d)
-                         Dim grid = CType(d, BFO.Common.FrmSelect).Grid
-                         For Each r As DataRow In CType(grid.DataSource, DataTable).Rows
-                             listed.Add(r("FGXCode").ToString)
-                         Next
-                         grid.CurrentCell = grid.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
-                         d.DialogResult = DialogResult.OK
-                     End Sub)
+        PickFirstTransfer(listed)
         ScanAt(f, "txtscan", "摆舟", "MKFL001")
-        Assert.Equal({"GX.002"}, listed)
+        Assert.Equal({"GX.002/"}, listed)
         Assert.Equal(1, Count("t_gxtime where FEmpCode='E01' and FAction=1 and FGXCode='GX.002'"))
     End Sub
 
@@ -559,14 +564,7 @@ Public Class HookTests
         env.oConn.ExecuteNonQuery("insert into t_gxtime(FBillNo,FEmpCode,FGXCode,FJTNumber,FAction,FActionTime,FIsLast,FIDWG,FQtyLP,JZFQTY,FYWGSL,FEntryText3,FSubGroup) values('MKFL001','E02','GX.001','',3,@p0,1,0,6,6,6,'ZY01','A')", Now.AddHours(-1))
         Dim f = Open()
         Dim listed As New List(Of String)
-        AnswerNext(Sub(d)
-                         Dim grid = CType(d, BFO.Common.FrmSelect).Grid
-                         For Each r As DataRow In CType(grid.DataSource, DataTable).Rows
-                             listed.Add(r("FGXCode").ToString & "/" & r("FEntryText3").ToString)
-                         Next
-                         grid.CurrentCell = grid.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
-                         d.DialogResult = DialogResult.OK
-                     End Sub)
+        PickFirstTransfer(listed)
         ScanAt(f, "txtscan", "摆舟", "MKFL001")
         Assert.Equal({"GX.002/ZY01", "GX.002/"}, listed)
         Assert.Equal(1, Count("t_gxtime where FEmpCode='E01' and FAction=1 and FGXCode='GX.002' and FEntryText3='ZY01'"))
