@@ -118,8 +118,11 @@ Namespace ADODB
         End Sub
 
         Public Sub Close()
-            If m_Conn IsNot Nothing Then m_Conn.Dispose()
-            m_Conn = Nothing
+            ' Not while a worker thread's command still reads from it.
+            SyncLock Me
+                If m_Conn IsNot Nothing Then m_Conn.Dispose()
+                m_Conn = Nothing
+            End SyncLock
         End Sub
     End Class
 
