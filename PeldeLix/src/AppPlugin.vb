@@ -9,9 +9,9 @@ Public Class AppPlugin
 
     Public Sub Show(ByVal env As BFO.Env) Implements BFO.Common.IBridgeShow.Show
         m_oConn = env.oConn
-        Dim fTabForm As New FrmSkin
-        fTabForm.InitData()
-        fTabForm.Show()
+        Dim fSkin As New FrmSkin
+        fSkin.InitData()
+        fSkin.Show()
     End Sub
 
     Public Sub ClientStartUp(ByVal env As BFO.Env)

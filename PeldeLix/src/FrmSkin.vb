@@ -178,8 +178,7 @@ Public Class FrmSkin
             If bytes Is Nothing Then
                 pic_Preview.Image = Nothing
             Else
-                Dim img = StreamUtil.BytesToImage(bytes, Nothing)
-                pic_Preview.Image = img
+                pic_Preview.Image = StreamUtil.BytesToImage(bytes, Nothing)
             End If
         End If
     End Sub
@@ -323,8 +322,7 @@ Public Class FrmSkin
         Integer.TryParse(CStr(verRow.Cells("FDesc").Value), ver)
         ver += 1
 
-        ' FIndex 1 is the version slot.
-        Dim attachFile = New Tbl.T_AttachFile(m_Template.FTypeID, m_Template.FInterID, 1)
+        Dim attachFile = New Tbl.T_AttachFile(m_Template.FTypeID, m_Template.FInterID, EType.Version)
         attachFile.FDesc = ver
         attachFile.FName = CStr(verRow.Cells("FName").Value)
         attachFile.FDate = DateTime.Now
@@ -335,7 +333,7 @@ Public Class FrmSkin
         ' None applies every file locally. An icon upload only rebuilds the shortcut. Other
         ' uploads just bump the version, leaving clients to pick up the change when their version
         ' differs.
-        If type = 0 Then
+        If type = EType.None Then
             ClientUpdateData(ver)
         ElseIf type = EType.桌面快捷方式 Then
             Dim shortcutRow = GetGridRow(EType.桌面快捷方式)
@@ -354,12 +352,12 @@ Public Class FrmSkin
         If isShortcut Then Return
 
         Dim bytes = LoadRowFile(row)
-        Dim thtemdir As String = System.IO.Path.Combine(My.Application.Info.DirectoryPath, "Themes")
-        If Not Directory.Exists(thtemdir) Then Directory.CreateDirectory(thtemdir)
-        Dim shortcutPath As String = System.IO.Path.Combine(thtemdir, "desktop.ico")
-        StreamUtil.BytesToFile(bytes, shortcutPath)
+        Dim themedir As String = System.IO.Path.Combine(My.Application.Info.DirectoryPath, "Themes")
+        If Not Directory.Exists(themedir) Then Directory.CreateDirectory(themedir)
+        Dim icoPath As String = System.IO.Path.Combine(themedir, "desktop.ico")
+        StreamUtil.BytesToFile(bytes, icoPath)
         Dim shortcut As New Shortcut
-        shortcut.CreateMainShortcut(shortcutPath)
+        shortcut.CreateMainShortcut(icoPath)
         isShortcut = True
     End Sub
 
@@ -367,7 +365,7 @@ Public Class FrmSkin
     Private Sub CancelVersion()
         Dim verRow = GetGridRow(EType.Version)
 
-        Dim attachFile = New Tbl.T_AttachFile(m_Template.FTypeID, m_Template.FInterID, 1)
+        Dim attachFile = New Tbl.T_AttachFile(m_Template.FTypeID, m_Template.FInterID, EType.Version)
         ' Version 0 tells every client to drop its theme files and return to the default look.
         attachFile.FDesc = 0
         attachFile.FName = CStr(verRow.Cells("FName").Value)
@@ -383,7 +381,7 @@ Public Class FrmSkin
         ' without InitData, for example at startup.
         If ver = -1 Then
             m_Template = New Tbl.T_AttachFile.TemplateSkin
-            Dim sql = $"select FDesc from t_attachfile where FTypeID={m_Template.FTypeID} and FInterID={m_Template.FInterID} and FIndex={1} order by FIndex"
+            Dim sql = $"select FDesc from t_attachfile where FTypeID={m_Template.FTypeID} and FInterID={m_Template.FInterID} and FIndex={CInt(EType.Version)} order by FIndex"
             ' If no version row exists, or it is not numeric, ver becomes 0, which leads to the
             ' delete branch.
             Integer.TryParse(DBUtil.GetFieldValue(AppPlugin.m_oConn, sql), ver)
@@ -431,7 +429,7 @@ Public Class FrmSkin
             fnDelete("TopLeftTopLogo.png")
             If ver > 0 Then
                 If Not Directory.Exists(themedir) Then Directory.CreateDirectory(themedir)
-                Dim sql = $"select FID,FIndex from t_attachfile where FTypeID={m_Template.FTypeID} and FInterID={m_Template.FInterID} and FIndex<>{1} order by FIndex"
+                Dim sql = $"select FID,FIndex from t_attachfile where FTypeID={m_Template.FTypeID} and FInterID={m_Template.FInterID} and FIndex<>{CInt(EType.Version)} order by FIndex"
                 Dim attachFile = New Tbl.T_AttachFile(m_Template.FTypeID, m_Template.FInterID, 0)
 
                 Dim tblAttach = DBUtil.GetDataTable(AppPlugin.m_oConn, sql)
@@ -439,33 +437,33 @@ Public Class FrmSkin
                     ' One attachFile object is reused for every row.
                     attachFile.FID = row("FID")
                     attachFile.FIndex = row("FIndex")
-                    If attachFile.FIndex <> 1 Then
+                    If attachFile.FIndex <> EType.Version Then
                         ' FFile is cleared so bytes from the previous row are never written under
                         ' this row's name.
                         attachFile.FFile = Nothing
                         If attachFile.LoadFile(AppPlugin.m_oConn) Then
                             Dim filePath As String = Nothing
-                            ' These file names must match the list deleted below.
+                            ' These file names must match the list deleted above.
                             Select Case attachFile.FIndex
-                                Case 2
+                                Case EType.桌面快捷方式
                                     filePath = System.IO.Path.Combine(themedir, "desktop.ico")
-                                Case 3
+                                Case EType.登录页背景
                                     filePath = System.IO.Path.Combine(themedir, "TOPLOGIN.png")
-                                Case 4
+                                Case EType.主页顶部左上图
                                     filePath = System.IO.Path.Combine(themedir, "TITLE_LEFT.png")
-                                Case 5
+                                Case EType.主页顶部中间图
                                     filePath = System.IO.Path.Combine(themedir, "TITLE_FILL.png")
-                                Case 6
+                                Case EType.主页顶部右上图
                                     filePath = System.IO.Path.Combine(themedir, "TITLE_RIGHT.png")
-                                Case 7
+                                Case EType.网页版Logo
                                     filePath = System.IO.Path.Combine(themedir, "WEBLogo.png")
-                                Case 8
+                                Case EType.登录页左侧商标
                                     filePath = System.IO.Path.Combine(themedir, "TopLoginCompany.png")
-                                Case 9
+                                Case EType.登录页左侧欢迎图
                                     filePath = System.IO.Path.Combine(themedir, "TopLoginWelcome.png")
-                                Case 10
+                                Case EType.登录页左下二维码
                                     filePath = System.IO.Path.Combine(themedir, "TopLoginQrCode.png")
-                                Case 11
+                                Case EType.主页左边顶部图
                                     filePath = System.IO.Path.Combine(themedir, "TopLeftTopLogo.png")
                             End Select
                             If filePath IsNot Nothing Then

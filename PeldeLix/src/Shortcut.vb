@@ -5,7 +5,7 @@ Imports IWshRuntimeLibrary
 
 Friend Class Shortcut
 
-#Region "MyRegion"
+#Region "快捷方式"
     ''' <summary> 创建主程序快捷方式 </summary>
     Friend Function CreateMainShortcut(ByVal icoPath As String) As Boolean
         Dim sys As New SYSystem
@@ -13,8 +13,7 @@ Friend Class Shortcut
         Dim verName = sys.GetSysString("VerName")
         Dim appName = $"{sysName} {verName}"
 
-        Dim sh As New Shortcut
-        Return sh.CreateDesktopShortcut(appName, Application.ExecutablePath, icoPath)
+        Return CreateDesktopShortcut(appName, Application.ExecutablePath, icoPath)
     End Function
 
     ''' <summary> 修复快捷方式 【用当前程序自己的icon重新生成】临时解决</summary>
@@ -24,9 +23,8 @@ Friend Class Shortcut
         Dim verName = sys.GetSysString("VerName")
         Dim appName = $"{sysName} {verName}"
 
-        Dim sh As New Shortcut
         ' Passing the executable as the icon location uses the program's own embedded icon.
-        Return sh.CreateDesktopShortcut(appName, Application.ExecutablePath, Application.ExecutablePath)
+        Return CreateDesktopShortcut(appName, Application.ExecutablePath, Application.ExecutablePath)
     End Function
 
     Private Function CreateDesktopShortcut(ByVal appName As String, ByVal exePath As String, ByVal icoPath As String) As Boolean
@@ -50,15 +48,15 @@ Friend Class Shortcut
 
             Try
                 Dim shell = New WshShell
-                Dim Shortcut As IWshShortcut = shell.CreateShortcut(shortcutPath)
+                Dim lnk As IWshShortcut = shell.CreateShortcut(shortcutPath)
                 ' This is the process's current directory when called, which need not be the
                 ' executable's folder.
-                Shortcut.WorkingDirectory = Environment.CurrentDirectory
-                Shortcut.WindowStyle = 1  '1-普通窗口 3-最大化 7-最小化	    
-                Shortcut.Description = appName
-                Shortcut.IconLocation = icoPath
-                Shortcut.TargetPath = exePath
-                Shortcut.Save()
+                lnk.WorkingDirectory = Environment.CurrentDirectory
+                lnk.WindowStyle = 1  '1-普通窗口 3-最大化 7-最小化	    
+                lnk.Description = appName
+                lnk.IconLocation = icoPath
+                lnk.TargetPath = exePath
+                lnk.Save()
 
                 ' True is returned only after Save succeeds.
                 Return True
