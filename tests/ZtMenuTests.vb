@@ -41,7 +41,7 @@ Public Class ZtMenuTests
 
     ''' <summary>All three grids reloaded, as after a scan (RefreshData with no state).</summary>
     Private Shared Sub ReloadAll(f As Form)
-        CallMethod(f, "RefreshData", [Enum].ToObject(f.GetType.GetNestedType("EGxState", Reflection.BindingFlags.NonPublic), 0))
+        CallMethod(f, "RefreshData", [Enum].ToObject(f.GetType.Assembly.GetType("PrileRia.EGxState"), 0))
         Pump(50)
     End Sub
 

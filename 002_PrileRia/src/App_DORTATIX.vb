@@ -415,7 +415,7 @@ Class App_DORTATIX
                     End If
                     timeItem.FJTNumber = pStep.Check_Emp_Next_FJTNumber(timeItem.FEmpCode, timeItem.FJTNumber, nAction)
 
-                    If nAction = EGxState.完工 Then
+                    If nAction = EGxState.Complete Then
                         Dim checkTimeCanSave As Boolean = timeItem.IsZeroHour_GxHour_FHourSJ(Now())
                         If checkTimeCanSave Then
                             Toast.ShowWarning("实际工时低于36秒将不统计工时", 4000, True)
@@ -434,7 +434,7 @@ Class App_DORTATIX
                                   presetValue)
                     ScanRes = True
 
-                    If nAction = EGxState.完工 Then
+                    If nAction = EGxState.Complete Then
                         ' Completion is confirmed here only when the global confirmation setting
                         ' is off. A failed confirmation sets ScanRes to False even though the row
                         ' was saved.
@@ -449,7 +449,7 @@ Class App_DORTATIX
                                 dictSaveOne("FQtyLP") = mxLast.FQtyLP
                                 DBGridUtil.SetGridRowData(pStep.vsContent, IX, dictSaveOne)
                                 If refreshStartPause Then
-                                    parent.RefreshData(EGxState.Unknown)
+                                    parent.RefreshData(EGxState.None)
                                 End If
                             Else
                                 ScanRes = False
@@ -457,7 +457,7 @@ Class App_DORTATIX
                         End If
                     Else
                         If refreshStartPause Then
-                            parent.RefreshData(EGxState.Unknown)
+                            parent.RefreshData(EGxState.None)
 
                             ' After the general refresh, an older uncompleted row of the same
                             ' record triggers a refresh for its action as well.
@@ -466,7 +466,7 @@ Class App_DORTATIX
                                 parent.RefreshData(timeStartLast.FAction)
                             End If
                         End If
-                        If nAction = EGxState.开工 Then
+                        If nAction = EGxState.Start Then
                             parent.ReStartTimer_OfficeWork(True)
                         End If
                         PlayWavSound(PlayWavTag.铃)
@@ -549,7 +549,7 @@ Class App_DORTATIX
         ' here because all matches share the prefix and have fixed-width digits.
         Dim strSql As String = $"select max({NameOf(Tbl.T_GxTime.FSeqNoX)}) from {NameOf(Tbl.T_GxTime)} 
                                where FBillNo='{SqlText(bill99.FBillNo)}' and FEmpCode='{SqlText(gt.FEmpCode)}' and FGXCode='{SqlText(gt.FGXCode)}'
-                                 and FAction={CInt(EGxState.完工)} and isnull({NameOf(Tbl.T_GxTime.FInterIDRK)},0)=0
+                                 and FAction={CInt(EGxState.Complete)} and isnull({NameOf(Tbl.T_GxTime.FInterIDRK)},0)=0
                                  and {NameOf(Tbl.T_GxTime.FSeqNoX)} like '{SqlText(prefix)}{SqlText(minor)}[0-9][0-9][0-9]'"
 
         Dim FSeqNoX As String = MyEnv.oConn.ExecuteScalar(strSql)
@@ -644,7 +644,7 @@ Class App_DORTATIX
             Dim splitBuilder As New DBUtil.InsertBuilder("T_GxTime", oDict)
             splitBuilder.TxtM("fbillno", "FXLH", "Fname", "FModel")
             splitBuilder.Num(NameOf(Tbl.T_GxTime.FQtyLP), 0).Num(NameOf(Tbl.T_GxTime.JZFQTY), 0)
-            splitBuilder.Num(NameOf(Tbl.T_GxTime.FAction), CInt(EGxState.完工)).Time(NameOf(Tbl.T_GxTime.FActionTime))
+            splitBuilder.Num(NameOf(Tbl.T_GxTime.FAction), CInt(EGxState.Complete)).Time(NameOf(Tbl.T_GxTime.FActionTime))
             splitBuilder.TxtM(NameOf(Tbl.T_GxTime.FEmpCode), NameOf(Tbl.T_GxTime.FGXCode))
 
             splitBuilder.Num(NameOf(Tbl.T_GxTime.FIDWG), qzx)

@@ -148,7 +148,7 @@ Inherits SubFunc
     ''' RptInitData_After must have run first, because it creates mnuBuildStartFSeqNo.
     ''' </summary>
     Public Function ScanSaveOne_CheckFActionBefore(ByVal FClassTypeID As Integer, _step As frmBillJXCEntryDTZT.EntryStep, timeItem As Tbl.T_GxTime, ByVal t_item As Tbl.T_GxTime) As Tbl.T_GxTime
-        If mnuBuildStartFSeqNo.Checked AndAlso _step.FAction = EGxState.启动 AndAlso parent.cmb_gx.SelectedIndex = 0 AndAlso parent.txt_FSeqNo.Visible Then
+        If mnuBuildStartFSeqNo.Checked AndAlso _step.FAction = EGxState.Start AndAlso parent.cmb_gx.SelectedIndex = 0 AndAlso parent.txt_FSeqNo.Visible Then
             Dim selItem = CType(parent.cmb_gx.SelectedItem, Item(Of String))
             If timeItem.FGXCode = selItem.Value Then
                 ' When the open record is also a start, a new sequence number is issued instead of
@@ -156,7 +156,7 @@ Inherits SubFunc
                 ' uncompleted records for the same machine, bill, employee, process and subgroup,
                 ' or 1 if there are none or the value is not numeric. For example, existing
                 ' numbers 1 and 2 give 3.
-                If t_item IsNot Nothing AndAlso t_item.FAction = EGxState.启动 Then
+                If t_item IsNot Nothing AndAlso t_item.FAction = EGxState.Start Then
                     timeItem.FSeqNo = 1
                     Dim t As New Tbl.T_GxTime(timeItem.FJTNumber, timeItem.FBillNo, timeItem.FEmpCode, timeItem.FGXCode, timeItem.FSubGroup, Nothing)
                     Dim sql = $"select max(FSeqNo) from T_GxTime where {t.GetWhere_Uncompleted()}"
@@ -435,7 +435,7 @@ Inherits SubFunc
         ' list. kai then appends each of those processes as an extra pickable row that has no FID.
         t_Emp = New Tbl.T_Emp(0, FEmpCode, False)
         If t_Emp.LoadOne Then
-            If FAction = EGxState.启动 Then
+            If FAction = EGxState.Start Then
                 Dim vGxCode = t_Emp.FGXCode
                 If Not String.IsNullOrEmpty(vGxCode) Then
                     Dim s = vGxCode.Split(CChar(","))
@@ -570,7 +570,7 @@ Inherits SubFunc
 
                         If timeItem.FJTNumber Is Nothing Then timeItem.FJTNumber = t_Emp.FJTNumber
                         timeItem.FJTNumber = pStep.Check_Emp_Next_FJTNumber(timeItem.FEmpCode, timeItem.FJTNumber, FAction)
-                        If FAction = EGxState.完工 Then
+                        If FAction = EGxState.Complete Then
                             ' The check warns that an actual time under 36 seconds is not counted
                             ' as work time.
                             Dim saveZeroItem = timeItem.IsZeroHour_GxHour_FHourSJ(GetDBDateTime(MyEnv.oConn))
@@ -588,7 +588,7 @@ Inherits SubFunc
                             ' first selected row when one is present. Otherwise it takes the plan
                             ' minus the quantity already moved, floored at 0. For example, plan 100
                             ' and moved 30 give 70; moved 120 gives 0.
-                            If FAction = EGxState.启动 Then
+                            If FAction = EGxState.Start Then
                                 If aaa IsNot Nothing AndAlso aaa.List.Count > 0 AndAlso aaa.List(0).Dict("JZFQTY").ToString <> "" Then
                                     FQtyLP = aaa.List(0).Dbl("JZFQTY") '上道工是()完成数
                                 Else
@@ -632,7 +632,7 @@ Inherits SubFunc
                             If billNo = "" Then Continue For
                             Dim new_Dict = pStep._SaveOne(pStep.vsContent, Nothing, In_FQtyLP, sbillno, timeItem, t_Emp, o.Gx.FGXName, timeItem.FEntryText3, billNo, FQtyLP, FActionTime, vRow, presetValue)
                             ScanRes = True
-                            If FAction = EGxState.完工 Then
+                            If FAction = EGxState.Complete Then
                                 ' When FGxTimeCompletedConfirm is set, no confirmation is made
                                 ' here. Otherwise a successful confirmation writes its detail FID
                                 ' as FIDWG into the grid row, and a failed one sets ScanRes to
@@ -656,7 +656,7 @@ Inherits SubFunc
                                     If tUncompleted IsNot Nothing Then parent.RefreshData(tUncompleted.FAction)
                                 End If
                                 ' Only a start restarts the office-work timer.
-                                If FAction = EGxState.启动 Then parent.ReStartTimer_OfficeWork(True)
+                                If FAction = EGxState.Start Then parent.ReStartTimer_OfficeWork(True)
                                 modPubFunc.PlayWavSound(1)
                             End If
                             parent.txt_FQtyLP3.Text = CStr(In_FQtyLP)
@@ -704,7 +704,7 @@ Inherits SubFunc
 
                             If timeItem.FJTNumber Is Nothing Then timeItem.FJTNumber = t_Emp.FJTNumber
                             timeItem.FJTNumber = pStep.Check_Emp_Next_FJTNumber(timeItem.FEmpCode, timeItem.FJTNumber, FAction)
-                            If FAction = EGxState.完工 Then
+                            If FAction = EGxState.Complete Then
                                 Dim saveZeroItem = timeItem.IsZeroHour_GxHour_FHourSJ(FActionTime)
                                 If saveZeroItem Then
                                     Toast.ShowWarning("实际工时低于36秒将不统计工时", 4000, True)
@@ -718,7 +718,7 @@ Inherits SubFunc
 
                                 ' On a start, the quantity comes from the flow detail's FQtyLP for
                                 ' this process.
-                                If FAction = EGxState.启动 Then FQtyLP = Tbl.ICMakeFlowEntryMX.Get_FQtyLP(m.FInterID, timeItem.FGXCode) '上道工是()完成数
+                                If FAction = EGxState.Start Then FQtyLP = Tbl.ICMakeFlowEntryMX.Get_FQtyLP(m.FInterID, timeItem.FGXCode) '上道工是()完成数
                             Else
                                 FQtyLP = Math.Max(o.FQtyJH - o.FQtyLP, 0) '注射单分录流转数少于计划数时，数量默认值取计划数和流转数的差值；否则取0
                             End If
@@ -733,7 +733,7 @@ Inherits SubFunc
 
                             new_Dict = pStep._SaveOne(pStep.vsContent, Nothing, JZFQty, Nothing, timeItem, t_Emp, o.Gx.FGXName, timeItem.FEntryText3, billNo, FQtyLP, FActionTime, vRow, presetValue)
                             ScanRes = True
-                            If FAction = EGxState.完工 Then
+                            If FAction = EGxState.Complete Then
                                 If Tbl.T_GxTime.FGxTimeCompletedConfirm Then
                                 Else
                                     Dim entryMX = pStep.ConfirmCompleted(o, timeItem, timeItem.FJTNumber, timeItem.FEntryText3, FActionTime, presetValue, -1)
@@ -752,7 +752,7 @@ Inherits SubFunc
                                     Dim tUncompleted As Tbl.T_GxTime = timeItem.GetPrevLast_Uncompleted(new_Dict.Int("FID"))
                                     If tUncompleted IsNot Nothing Then parent.RefreshData(tUncompleted.FAction)
                                 End If
-                                If FAction = EGxState.启动 Then parent.ReStartTimer_OfficeWork(True)
+                                If FAction = EGxState.Start Then parent.ReStartTimer_OfficeWork(True)
                                 modPubFunc.PlayWavSound(1)
                             End If
                         End If

@@ -1,21 +1,6 @@
 Partial Friend Class frmBillJXCEntryDTZT
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' The form's three step panels, numbered as the t_gxtime actions they list. None is no panel
-    ''' (an empty grid name, a state not yet picked).
-    ''' </summary>
-    Friend Enum EGxState
-        None = 0
-        Unknown = 0
-        Start = 1
-        Pause = 2
-        Complete = 3
-        FAction_1 = 1
-        FAction_2 = 2
-        FAction_3 = 3
-    End Enum
-
     Partial Friend Class EntryStep
         ''' <summary>
         ''' The action that saves a scanned bill: a start. Hooks compare it with FAction.

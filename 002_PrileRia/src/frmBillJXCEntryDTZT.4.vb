@@ -111,7 +111,7 @@ Partial Friend Class frmBillJXCEntryDTZT
                 End If
                 SaveSetting(My.Application.Info.AssemblyName, Me.Name, CStr(m_FClassTypeID) & "ps", CompanyName)
             Case mnurefresh.Name
-                RefreshData(EGxState.start)
+                RefreshData(EGxState.Start)
             Case mnuexport.Name
                 ' Export and import rights are checked per class type. Note setup and preview are
                 ' checked under "tblupd" instead.
@@ -199,7 +199,7 @@ MExit:
         Panel_dateRight.Left += moveWidth * 2
     End Sub
 
-    Private Sub PreviewBill(Optional state As EGxState = EGxState.start)
+    Private Sub PreviewBill(Optional state As EGxState = EGxState.Start)
         Dim vsCurrent = GetCurrent_vsContent(state)
         If vsCurrent Is Nothing Then Return
         ' Printing needs at least one data row in the start grid.
@@ -222,7 +222,7 @@ MExit:
         oNotePrint.PrintBill(False)
     End Sub
 
-    Private Sub SetNoteRptFilter(Optional state As EGxState = EGxState.start)
+    Private Sub SetNoteRptFilter(Optional state As EGxState = EGxState.Start)
         On Error GoTo errHandle
         Dim Row As Integer
         Dim oDict As Dictionary = Nothing
@@ -297,7 +297,7 @@ mExit:
 
         ' In complete state the completion is cancelled before the row is deleted. The caller's
         ' hook always runs before either path.
-        If gxState = EGxState.complete Then
+        If gxState = EGxState.Complete Then
             If deleteBefore IsNot Nothing Then deleteBefore.Invoke(oDict)
 
             stepEnd.CancelComplete(vsContent3, oDict.Int("FID"), oDict.Int("FIDWG"))
@@ -511,20 +511,20 @@ mExit:
         RefreshData()
     End Sub
 
-    Public Sub RefreshData(Optional prevState As EGxState = EGxState.start)
+    Public Sub RefreshData(Optional prevState As EGxState = EGxState.Start)
         CheckSteps()
         gDictSysICProp.Item("FLastExeSql") = ""
 
         ' The default start value reloads only the first grid. Only a state not listed here
         ' reloads all three grids and runs the close-time check.
         Select Case prevState
-            Case EGxState.start
+            Case EGxState.Start
                 stepStart.LoadData()
 
-            Case EGxState.pause
+            Case EGxState.Pause
                 stepPause.LoadData()
 
-            Case EGxState.complete
+            Case EGxState.Complete
                 stepEnd.LoadData()
 
             Case Else
@@ -568,9 +568,9 @@ mExit:
             ' created.
             Dim disabledPauseStep As Boolean = Val(gDictSysICProp.Item("FGXTimeDisabledPauseStep")) = 1
 
-            stepStart = New EntryStep(Me, EGxState.start, vsContent, disabledPauseStep)
-            stepPause = New EntryStep(Me, EGxState.pause, vsContent2, disabledPauseStep)
-            stepEnd = New EntryStep(Me, EGxState.complete, vsContent3, disabledPauseStep)
+            stepStart = New EntryStep(Me, EGxState.Start, vsContent, disabledPauseStep)
+            stepPause = New EntryStep(Me, EGxState.Pause, vsContent2, disabledPauseStep)
+            stepEnd = New EntryStep(Me, EGxState.Complete, vsContent3, disabledPauseStep)
         End If
     End Sub
 

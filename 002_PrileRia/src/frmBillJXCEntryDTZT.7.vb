@@ -573,7 +573,7 @@ Partial Class frmBillJXCEntryDTZT
         ''' untrimmed.
         ''' </summary>
         Friend Function Check_Emp_Next_FJTNumber(FEmpCode As String, FJTNumber As String, FAction As Int32) As String
-            If String.IsNullOrEmpty(FJTNumber) Or Not FAction = EGxState.FAction_1 Then
+            If String.IsNullOrEmpty(FJTNumber) Or Not FAction = EGxState.Start Then
                 Return FJTNumber
             Else
                 Dim s_vec As String() = FJTNumber.Split(New Char() {","c})
@@ -644,30 +644,30 @@ Partial Class frmBillJXCEntryDTZT
                 End If
             End If
             Select Case FAction
-                Case EGxState.FAction_1
-                    If Not ret_HasUnCompleted Or FAction_HasUncompleted = EGxState.FAction_2 Then
+                Case EGxState.Start
+                    If Not ret_HasUnCompleted Or FAction_HasUncompleted = EGxState.Pause Then
                         Return True
-                    ElseIf FAction_HasUncompleted = EGxState.FAction_1 Then
+                    ElseIf FAction_HasUncompleted = EGxState.Start Then
                         msg = String.Format("工序流程{0} 工序{1} {2} 已经启动.", timeItem.FBillNo, FGXName, strInfo)
-                    ElseIf FAction_HasUncompleted = EGxState.FAction_3 Then
+                    ElseIf FAction_HasUncompleted = EGxState.Complete Then
                         msg = String.Format("工序流程{0} 工序{1} {2} 已经完工，需要检查数据.", timeItem.FBillNo, FGXName, strInfo)
                     End If
-                Case EGxState.FAction_2
-                    If FAction_HasUncompleted = EGxState.FAction_1 Then
+                Case EGxState.Pause
+                    If FAction_HasUncompleted = EGxState.Start Then
                         Return True
-                    ElseIf FAction_HasUncompleted = EGxState.FAction_2 Then
+                    ElseIf FAction_HasUncompleted = EGxState.Pause Then
                         msg = String.Format("工序流程{0} 工序{1} {2} 已经暂停.", timeItem.FBillNo, FGXName, strInfo)
                     ElseIf Not ret_HasUnCompleted Then
                         msg = String.Format("工序流程{0} 工序{1} {2} 未启动或已经完工.", timeItem.FBillNo, FGXName, strInfo)
-                    ElseIf FAction_HasUncompleted = EGxState.FAction_3 Then
+                    ElseIf FAction_HasUncompleted = EGxState.Complete Then
                         msg = String.Format("工序流程{0} 工序{1} {2} 已经完工，需要检查数据.", timeItem.FBillNo, FGXName, strInfo)
                     End If
-                Case EGxState.FAction_3
-                    If FAction_HasUncompleted = EGxState.FAction_1 Then
+                Case EGxState.Complete
+                    If FAction_HasUncompleted = EGxState.Start Then
                         Return True
-                    ElseIf FAction_HasUncompleted = EGxState.FAction_2 Then
+                    ElseIf FAction_HasUncompleted = EGxState.Pause Then
                         msg = String.Format("工序流程{0} 工序{1} {2} 是暂停状态，不能完工.", timeItem.FBillNo, FGXName, strInfo)
-                    ElseIf FAction_HasUncompleted = EGxState.FAction_3 Then
+                    ElseIf FAction_HasUncompleted = EGxState.Complete Then
                         msg = String.Format("工序流程{0} 工序{1} {2} 已经完工.", timeItem.FBillNo, FGXName, strInfo)
                     ElseIf Not ret_HasUnCompleted Then
                         msg = String.Format("工序流程{0} 工序{1} {2} 未启动或已经完工.", timeItem.FBillNo, FGXName, strInfo)

@@ -87,7 +87,7 @@ Partial Friend Class frmBillJXCEntryDTZT
     Private _rowSorter As BFO.DBGridUtil.RowSorter
 
     '<2> 记录 列表面板 当前选择的工位
-    Private _current_panel_index As frmBillJXCEntryDTZT.EGxState
+    Private _current_panel_index As EGxState
 
     ''' <summary>
     ''' The class itself is Friend, so Public here reaches no further than Friend would. The field

@@ -169,7 +169,7 @@ Namespace Tbl
         ''' insert reads flow and emp, so both must be set. The return value adds up the affected
         ''' rows of both statements.
         ''' </summary>
-        Friend Function UpdateOne(ByVal state As Tbl.EGxState) As Integer
+        Friend Function UpdateOne(ByVal state As EGxState) As Integer
             Dim sUpd As String
             Dim iNum As Integer
             Select Case state
@@ -216,7 +216,7 @@ Namespace Tbl
         ''' Starting clears both dates and every log row of the step. StartComplete clears only
         ''' FDateEd and the log rows with FAction 3.
         ''' </summary>
-        Friend Function UpdateOne_Clear(ByVal state As Tbl.EGxStateJJ) As Integer
+        Friend Function UpdateOne_Clear(ByVal state As EGxStateJJ) As Integer
             Dim sUpd As String
             Dim iNum As Integer
             Select Case state

@@ -289,9 +289,9 @@ Public Class T_GxTime
                 ' FHourYC sums FHour over every matched row, whatever its action, so it is not
                 ' limited to the paired intervals.
                 xH.FHourYC += m.FHour
-                If m.FAction = EGxState.En_OK Or m.FAction = EGxState.En_End Then
+                If m.FAction = EGxState.Pause Or m.FAction = EGxState.Complete Then
                     gxTime0 = m
-                ElseIf m.FAction = EGxState.En_Start And gxTime0 IsNot Nothing Then
+                ElseIf m.FAction = EGxState.Start And gxTime0 IsNot Nothing Then
                     gxd1 = m
                     Dim ts As TimeSpan = gxTime0.FActionTime.Subtract(gxd1.FActionTime)
                     xH.FHourSJ_Second += CDec(ts.TotalSeconds)
@@ -310,7 +310,7 @@ Public Class T_GxTime
     Friend Function GetCurrentStartItem() As T_GxTime
         ' Returns only FQtyJH and FJJR from the latest Start among the unfinished records, or
         ' Nothing when there is none.
-        Dim sql As String = String.Format("Select top 1 FQtyJH, FJJR from t_gxtime where {0} and FAction={1} order by FActionTime desc", GetWhere_Uncompleted, CInt(EGxState.En_Start))
+        Dim sql As String = String.Format("Select top 1 FQtyJH, FJJR from t_gxtime where {0} and FAction={1} order by FActionTime desc", GetWhere_Uncompleted, CInt(EGxState.Start))
         Using dr As System.Data.Common.DbDataReader = BFO.DBUtil.GetDataReader(GetDBConn, sql)
             Do While dr.Read
                 Dim it As New T_GxTime
@@ -334,7 +334,7 @@ Public Class T_GxTime
             If Not String.IsNullOrEmpty(FSubGroup) Then where &= String.Format(" and FSubGroup = '{0}'", SqlStr(FSubGroup))
             If Not String.IsNullOrEmpty(FSeqNo) Then where &= String.Format(" and FSeqNo = '{0}'", SqlStr(FSeqNo))
         End If
-        Dim sql As String = String.Format("Select top 1 FIDWG,FEntryText3 from t_gxtime where {0} and FAction={1} order by FActionTime desc", where, CInt(EGxState.En_End))
+        Dim sql As String = String.Format("Select top 1 FIDWG,FEntryText3 from t_gxtime where {0} and FAction={1} order by FActionTime desc", where, CInt(EGxState.Complete))
         Using dr As System.Data.Common.DbDataReader = BFO.DBUtil.GetDataReader(GetDBConn, sql)
             Do While dr.Read
                 Dim it As New T_GxTime
@@ -627,7 +627,7 @@ where aa.ABC <> 0"))
     End Function
 
     Public Shared Function GetList_FJTNumber_Emp_AlreadyStart_UnCompleted(FEmpCode As String) As List(Of String)
-        Dim FAction As Integer = EGxState.En_Start
+        Dim FAction As Integer = EGxState.Start
         ' Lists FJTNumber from this worker's latest-flagged Start records. Values are not
         ' deduplicated.
         Dim where0 As String = String.Format("select FJTNumber from t_gxtime where FEmpCode ='{0}' and FIDWG <= 0 and FAction = {1} and FIsLast = 1", SqlStr(FEmpCode), FAction)
