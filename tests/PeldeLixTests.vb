@@ -1,4 +1,4 @@
-' PeldeLix skin editor (jobs P1-P7), driven as the host drives it: AppPlugin.Show / ClientStartUp.
+' PeldeLix skin editor, driven as the host drives it: AppPlugin.Show / ClientStartUp.
 Imports System.IO
 Imports PeldeLix
 
@@ -75,7 +75,7 @@ Public Class PeldeLixTests
     End Function
 
     <Fact>
-    Public Sub P1_Open_lists_the_eleven_slots_and_previews_the_entered_row()
+    Public Sub Open_lists_the_eleven_slots_and_previews_the_entered_row()
         Dim bytes = File.ReadAllBytes(PngFile(Color.Red))
         env.oConn.ExecuteNonQuery("insert into t_attachfile(FTypeID,FInterID,FIndex,FName,FDesc,FFile) values(1,0,3,'a.png','',@p0)", bytes)
         Dim f = OpenEditor()
@@ -99,7 +99,7 @@ Public Class PeldeLixTests
     End Sub
 
     <Fact>
-    Public Sub P2_Import_png_stores_the_file_and_raises_the_version()
+    Public Sub Import_png_stores_the_file_and_raises_the_version()
         Dim f = OpenEditor()
         Import(f, 5, PngFile(Color.Blue))
         Assert.Equal(1L, env.oConn.ExecuteScalar("select count(*) from t_attachfile where FIndex=5 and FFile is not null"))
@@ -108,7 +108,7 @@ Public Class PeldeLixTests
     End Sub
 
     <Fact>
-    Public Sub P2_Import_ico_into_slot_2_writes_desktop_ico_and_the_shortcut()
+    Public Sub Import_ico_into_slot_2_writes_desktop_ico_and_the_shortcut()
         Dim f = OpenEditor()
         Import(f, 2, IcoFile())
         Dim ico = Path.Combine(My.Application.Info.DirectoryPath, "Themes", "desktop.ico")
@@ -118,7 +118,7 @@ Public Class PeldeLixTests
     End Sub
 
     <Fact>
-    Public Sub P3_Clear_deletes_the_file_and_keeps_the_empty_slot_and_the_version()
+    Public Sub Clear_deletes_the_file_and_keeps_the_empty_slot_and_the_version()
         Dim f = OpenEditor()
         Import(f, 3, PngFile(Color.Green))
         SelectSlot(f, 3)
@@ -129,7 +129,7 @@ Public Class PeldeLixTests
     End Sub
 
     <Fact>
-    Public Sub P4_Refresh_reloads_from_the_database_and_exit_closes()
+    Public Sub Refresh_reloads_from_the_database_and_exit_closes()
         Dim f = OpenEditor()
         env.oConn.ExecuteNonQuery("insert into t_attachfile(FTypeID,FInterID,FIndex,FName,FDesc) values(1,0,1,'v','5')")
         ClickTool(f, "mnurefresh")
@@ -140,7 +140,7 @@ Public Class PeldeLixTests
     End Sub
 
     <Fact>
-    Public Sub P5_Publish_raises_the_version_and_writes_the_theme_files()
+    Public Sub Publish_raises_the_version_and_writes_the_theme_files()
         Dim f = OpenEditor()
         Import(f, 3, PngFile(Color.Red))
         Import(f, 7, PngFile(Color.Blue))
@@ -158,7 +158,7 @@ Public Class PeldeLixTests
     End Sub
 
     <Fact>
-    Public Sub P6_Cancel_sets_version_0_deletes_every_theme_file_and_rebuilds_the_shortcut()
+    Public Sub Cancel_sets_version_0_deletes_every_theme_file_and_rebuilds_the_shortcut()
         Dim f = OpenEditor()
         Import(f, 3, PngFile(Color.Red))
         Import(f, 7, PngFile(Color.Blue))
@@ -171,7 +171,7 @@ Public Class PeldeLixTests
     End Sub
 
     <Fact>
-    Public Sub P7_Startup_sync_applies_a_published_version_only_when_it_differs()
+    Public Sub Startup_sync_applies_a_published_version_only_when_it_differs()
         env.oConn.ExecuteNonQuery("insert into t_attachfile(FTypeID,FInterID,FIndex,FName,FDesc) values(1,0,1,'v','4')")
         env.oConn.ExecuteNonQuery("insert into t_attachfile(FTypeID,FInterID,FIndex,FName,FDesc,FFile) values(1,0,4,'l.png','',@p0)", File.ReadAllBytes(PngFile(Color.Red)))
         SaveSetting("PeldeLix", "FrmSkin", "SkinVersion", "4")
