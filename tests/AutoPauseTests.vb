@@ -1,4 +1,4 @@
-' Issue 10: the auto-pause form 正班下班自动暂停未完成工序 (entry RptExtend → FrmAutoPause), job A1,
+' The auto-pause form 正班下班自动暂停未完成工序 (entry RptExtend → FrmAutoPause),
 ' and the shift rules of modWorkTime it rests on (driven by the functions' own date parameters).
 Imports PrileRia
 
@@ -38,7 +38,7 @@ Public Class AutoPauseTests
     Private Const DayNightEnd As String = "12:00,17:00,20:00|23:30,4:00,7:30"
 
     <Fact>
-    Public Sub A1_at_closing_time_every_running_step_is_paused()
+    Public Sub At_closing_time_every_running_step_is_paused()
         Dim n = Date.Now
         Dim f = OpenAutoPause(n.AddMinutes(-30).ToString("H:mm"), n.AddMinutes(30).ToString("H:mm"), "1")
         AddSheet(m_Env, "LC001", AddItem(m_Env, "P01", "产品一"), 100, AddStep(m_Env, "GX01", "切割"), AddStep(m_Env, "GX02", "焊接"))

@@ -1,4 +1,4 @@
-' Issue 8: the HB scan form (frmBillJXCEntryDTHB), as Rpt28501 opens it when the host's extension
+' The HB scan form (frmBillJXCEntryDTHB), as Rpt28501 opens it when the host's extension
 ' object is App_HB: employee-code and serial scanning, cancel and delete, the defect-reason picker,
 ' refresh and the relay menu.
 Public Class HbTests
@@ -65,7 +65,7 @@ Public Class HbTests
     End Sub
 
     <Fact>
-    Public Sub B1_opens_with_leader_and_finds_the_sheet_of_an_order_with_the_step_price()
+    Public Sub Opens_with_leader_and_finds_the_sheet_of_an_order_with_the_step_price()
         Dim f = OpenHB()
         Assert.Equal("E01", Ctl(Of TextBox)(f, "txtEmpCode").Text)
         Assert.Equal("administrator", Ctl(Of Label)(f, "lbl_EmpName").Text)
@@ -80,7 +80,7 @@ Public Class HbTests
     End Function
 
     <Fact>
-    Public Sub B2_worker_code_scan_starts_pauses_and_completes()
+    Public Sub Worker_code_scan_starts_pauses_and_completes()
         env.oConn.ExecuteNonQuery("update t_emp set FJTNumber='JT7' where FNumber='W01'")
         Dim f = OpenHB()
         Dim box = Ctl(Of TextBox)(f, "txtscan")
@@ -97,7 +97,7 @@ Public Class HbTests
     End Sub
 
     <Fact>
-    Public Sub B3_serial_scan_books_a_good_piece_and_Button1_a_defective_one()
+    Public Sub Serial_scan_books_a_good_piece_and_Button1_a_defective_one()
         Dim f = OpenHB()
         Scan(Ctl(Of TextBox)(f, "txtscan2"), "LBL@SN001")
         Assert.Equal(1, Count("select count(*) from ICMakeFlowEntryMX where FInterID=@p0 and FXLH='SN001' and FQtyLP=1", sheetId))
@@ -130,7 +130,7 @@ Public Class HbTests
     End Sub
 
     <Fact>
-    Public Sub B4_run_ticked_rows_cancel_a_row_and_delete_serials()
+    Public Sub Run_ticked_rows_cancel_a_row_and_delete_serials()
         Dim f = OpenHB()
         Dim box = Ctl(Of TextBox)(f, "txtscan")
         Radio(f, "RadioButton3") : Scan(box, "W01") : Scan(box, "W02")
@@ -194,7 +194,7 @@ Public Class HbTests
     End Sub
 
     <Fact>
-    Public Sub B5_defect_reason_picker_refresh_and_auto_refresh()
+    Public Sub Defect_reason_picker_refresh_and_auto_refresh()
         env.oConn.ExecuteNonQuery("insert into t_item(FItemID,FItemClassID,FNumber,FName,FDetail) values(@p0,4,'GX01','装配',1)", StepId)
         env.oConn.ExecuteNonQuery("insert into t_itemwb(FItemID,FItemClassID,FName) values(@p0,4,'划伤')", StepId)
         Dim f = OpenHB()
@@ -250,7 +250,7 @@ Public Class HbTests
     End Function
 
     <Fact>
-    Public Sub B5_relay_menu_opens_the_port_and_sends_the_board_frames()
+    Public Sub Relay_menu_opens_the_port_and_sends_the_board_frames()
         Using board As New Host.RelayBoard(RelayPort)
             Frames(0) ' what earlier runs logged is passed over
             Dim spare As New Host.RelayBoard(SparePort)

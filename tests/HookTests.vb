@@ -1,4 +1,4 @@
-' Customer hooks (issue 7, jobs H1-H7): the scan form opened by the host with a customer selected
+' Customer hooks: the scan form opened by the host with a customer selected
 ' (the host's extension answers TOPExSubFunc = PrileRia.App_<customer>), driven by scans and clicks.
 Public Class HookTests
     Implements IDisposable
@@ -112,10 +112,10 @@ Public Class HookTests
         Return AddSheet(env, bill, AddItem(env, "CP1", "产品"), qty, ids)
     End Function
 
-    ' ---------- H7 App_YM, App_EVROBEX ----------
+    ' ---------- App_YM, App_EVROBEX ----------
 
     <Fact>
-    Public Sub H7_YM_and_EVROBEX_scan_start_as_with_no_hook()
+    Public Sub YM_and_EVROBEX_scan_start_as_with_no_hook()
         For Each c In {"App_YM", "App_EVROBEX"}
             Init(c, "GX.001")
             Sheet("MKFL001", 10, "车")
@@ -127,10 +127,10 @@ Public Class HookTests
         Next
     End Sub
 
-    ' ---------- H1 App_BelneNor ----------
+    ' ---------- App_BelneNor ----------
 
     <Fact>
-    Public Sub H1_BelneNor_start_asks_on_remaining_quantity_and_saves_on_yes()
+    Public Sub BelneNor_start_asks_on_remaining_quantity_and_saves_on_yes()
         Init("App_BelneNor", "GX.001", "JT1")
         Sheet("MKFL001", 10, "车")
         Dim f = Open()
@@ -141,7 +141,7 @@ Public Class HookTests
     End Sub
 
     <Fact>
-    Public Sub H1_BelneNor_No_on_remaining_quantity_stops_the_start()
+    Public Sub BelneNor_No_on_remaining_quantity_stops_the_start()
         Init("App_BelneNor", "GX.001", "JT1")
         Sheet("MKFL001", 10, "车")
         Dim f = Open()
@@ -151,7 +151,7 @@ Public Class HookTests
     End Sub
 
     <Fact>
-    Public Sub H1_BelneNor_refuses_a_machine_busy_on_another_sheet()
+    Public Sub BelneNor_refuses_a_machine_busy_on_another_sheet()
         Init("App_BelneNor", "GX.001", "JT1")
         Sheet("MKFL001", 10, "车")
         Dim f = Open()
@@ -166,10 +166,10 @@ Public Class HookTests
         Assert.Equal(0, Count("t_gxtime where FBillNo='MKFL001'"))
     End Sub
 
-    ' ---------- H3 App_DORTATIX ----------
+    ' ---------- App_DORTATIX ----------
 
     <Fact>
-    Public Sub H3_DORTATIX_serial_scan_starts_and_completes_one_piece()
+    Public Sub DORTATIX_serial_scan_starts_and_completes_one_piece()
         Init("App_DORTATIX", "GX.001")
         Dim id = Sheet("MKFL001", 10, "车")
         Dim f = Open()
@@ -183,7 +183,7 @@ Public Class HookTests
     End Sub
 
     <Fact>
-    Public Sub H3_DORTATIX_quick_completion_from_the_start_grid_checks_the_step_of_the_form()
+    Public Sub DORTATIX_quick_completion_from_the_start_grid_checks_the_step_of_the_form()
         Init("App_DORTATIX", "GX.001")
         Sheet("MKFL001", 10, "车")
         ' every piece of the step is done already
@@ -202,7 +202,7 @@ Public Class HookTests
     End Sub
 
     <Fact>
-    Public Sub H3_DORTATIX_refuses_a_sheet_scan_on_a_sheet_with_serials()
+    Public Sub DORTATIX_refuses_a_sheet_scan_on_a_sheet_with_serials()
         Init("App_DORTATIX", "GX.001")
         Dim id = Sheet("MKFL001", 10, "车")
         Dim f = Open()
@@ -214,7 +214,7 @@ Public Class HookTests
     End Sub
 
     <Fact>
-    Public Sub H3_DORTATIX_packing_numbers_boxes_by_the_items_box_size()
+    Public Sub DORTATIX_packing_numbers_boxes_by_the_items_box_size()
         Init("App_DORTATIX", "GX.001,GX.002")
         Dim id = Sheet("MKFL001", 10, "车", "包装")
         env.oConn.ExecuteNonQuery("update ICMakeFlow set FUPC='PO1'")
@@ -234,7 +234,7 @@ Public Class HookTests
     End Sub
 
     <Fact>
-    Public Sub H3_DORTATIX_serial_needs_the_previous_step_done()
+    Public Sub DORTATIX_serial_needs_the_previous_step_done()
         Init("App_DORTATIX", "GX.001,GX.002")
         Dim id = Sheet("MKFL001", 10, "车", "包装")
         env.oConn.ExecuteNonQuery("insert into ICStockBillEntryLotNo(FInterID,FEntryID,FItemID,FTxt2,FTranType) values(@p0,0,0,'SN001',99)", id)
@@ -244,7 +244,7 @@ Public Class HookTests
     End Sub
 
     <Fact>
-    Public Sub H6_SOLNONIX_material_check_marks_scanned_feeders_and_locks_on_a_miss()
+    Public Sub SOLNONIX_material_check_marks_scanned_feeders_and_locks_on_a_miss()
         Init("App_SOLNONIX", "GX.001")
         Sheet("MKFL001", 10, "贴片")
         AddItem(env, "M001", "锡膏")
@@ -280,10 +280,10 @@ Public Class HookTests
         Assert.Equal(1, CInt(Value("select FTPStatus from XRXFDLog")))
     End Sub
 
-    ' ---------- H5 App_PRINETO ----------
+    ' ---------- App_PRINETO ----------
 
     <Fact>
-    Public Sub H5_PRINETO_start_takes_the_employees_free_machine()
+    Public Sub PRINETO_start_takes_the_employees_free_machine()
         Init("App_PRINETO", "GX.008", "JT1,JT2")
         Sheet("MKFL001", 10, "a", "b", "c", "d", "e", "f", "g", "修整")
         Dim f = Open()
@@ -296,10 +296,10 @@ Public Class HookTests
         Assert.Equal(6, CInt(Value("select FQtyJH from t_gxtime where FBillNo='MKFL001' and FAction=1")))
     End Sub
 
-    ' ---------- H6 App_SOLNONIX ----------
+    ' ---------- App_SOLNONIX ----------
 
     <Fact>
-    Public Sub H6_SOLNONIX_start_at_placement_shows_material_check_and_refuses_a_second_start()
+    Public Sub SOLNONIX_start_at_placement_shows_material_check_and_refuses_a_second_start()
         Init("App_SOLNONIX", "GX.001")
         Sheet("MKFL001", 10, "贴片")
         Dim f = Open()
@@ -321,7 +321,7 @@ Public Class HookTests
     End Sub
 
     <Fact>
-    Public Sub H6_SOLNONIX_completion_at_placement_waits_for_every_material_scanned()
+    Public Sub SOLNONIX_completion_at_placement_waits_for_every_material_scanned()
         Init("App_SOLNONIX", "GX.001")
         Sheet("MKFL001", 10, "贴片")
         AddItem(env, "M001", "锡膏")
@@ -339,10 +339,10 @@ Public Class HookTests
         Assert.Equal(1, Count("t_gxtime where FAction=3 and FIDWG>0"))
     End Sub
 
-    ' ---------- H2 App_BelneNorSC2 ----------
+    ' ---------- App_BelneNorSC2 ----------
 
     <Fact>
-    Public Sub H2_BelneNorSC2_asks_the_password_on_employee_change()
+    Public Sub BelneNorSC2_asks_the_password_on_employee_change()
         Init("App_BelneNorSC2", "GX.001")
         env.oConn.ExecuteNonQuery("update t_emp set fmcode='123'")
         Host.HostEnv.CreateEntry("PrileRia.Rpt28501").Show(env)
@@ -358,7 +358,7 @@ Public Class HookTests
     End Sub
 
     <Fact>
-    Public Sub H2_BelneNorSC2_one_scan_step_completes_itself_and_notifies()
+    Public Sub BelneNorSC2_one_scan_step_completes_itself_and_notifies()
         Init("App_BelneNorSC2", "GX.001")
         Dim id = Sheet("MKFL001", 10, "完工申请", "包装")
         env.oConn.ExecuteNonQuery("update t_icitem set FGXOnlyOne=1 where FNumber='GX.001'")
@@ -375,7 +375,7 @@ Public Class HookTests
     End Sub
 
     <Fact>
-    Public Sub H2_BelneNorSC2_completion_application_of_a_plan_without_material_is_refused()
+    Public Sub BelneNorSC2_completion_application_of_a_plan_without_material_is_refused()
         Init("App_BelneNorSC2", "GX.001")
         Sheet("MKFL001", 10, "完工申请", "包装")
         env.oConn.ExecuteNonQuery("update t_icitem set FGXOnlyOne=1 where FNumber='GX.001'")
@@ -388,7 +388,7 @@ Public Class HookTests
     End Sub
 
     <Fact>
-    Public Sub H2_BelneNorSC2_top_up_step_records_the_material_in_frmApp_BelneNorSC2()
+    Public Sub BelneNorSC2_top_up_step_records_the_material_in_frmApp_BelneNorSC2()
         Init("App_BelneNorSC2", "GX.001")
         Sheet("MKFL001", 10, "补料", "包装")
         env.oConn.ExecuteNonQuery("update t_icitem set FGXOnlyOne=1 where FNumber='GX.001'")
@@ -411,7 +411,7 @@ Public Class HookTests
     End Sub
 
     <Fact>
-    Public Sub H2_BelneNorSC2_issue_step_records_the_shortage_of_the_entered_rows_only()
+    Public Sub BelneNorSC2_issue_step_records_the_shortage_of_the_entered_rows_only()
         Init("App_BelneNorSC2", "GX.001")
         Sheet("MKFL001", 10, "发料", "包装")
         env.oConn.ExecuteNonQuery("update t_icitem set FGXOnlyOne=1 where FNumber='GX.001'")
@@ -431,10 +431,10 @@ Public Class HookTests
         Assert.Equal(1, Count("t_ZTQLBLLog"))
     End Sub
 
-    ' ---------- H4 App_LJ ----------
+    ' ---------- App_LJ ----------
 
     <Fact>
-    Public Sub H4_LJ_completion_at_CNC_in_asks_frmApp_LJ_and_cancel_stops_it()
+    Public Sub LJ_completion_at_CNC_in_asks_frmApp_LJ_and_cancel_stops_it()
         Init("App_LJ", "GX.001")
         Sheet("MKFL001", 10, "CNC入库")
         Dim f = Open()
@@ -450,10 +450,10 @@ Public Class HookTests
         Assert.Equal(1, Count("ICMakeFlowEntryMX"))
     End Sub
 
-    ' ---------- H5 App_PRINETO: completion ----------
+    ' ---------- App_PRINETO: completion ----------
 
     <Fact>
-    Public Sub H5_PRINETO_completion_confirms_the_flow_entry()
+    Public Sub PRINETO_completion_confirms_the_flow_entry()
         Init("App_PRINETO", "GX.008")
         Dim id = Sheet("MKFL001", 10, "a", "b", "c", "d", "e", "f", "g", "修整")
         Dim f = Open()
@@ -464,7 +464,7 @@ Public Class HookTests
     End Sub
 
     <Fact>
-    Public Sub H5_PRINETO_inspection_completion_shows_the_discharge_panel_and_update_stores_it()
+    Public Sub PRINETO_inspection_completion_shows_the_discharge_panel_and_update_stores_it()
         Init("App_PRINETO", "GX.001")
         Dim id = Sheet("MKFL001", 10, "检验")
         Dim f = Open()
@@ -482,7 +482,7 @@ Public Class HookTests
     End Sub
 
     <Fact>
-    Public Sub H5_PRINETO_step_change_names_the_previous_steps_of_the_chosen_step()
+    Public Sub PRINETO_step_change_names_the_previous_steps_of_the_chosen_step()
         Init("App_PRINETO", "GX.001,GX.002")
         Sheet("MKFL001", 10, "注射", "摆舟")
         env.oConn.ExecuteNonQuery("update t_icitem set FModel='注射' where FNumber='GX.002'")
@@ -494,7 +494,7 @@ Public Class HookTests
     End Sub
 
     <Fact>
-    Public Sub H5_PRINETO_batch_start_takes_date_and_note_from_FrmBatchInput()
+    Public Sub PRINETO_batch_start_takes_date_and_note_from_FrmBatchInput()
         Init("App_PRINETO", "GX.008")
         Sheet("MKFL001", 10, "a", "b", "c", "d", "e", "f", "g", "修整")
         Dim f = Open()
@@ -516,7 +516,7 @@ Public Class HookTests
     End Sub
 
     <Fact>
-    Public Sub H5_PRINETO_debinding_start_lists_the_boat_loading_transfers_in_subgroup_mode()
+    Public Sub PRINETO_debinding_start_lists_the_boat_loading_transfers_in_subgroup_mode()
         Init("App_PRINETO", "GX.002")
         env.oDictSysICProp("FGXTimeOneBillNoToMulti") = "1"
         Sheet("MKFL001", 10, "摆舟", "催化脱脂")
@@ -531,7 +531,7 @@ Public Class HookTests
     End Sub
 
     <Fact>
-    Public Sub H5_PRINETO_sintering_start_after_the_previous_step_plans_what_is_left()
+    Public Sub PRINETO_sintering_start_after_the_previous_step_plans_what_is_left()
         Init("App_PRINETO", "GX.005")
         Sheet("MKFL001", 10, "注射", "摆舟", "催化脱脂", "热脱脂", "烧结")
         env.oConn.ExecuteNonQuery("update ICMakeFlowEntry set FQtyLP=3 where FEntryID=5")
@@ -544,7 +544,7 @@ Public Class HookTests
     End Sub
 
     <Fact>
-    Public Sub H5_PRINETO_boat_loading_start_with_no_finished_injection_offers_the_employees_steps()
+    Public Sub PRINETO_boat_loading_start_with_no_finished_injection_offers_the_employees_steps()
         Init("App_PRINETO", "GX.002")
         env.oDictSysICProp("FGXTimeOneBillNoToMulti") = "1"
         Sheet("MKFL001", 10, "注射", "摆舟")
@@ -557,7 +557,7 @@ Public Class HookTests
     End Sub
 
     <Fact>
-    Public Sub H5_PRINETO_boat_loading_start_offers_the_transfer_orders_and_the_employees_steps()
+    Public Sub PRINETO_boat_loading_start_offers_the_transfer_orders_and_the_employees_steps()
         Init("App_PRINETO", "GX.002")
         env.oDictSysICProp("FGXTimeOneBillNoToMulti") = "1"
         Sheet("MKFL001", 10, "注射", "摆舟")

@@ -1,4 +1,4 @@
-' Piece-work form frmBillJXCEntryDTJJ (jobs J1-J3), opened as the host opens it: PrileRia.Rpt28503.
+' Piece-work form frmBillJXCEntryDTJJ, opened as the host opens it: PrileRia.Rpt28503.
 ' Rows of ICMakeFlowEntryMX are assigned to a worker by name (FEntryText2); FDateSt / FDateEd mark
 ' the start and the completion.
 Public Class JjTests
@@ -78,7 +78,7 @@ Public Class JjTests
     End Function
 
     <Fact>
-    Public Sub J1_employee_lists_and_detail_of_the_clicked_sheet()
+    Public Sub Employee_lists_and_detail_of_the_clicked_sheet()
         AddRow("LC001", "GX1", "张三")
         AddRow("", "GX2", "张三", Now)
         AddRow("", "GX3", "李四")
@@ -92,7 +92,7 @@ Public Class JjTests
     End Sub
 
     <Fact>
-    Public Sub J2_start_complete_with_quantities_and_clear()
+    Public Sub Start_complete_with_quantities_and_clear()
         Dim id = AddRow("LC001", "GX1", "张三")
         Dim f = Open()
         ClickRow(Grid(f, "vsContentNotStart"), 0)
@@ -122,7 +122,7 @@ Public Class JjTests
     End Sub
 
     <Fact>
-    Public Sub J3_export_grid_settings_and_template_print()
+    Public Sub Export_grid_settings_and_template_print()
         Dim id = AddRow("LC001", "GX1", "张三")
         Dim f = Open()
         ClickRow(Grid(f, "vsContentNotStart"), 0)

@@ -1,4 +1,4 @@
-' Issue 10: the daily report 工序日报表 (entries Rpt28502 / Rpt28002 → frmListRpt28002), jobs R1-R3.
+' The daily report 工序日报表 (entries Rpt28502 / Rpt28002 → frmListRpt28002).
 Public Class ReportTests
     Implements IDisposable
 
@@ -56,7 +56,7 @@ Public Class ReportTests
 
 
     <Fact>
-    Public Sub R1_filter_refresh_and_keyword_list_completed_steps_with_a_totals_row()
+    Public Sub Filter_refresh_and_keyword_list_completed_steps_with_a_totals_row()
         Dim f = OpenReport()
         Assert.Equal({"", "", "", "合计"}, Column(f, "FQY"))
         Assert.Equal({50.0, 40, 30, 120}, Sums(f))
@@ -117,7 +117,7 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub R2_header_double_click_sorts_and_subtotals_by_that_column()
+    Public Sub Header_double_click_sorts_and_subtotals_by_that_column()
         Dim f = OpenReport()
         HeaderOption(f, "FQtyLP", "0")
         Assert.Equal({30.0, 40, 50, 120}, Sums(f))
@@ -144,7 +144,7 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub R3_export_grid_settings_template_print_F2_and_F6()
+    Public Sub Export_grid_settings_template_print_F2_and_F6()
         Dim f = OpenReport("PrileRia.Rpt28002")
         Dim g = Grid(f)
         Dim csv = IO.Path.Combine(IO.Path.GetTempPath, "rp10-report.csv")

@@ -1,5 +1,5 @@
-' Scan form frmBillJXCEntryDTZT, its edit panels, grid buttons, batch buttons, tasks and pickers
-' (issue 5, jobs Z6-Z11), opened as the host opens it: PrileRia.Rpt28501.
+' Scan form frmBillJXCEntryDTZT, its edit panels, grid buttons, batch buttons, tasks and pickers,
+' opened as the host opens it: PrileRia.Rpt28501.
 Public Class ZtEditTests
     Implements IDisposable
 
@@ -91,10 +91,10 @@ Public Class ZtEditTests
         AnswerDialog(Sub(d) d.DialogResult = DialogResult.Yes)
     End Sub
 
-    ' ---------- one test per job ----------
+    ' ---------- tests ----------
 
     <Fact>
-    Public Sub Z6_grid_click_fills_the_panel_and_update_saves_it()
+    Public Sub Grid_click_fills_the_panel_and_update_saves_it()
         Init()
         Dim fid = AddTime("MKFL001", "GX1", 2, minutesAgo:=5)
         Dim f = Open()
@@ -110,7 +110,7 @@ Public Class ZtEditTests
     End Sub
 
     <Fact>
-    Public Sub Z6_moving_a_start_to_another_subgroup_gives_its_old_group_back_its_pause()
+    Public Sub Moving_a_start_to_another_subgroup_gives_its_old_group_back_its_pause()
         Init()
         env.oDictSysICProp("FGXTimeOneBillNoToMulti") = "1"
         AddTime("MKFL001", "GX1", 1, minutesAgo:=60, isLast:=0)
@@ -131,7 +131,7 @@ Public Class ZtEditTests
     End Sub
 
     <Fact>
-    Public Sub Z6_delete_on_the_complete_grid_cancels_the_completion()
+    Public Sub Delete_on_the_complete_grid_cancels_the_completion()
         Init()
         Dim mx = AddCompleted()
         Dim f = Open()
@@ -148,7 +148,7 @@ Public Class ZtEditTests
     End Sub
 
     <Fact>
-    Public Sub Z6_grid_double_click_sorts_by_a_header_and_opens_a_row_flow_card_attachments()
+    Public Sub Grid_double_click_sorts_by_a_header_and_opens_a_row_flow_card_attachments()
         Init()
         AddTime("MKFL001", "GX1", 2, minutesAgo:=5)
         env.oConn.ExecuteNonQuery("insert into ICMakeFlow(FBillNo,FItemID,FQtyDD,FQtyTL) values('MKFL000',0,5,5)")
@@ -165,7 +165,7 @@ Public Class ZtEditTests
     End Sub
 
     <Fact>
-    Public Sub Z7_batch_pause_pauses_the_ticked_starts()
+    Public Sub Batch_pause_pauses_the_ticked_starts()
         Init()
         AddTime("MKFL001", "GX1", 1, minutesAgo:=20)
         env.oConn.ExecuteNonQuery("insert into ICMakeFlow(FBillNo,FItemID,FQtyDD,FQtyTL) values('MKFL002',0,5,5)")
@@ -185,7 +185,7 @@ Public Class ZtEditTests
     End Sub
 
     <Fact>
-    Public Sub Z8_dispatch_copies_the_start_to_the_chosen_machines()
+    Public Sub Dispatch_copies_the_start_to_the_chosen_machines()
         Init()
         env.oConn.ExecuteNonQuery("update t_emp set FJTNumber='JT1,JT2' where FNumber='E01'")
         Dim fid = AddTime("MKFL001", "GX1", 1)
@@ -204,7 +204,7 @@ Public Class ZtEditTests
     End Sub
 
     <Fact>
-    Public Sub Z8_quick_completion_through_the_quantity_dialog()
+    Public Sub Quick_completion_through_the_quantity_dialog()
         Init()
         AddTime("MKFL001", "GX1", 1, minutesAgo:=60, plan:=True)
         Dim f = Open()
@@ -222,7 +222,7 @@ Public Class ZtEditTests
     End Sub
 
     <Fact>
-    Public Sub Z9_repair_list_saves_the_reasons_and_restarts_the_chosen_items_on_the_repair_step()
+    Public Sub Repair_list_saves_the_reasons_and_restarts_the_chosen_items_on_the_repair_step()
         Init()
         env.oDictSysICProp("FGXFixTargetNumber") = "GX9"
         AddCompleted(qtyBLP:=2)
@@ -245,7 +245,7 @@ Public Class ZtEditTests
     End Sub
 
     <Fact>
-    Public Sub Z10_task_list_picks_a_task_and_change_hands_it_on()
+    Public Sub Task_list_picks_a_task_and_change_hands_it_on()
         Init()
         Dim mx = AddCompleted()
         env.oConn.ExecuteNonQuery("update ICMakeFlowEntryMX set FJSR='张三', FDateJS=NOW()")
@@ -263,7 +263,7 @@ Public Class ZtEditTests
     End Sub
 
     <Fact>
-    Public Sub Z11_pickers_fill_their_boxes_and_number_boxes_take_numbers_only()
+    Public Sub Pickers_fill_their_boxes_and_number_boxes_take_numbers_only()
         Init()
         Dim f = Open()
         Dim jt = Ctl(Of TextBox)(f, "txt_FJTNumber2")
@@ -283,7 +283,7 @@ Public Class ZtEditTests
         Assert.False(k5.Handled)
     End Sub
 
-    ' ---------- the rules the jobs rest on ----------
+    ' ---------- the rules the tests rest on ----------
 
     <Fact>
     Public Sub Cancel_of_a_completion_reopens_its_start_and_redoes_the_rollup()

@@ -1,4 +1,4 @@
-' Scan form frmBillJXCEntryDTZT, its menu (issue 6, jobs Z13-Z17), opened as the host opens it:
+' Scan form frmBillJXCEntryDTZT, its menu, opened as the host opens it:
 ' PrileRia.Rpt28501. Rows are put into t_gxtime / ICMakeFlowEntryMX directly; the scan flow is not needed.
 Public Class ZtMenuTests
     Implements IDisposable
@@ -118,10 +118,10 @@ Public Class ZtMenuTests
         Return If(IO.File.Exists(BFO.Log.FilePath), New IO.FileInfo(BFO.Log.FilePath).Length, 0)
     End Function
 
-    ' ---- Z13 export / import
+    ' ---- export / import
 
     <Fact>
-    Public Sub Z13_export_writes_the_grid_and_import_reads_a_file_back()
+    Public Sub Export_writes_the_grid_and_import_reads_a_file_back()
         Init()
         AddTime("GX1", 1)
         Dim f = Open()
@@ -140,10 +140,10 @@ Public Class ZtMenuTests
         Assert.Equal({"LC001", "LC009"}, Column(Grid(f, "vsContent"), "FBillNo"))
     End Sub
 
-    ' ---- Z14 template print
+    ' ---- template print
 
     <Fact>
-    Public Sub Z14_print_preview_and_setup_key_the_ticked_rows()
+    Public Sub Print_preview_and_setup_key_the_ticked_rows()
         Init()
         Dim a = AddTime("GX1", 1, minutesAgo:=40)
         AddTime("GX1", 1, minutesAgo:=30)
@@ -166,7 +166,7 @@ Public Class ZtMenuTests
     End Sub
 
     <Fact>
-    Public Sub Z14_split_print_keys_one_label_per_good_piece_and_skips_rows_without_completion()
+    Public Sub Split_print_keys_one_label_per_good_piece_and_skips_rows_without_completion()
         Init()
         Dim mx = AddMx("GX1", 3)
         Dim a = AddTime("GX1", 1, fidwg:=mx, minutesAgo:=40)
@@ -184,10 +184,10 @@ Public Class ZtMenuTests
         Assert.All(keys.Rows.Cast(Of DataRow), Sub(r) Assert.Equal(a, CInt(r("FID"))))
     End Sub
 
-    ' ---- Z15 grid settings
+    ' ---- grid settings
 
     <Fact>
-    Public Sub Z15_grid_settings_width_and_order_come_back_when_reopened()
+    Public Sub Grid_settings_width_and_order_come_back_when_reopened()
         Init()
         AddTime("GX1", 1)
         Dim loc = BFO.DBUtil.GetMDBConn("PrileRia.db")
@@ -236,10 +236,10 @@ Public Class ZtMenuTests
         End Try
     End Sub
 
-    ' ---- Z16 maintenance
+    ' ---- maintenance
 
     <Fact>
-    Public Sub Z16_repair_gives_a_completion_without_detail_its_detail()
+    Public Sub Repair_gives_a_completion_without_detail_its_detail()
         Init()
         Dim st = AddTime("GX1", 1, minutesAgo:=60, planned:=False)
         Dim done = AddTime("GX1", 3, minutesAgo:=0)
@@ -253,7 +253,7 @@ Public Class ZtMenuTests
     End Sub
 
     <Fact>
-    Public Sub Z16_recount_sets_the_hours_of_a_detail_from_its_scans()
+    Public Sub Recount_sets_the_hours_of_a_detail_from_its_scans()
         Init()
         Dim mx = AddMx("GX1", 10, hours:=5)
         AddTime("GX1", 1, fidwg:=mx, minutesAgo:=90)
@@ -264,7 +264,7 @@ Public Class ZtMenuTests
         Assert.Equal(1.5, Convert.ToDouble(Scalar("select FHourSJ from ICMakeFlowEntryMX where FID=@p0", mx)), 2)
     End Sub
 
-    ' ---- Z17 stock-in bill (customer App_DORTATIX)
+    ' ---- stock-in bill (customer App_DORTATIX)
 
     ''' <summary>
     ''' Box X001 of LC001 packed on step BZ (包装) with serials SN1..SNn (type 99 lot rows of the card),
@@ -290,7 +290,7 @@ Public Class ZtMenuTests
     End Function
 
     <Fact>
-    Public Sub Z17_stock_in_bill_takes_the_box_and_its_serials()
+    Public Sub Stock_in_bill_takes_the_box_and_its_serials()
         Init("App_DORTATIX", "BZ", "包装", "RK", "入库")
         Dim rk = AddBox(3)
         Dim f = OpenOnCompletion(rk)
@@ -308,7 +308,7 @@ Public Class ZtMenuTests
     End Sub
 
     <Fact>
-    Public Sub Z17_a_card_already_stocked_in_to_its_fed_quantity_gets_no_bill()
+    Public Sub A_card_already_stocked_in_to_its_fed_quantity_gets_no_bill()
         Init("App_DORTATIX", "BZ", "包装", "RK", "入库")
         Dim rk = AddBox(2)
         env.oConn.ExecuteNonQuery("insert into ICStockBill(FBillNo,FTranType,FClosed,FCancellation) values('RK0',2,0,0)")

@@ -1,4 +1,4 @@
-' Issue 4: the scan form frmBillJXCEntryDTZT as PrileRia.Rpt28501 (and Rpt28001) opens it with no
+' The scan form frmBillJXCEntryDTZT as PrileRia.Rpt28501 (and Rpt28001) opens it with no
 ' customer hook: open, employee, scan to start / pause / complete, filters, work-time status, and
 ' the rules these rest on.
 Imports AxFPUSpreadADO
@@ -119,9 +119,9 @@ Public Class ZtScanTests
     End Sub
 #End Region
 
-#Region "jobs"
+#Region "tests"
     <Fact>
-    Public Sub Z1_Rpt28501_opens_with_the_users_employee_lists_and_grids()
+    Public Sub Rpt28501_opens_with_the_users_employee_lists_and_grids()
         Setup()
         AddTime("MKFL0001", "E01", "G10", 1, ffptype:=1)
         AddTime("MKFL0001", "E01", "G20", 3, fidwg:=7)
@@ -140,7 +140,7 @@ Public Class ZtScanTests
     End Sub
 
     <Fact>
-    Public Sub Z2_Employee_by_Enter_and_by_picker_refills_the_combos()
+    Public Sub Employee_by_Enter_and_by_picker_refills_the_combos()
         Setup()
         Dim f = Open()
         Dim emp = Ctl(Of TextBox)(f, "txtEmpCode")
@@ -162,7 +162,7 @@ Public Class ZtScanTests
     End Sub
 
     <Fact>
-    Public Sub Z2_Leader_batch_mode_needs_authorisation_and_lists_the_linked_employees()
+    Public Sub Leader_batch_mode_needs_authorisation_and_lists_the_linked_employees()
         Setup()
         env.oConn.ExecuteNonQuery("insert into t_EmpLink(FEmpIDGL,FEmpID) select a.FItemID,b.FItemID from t_emp a, t_emp b where a.FNumber='E01' and b.FNumber='E02'")
         AddTime("MKFL0001", "E02", "G10", 1, ffptype:=1)
@@ -185,7 +185,7 @@ Public Class ZtScanTests
     End Sub
 
     <Fact>
-    Public Sub Z3_Scan_in_txtscan_starts_the_step()
+    Public Sub Scan_in_txtscan_starts_the_step()
         Setup()
         Dim f = Open()
         PickStep(f, 0)
@@ -203,7 +203,7 @@ Public Class ZtScanTests
     End Sub
 
     <Fact>
-    Public Sub Z4_Scan_in_txtscan2_pauses_the_started_step()
+    Public Sub Scan_in_txtscan2_pauses_the_started_step()
         Setup()
         Dim f = Open()
         PickStep(f, 0)
@@ -221,7 +221,7 @@ Public Class ZtScanTests
     End Sub
 
     <Fact>
-    Public Sub Z5_Scan_in_txtscan3_completes_with_detail_and_rollup()
+    Public Sub Scan_in_txtscan3_completes_with_detail_and_rollup()
         Setup()
         Dim f = Open()
         PickStep(f, 0)
@@ -237,7 +237,7 @@ Public Class ZtScanTests
     End Sub
 
     <Fact>
-    Public Sub Z5_Completing_the_configured_step_makes_the_stock_in_bill()
+    Public Sub Completing_the_configured_step_makes_the_stock_in_bill()
         Setup()
         env.oDictSysICProp("FGXSMOpenGXRKSGX") = "G20"
         env.oConn.ExecuteNonQuery("update ICMakeFlow set FQtyWG=10")
@@ -251,7 +251,7 @@ Public Class ZtScanTests
     End Sub
 
     <Fact>
-    Public Sub Z12_Completion_state_manager_and_dates_filter_the_grids()
+    Public Sub Completion_state_manager_and_dates_filter_the_grids()
         Setup()
         AddSheet(env, "MKFL0002", prod, 5, g10)
         env.oConn.ExecuteNonQuery("insert into t_Department(FNumber,FName,FManager) select 'D1','一车间',FItemID from t_emp where FNumber='E02'")
@@ -278,7 +278,7 @@ Public Class ZtScanTests
     End Sub
 
     <Fact>
-    Public Sub Z12_Keyword_and_refresh_reload_the_start_grid()
+    Public Sub Keyword_and_refresh_reload_the_start_grid()
         Setup()
         AddSheet(env, "MKFL0002", prod, 5, g10)
         AddTime("MKFL0001", "E01", "G10", 1, ffptype:=1)
@@ -292,7 +292,7 @@ Public Class ZtScanTests
     End Sub
 
     <Fact>
-    Public Sub Z12_Step_display_modes_filter_the_complete_grid()
+    Public Sub Step_display_modes_filter_the_complete_grid()
         Setup()
         AddTime("MKFL0001", "E01", "G10", 3, fidwg:=9)
         AddTime("MKFL0001", "E01", "G20", 3, fidwg:=8)
@@ -322,7 +322,7 @@ Public Class ZtScanTests
     End Sub
 
     <Fact>
-    Public Sub Z18_Work_time_status_and_the_closing_time_pause()
+    Public Sub Work_time_status_and_the_closing_time_pause()
         Setup()
         Dim now = Date.Now
         env.oDictSysICProp("FCJYGDoGXStart") = now.AddHours(-2).ToString("H:mm") & "|" & now.AddHours(-2).ToString("H:mm")
@@ -470,7 +470,7 @@ Public Class ZtScanTests
         Dim f = Open()
         PickStep(f, 0)
         Scan(Ctl(Of TextBox)(f, "txtscan"), "MKFL0001")
-        Elapse(35)
+        Elapse(34)
         Scan(Ctl(Of TextBox)(f, "txtscan3"), "MKFL0001")
         Assert.Contains("实际工时低于36秒将不统计工时", LogText())
         Assert.Equal(0.0, CDbl(Q("select FHourSJ from ICMakeFlowEntryMX")))
