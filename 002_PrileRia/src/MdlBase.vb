@@ -42,7 +42,7 @@ Module MdlBase
         End If
 
     End Function
-    Public Function PackageRecordsetByVect(ByRef oVect As BFO.Vector, FDataFiled As String, lngXJOnly As Integer, strSumFld As List(Of String), Optional sBalFld As String = "", Optional FClassTypeID As Integer = 0, Optional sDateFlag As String = "") As BFO.Vector
+    Public Function PackageRecordsetByVect(ByRef oVect As BFO.Vector, FDataField As String, lngXJOnly As Integer, strSumFld As List(Of String), Optional sBalFld As String = "", Optional FClassTypeID As Integer = 0, Optional sDateFlag As String = "") As BFO.Vector
         On Error GoTo errPackageRecordsetByVect
         Dim oVectReturn As New BFO.Vector
         Dim oDict As New BFO.Dictionary
@@ -69,50 +69,50 @@ Module MdlBase
         ReDim TotalSumFld(UBound(strOptFld))
 
         ' With no grouping field nothing is built, not even a 合计 row.
-        If FDataFiled = "" Then
+        If FDataField = "" Then
             PackageRecordsetByVect = New BFO.Vector
             Exit Function
         End If
         ' Rows are grouped only while consecutive rows share the same key, so the input must
-        ' already be ordered by FDataFiled. A key that comes back after another key starts a
+        ' already be ordered by FDataField. A key that comes back after another key starts a
         ' second subtotal.
         For i = 1 To oVect.UBound
             oDict = oVect(i)
             ' Rows that already carry FSumSort are skipped. Passing in a vector that was
             ' packaged before therefore does not count its subtotal and total rows twice.
             If Not oDict.Lookup("FSumSort") Then
-                If oDict.Txt(FDataFiled) = "" Then
+                If oDict.Txt(FDataField) = "" Then
                     ' This writes "NA" into the caller's row, so blank keys group together and
                     ' are changed in the input too.
-                    oDict.Item(FDataFiled) = "NA"
+                    oDict.Item(FDataField) = "NA"
                 End If
                 Select Case sDateFlag
                     Case "按日"
-                        strDateF = oDict.Txt(FDataFiled)
+                        strDateF = oDict.Txt(FDataField)
                     Case "按月"
 
-                        If BFO.DateUtil.IsDate_Full(oDict.Item(FDataFiled)) Then
+                        If BFO.DateUtil.IsDate_Full(oDict.Item(FDataField)) Then
                             ' Month grouping keeps only the month number. Adjacent rows from
                             ' March of two different years both give "3月" and fall into one
                             ' group.
-                            strDateF = Month(oDict.DateD(FDataFiled)) & "月"
+                            strDateF = Month(oDict.DateD(FDataField)) & "月"
                         Else
-                            strDateF = oDict.Txt(FDataFiled)
+                            strDateF = oDict.Txt(FDataField)
                         End If
                     Case "按年"
-                        If BFO.DateUtil.IsDate_Full(oDict.Item(FDataFiled)) Then
-                            strDateF = Year(oDict.DateD(FDataFiled)) & "年"
+                        If BFO.DateUtil.IsDate_Full(oDict.Item(FDataField)) Then
+                            strDateF = Year(oDict.DateD(FDataField)) & "年"
                         Else
-                            strDateF = oDict.Txt(FDataFiled)
+                            strDateF = oDict.Txt(FDataField)
                         End If
                     Case Else
-                        strDateF = oDict.Txt(FDataFiled)
+                        strDateF = oDict.Txt(FDataField)
                 End Select
                 If strFld = "" Then
                     strFld = strDateF
                     ' Descriptive columns come from the first row of each group. A later row
                     ' with a missing key keeps the previous group's value.
-                    If UCase(FDataFiled) = UCase("FItemIDNumber") Then
+                    If UCase(FDataField) = UCase("FItemIDNumber") Then
                         If oDict.Lookup("FItemIDName") Then strOptSelFlds = oDict.Txt("FItemIDName")
                         If oDict.Lookup("FModel") Then strOptSelFldsOpt = oDict.Txt("FModel")
                         If oDict.Lookup("FParentIDName") Then strOptSelFldsFef = oDict.Txt("FParentIDName")
@@ -140,7 +140,7 @@ Module MdlBase
                         oDict1 = New BFO.Dictionary
 
                         oDict1.Item("FSumSort") = 102
-                        oDict1.Item(FDataFiled) = strFld + " 小计"
+                        oDict1.Item(FDataField) = strFld + " 小计"
 
                         ' The ratio is the second sum field over the first, so strSumFld needs
                         ' at least two entries. With fewer, this index fails, the handler
@@ -167,7 +167,7 @@ Module MdlBase
                         oDict1.Item("fzcfw") = "0.98-1.05"
 
 
-                        If UCase(FDataFiled) = UCase("FItemIDNumber") Then
+                        If UCase(FDataField) = UCase("FItemIDNumber") Then
                             oDict1.Item("FItemIDName") = strOptSelFlds
                             oDict1.Item("FModel") = strOptSelFldsOpt
                             oDict1.Item("FParentIDName") = strOptSelFldsFef
@@ -229,7 +229,7 @@ Module MdlBase
                         Call oVectReturn.Add(oDict1)
 
                         strFld = strDateF
-                        If UCase(FDataFiled) = UCase("FItemIDNumber") Then
+                        If UCase(FDataField) = UCase("FItemIDNumber") Then
                             If oDict.Lookup("FItemIDName") Then strOptSelFlds = oDict.Txt("FItemIDName")
                             If oDict.Lookup("FParentIDName") Then strOptSelFldsFef = oDict.Txt("FParentIDName")
                             If oDict.Lookup("FModel") Then strOptSelFldsOpt = oDict.Txt("FModel")
@@ -273,7 +273,7 @@ Module MdlBase
             Dim dbl1 As Double
             Dim dbl2 As Double
             oDict1.Item("FSumSort") = 102
-            oDict1.Item(FDataFiled) = strFld + " 小计"
+            oDict1.Item(FDataField) = strFld + " 小计"
 
 
             If Val(PriSumFld(1)) <> 0 And Val(PriSumFld(0)) <> 0 Then
@@ -293,7 +293,7 @@ Module MdlBase
             End If
             oDict1.Item("fzcfw") = "0.98-1.05"
 
-            If UCase(FDataFiled) = UCase("FItemIDNumber") Then
+            If UCase(FDataField) = UCase("FItemIDNumber") Then
                 oDict1.Item("FItemIDName") = strOptSelFlds
                 oDict1.Item("FParentIDName") = strOptSelFldsFef
                 oDict1.Item("FModel") = strOptSelFldsOpt
@@ -351,7 +351,7 @@ Module MdlBase
         '添加合计数据行
         oDict = New BFO.Dictionary
         oDict.Item("FSumSort") = 101
-        oDict.Item(FDataFiled) = "合计"
+        oDict.Item(FDataField) = "合计"
 
         For J = 0 To UBound(strOptFld)
             oDict.Item(strOptFld(J)) = TotalSumFld(J)

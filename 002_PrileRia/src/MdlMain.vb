@@ -71,14 +71,14 @@ Module MdlMain
     Public Function GetDbConnLoc() As ADODB.Connection
         ' The local connection is opened on first use and then reused. On any error the message is
         ' shown and Nothing is returned.
-        On Error GoTo L0
+        On Error GoTo ErrHandler
 
         If m_oDBConnLoc Is Nothing Then
             m_oDBConnLoc = DBUtil.GetMDBConn(m_LocDBName, True)
         End If
         Return m_oDBConnLoc
 
-L0:
+ErrHandler:
         MsgBox(Err.Description)
         Return Nothing
     End Function

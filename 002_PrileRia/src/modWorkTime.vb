@@ -9,8 +9,6 @@ Public Enum ETimeMode
     Unknown = 0
     Day = 1
     Night = 2
-    working = Day
-    delivery = Night
 End Enum
 
 Public Class modWorkTime
@@ -68,7 +66,7 @@ Public Class modWorkTime
         ' auto-pause on.
         For Each pause As String In pauses.Split("|")
             If Integer.TryParse(pause, index) Then
-                If Val(index) > 0 Then
+                If index > 0 Then
                     Return True
                 End If
             End If

@@ -29,7 +29,7 @@ Namespace Tbl
                 uDict.Item("FdateSJWC") = FDateDH
             End If
             Dim sUpd = New DBUtil.UpdateBuilder("ICMRPEntry", uDict).SetAllWhere.Num("FInterID", FInterID).Num("FEntryID", FEntryID).ToSQL
-            Dim effect_rows = MdlMain.GetDBConn.ExecuteNonQuery(sUpd)
+            MdlMain.GetDBConn.ExecuteNonQuery(sUpd)
         End Sub
 
     End Class

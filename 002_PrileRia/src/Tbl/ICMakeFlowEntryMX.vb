@@ -59,14 +59,13 @@ Namespace Tbl
             iDict.Item("FEntryID") = flowEntry.FEntryID
             Dim sIns = New InsertBuilder("ICMakeFlowEntryMX", iDict).AllToSQL
             Dim nKey = New AutoIncrement("ICMakeFlowEntryMX") With {.FMKey = "FID"}
-            Dim i = ExecuteInsert(GetDBConn, sIns, nKey)
+            ExecuteInsert(GetDBConn, sIns, nKey)
             Dim lastkey = nKey.LastInsertInt
             ' The parent refresh runs only when the insert produced a key.
             If lastkey > 0 Then
                 UpdateMakeFlowEntry(flowEntry.FInterID)
                 CheckUpdate_PutInStorage(flowEntry.FInterID, FGXCode, now)
-                Dim bookingEntry = New ICMakeFlowEntryMX With {.FID = lastkey}
-                Return bookingEntry
+                Return New ICMakeFlowEntryMX With {.FID = lastkey}
             End If
             Return Nothing
         End Function
@@ -159,8 +158,7 @@ Namespace Tbl
             End If
 
             ' The value is always 0 or 1, even though the return type is Double.
-            Get_FQtyLP = FForSale
-            Return Get_FQtyLP
+            Return FForSale
         End Function
 
         ''' <summary>
@@ -231,7 +229,7 @@ Namespace Tbl
                     sUpd = New UpdateBuilder(Me.GetType.Name).Set.Num("FBillerID", FBillerID).[Null]("FDateEd").Where.Num("FID", FID).ToSQL
                     iNum += MyEnv.oConn.ExecuteNonQuery(sUpd)
                     '从工序时间表 删除信息
-                    sUpd = New DeleteBuilder("t_gxtime").Where.Num("FIDWG", FID).Num("FAction", 3).ToSQL
+                    sUpd = New DeleteBuilder("t_gxtime").Where.Num("FIDWG", FID).Num("FAction", CInt(EGxState.Complete)).ToSQL
                     iNum += MyEnv.oConn.ExecuteNonQuery(sUpd)
 
             End Select

@@ -10,12 +10,11 @@ Namespace Tbl
         ''' <summary>
         ''' Counts the employees linked to this team leader.
         ''' </summary>
-        Public Shared Function GetCount_Learder_LinkEmp(ByVal FItemID As Integer) As Integer
+        Public Shared Function GetCount_Leader_LinkEmp(ByVal FItemID As Integer) As Integer
             Dim sSQL = String.Format("select count(1) from t_emplink where FEmpIDGL = {0}", FItemID)
-            Dim count = GetFieldValue(GetDBConn, sSQL)
-            Return count
+            Return GetFieldValue(GetDBConn, sSQL)
         End Function
-        Public Shared Function GetList_FEmpCode_Learder_LinkEmp(ByVal FItemID As Integer) As List(Of String)
+        Public Shared Function GetList_FEmpCode_Leader_LinkEmp(ByVal FItemID As Integer) As List(Of String)
             Dim sSQL = String.Format("select FEmpID from t_emplink where FEmpIDGL = {0}", FItemID)
             Dim rst = GetRecordSet(GetDBConn, sSQL, False)
             Dim list As New List(Of Integer)(rst.RecordCount)
@@ -36,7 +35,7 @@ Namespace Tbl
         ''' 获取连接的组长信息
         ''' </summary>
         ''' <returns></returns>
-        Public Shared Function GetVect_Emp_Learder() As Vector
+        Public Shared Function GetVect_Emp_Leader() As Vector
             ' Leaders with no t_emp row are skipped, so the vector can hold fewer items than its
             ' initial capacity.
             Dim rst = GetRecordSet(GetDBConn, "select DISTINCT FEmpIDGL from t_emplink", False)

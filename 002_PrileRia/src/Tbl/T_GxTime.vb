@@ -103,7 +103,7 @@ Public Class T_GxTime
     ''' Switches the scan key to the lot number, which is taken from FTxt2, and adopts the lot's
     ''' bill.
     ''' </summary>
-    Public Sub SetLogNo(lotNo As ICStockBillEntryLotNo)
+    Public Sub SetLotNo(lotNo As ICStockBillEntryLotNo)
         Me.lotNo = lotNo
         Me.ScanKey = EScanKey.FXLH
         Me.FXLH = lotNo.FTxt2
@@ -498,7 +498,7 @@ LEFT join t_icitem ticcp on ticcp.FItemID =u1.fitemid  where {0} order by FActio
         ' When no matching FAction 3 record exists, the user is shown a message and Nothing is
         ' returned.
         If rsgxx.RecordCount = 0 Then
-            MsgBox("工序已流转，请输入正确的工序流程转！", 0 + 0, "信息提示")
+            MsgBox("工序已流转，请输入正确的工序流程转！", vbOKOnly, "信息提示")
 
             Return Nothing
         Else
@@ -531,7 +531,7 @@ LEFT join t_icitem ticcp on ticcp.FItemID =u1.fitemid  where {0} order by FActio
         sqlcx = String.Format("select  FID from t_gxtime where FGXCode='" + "GX.002" + "' and FAction=3   and  FEntryText5='" + SqlStr(FBillNo) + "'")
         Dim rsgxx As ADODB.Recordset = GetDBConn.Execute(sqlcx)
         If rsgxx.RecordCount = 0 Then
-            MsgBox("工序已流转，请输入正确的工序流程转！", 0 + 0, "信息提示")
+            MsgBox("工序已流转，请输入正确的工序流程转！", vbOKOnly, "信息提示")
 
             Return Nothing
         Else
@@ -620,8 +620,7 @@ where aa.ABC <> 0"))
             ' Sets that record's FIsLast from isLast and returns the number of rows updated, or 0
             ' when none matched.
             Dim sql As String = String.Format("update t_gxtime set FIsLast = {1} where FID = {0}", v.Item("FID"), If(isLast, 1, 0))
-            Dim n As Integer = GetDBConn.ExecuteNonQuery(sql)
-            Return n
+            Return GetDBConn.ExecuteNonQuery(sql)
         End If
         Return 0
     End Function
@@ -630,8 +629,8 @@ where aa.ABC <> 0"))
         Dim FAction As Integer = EGxState.Start
         ' Lists FJTNumber from this worker's latest-flagged Start records. Values are not
         ' deduplicated.
-        Dim where0 As String = String.Format("select FJTNumber from t_gxtime where FEmpCode ='{0}' and FIDWG <= 0 and FAction = {1} and FIsLast = 1", SqlStr(FEmpCode), FAction)
-        Dim rs As ADODB.Recordset = BFO.DBUtil.GetRecordSet(GetDBConn, where0)
+        Dim sql As String = String.Format("select FJTNumber from t_gxtime where FEmpCode ='{0}' and FIDWG <= 0 and FAction = {1} and FIsLast = 1", SqlStr(FEmpCode), FAction)
+        Dim rs As ADODB.Recordset = BFO.DBUtil.GetRecordSet(GetDBConn, sql)
         Dim oList As New List(Of String)(rs.RecordCount)
         Do While Not rs.EOF
             oList.Add(rs.Txt(0))

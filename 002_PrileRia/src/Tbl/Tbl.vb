@@ -12,11 +12,10 @@ Namespace Tbl
         ''' step is found.
         ''' </summary>
         Public Shared Function GetList_KeyValue_By_FGXCodes(ByVal FGXCodes As String, ByRef hasDef As Boolean) As List(Of Item(Of String))
-            Dim _C_HasAllGx As Boolean = C_HasAllGx
             ' Nothing counts as an empty list when all steps are listed. Split then yields one
             ' empty code, which matches no step.
             If FGXCodes Is Nothing Then
-                If _C_HasAllGx Then
+                If C_HasAllGx Then
                     FGXCodes = String.Empty
                 Else
                     Return Nothing
@@ -29,7 +28,7 @@ Namespace Tbl
             Dim GxRootItem As T_Item = T_Item.Get_GxRootItem()
             ' With a root step, every child of the root is listed. Without one, only the named
             ' codes are queried.
-            If _C_HasAllGx AndAlso GxRootItem IsNot Nothing Then
+            If C_HasAllGx AndAlso GxRootItem IsNot Nothing Then
                 Dim GxRootItemID As Integer = GxRootItem.FItemID
                 sql = String.Format("select tic.FNumber, tic.fname as FGXName" _
       & " from t_icitem tic where FParentID = {0} order by FNumber" _
@@ -57,7 +56,7 @@ Namespace Tbl
             End With
             DisposeRecordset(rs)
 
-            If _C_HasAllGx Then
+            If C_HasAllGx Then
                 Dim lstDef As List(Of Item(Of String)) = New List(Of Item(Of String))(asGxNumbers.Length)
                 For Each GxNumber As String In asGxNumbers
                     Dim GxItem As Item(Of String)
@@ -90,7 +89,6 @@ Namespace Tbl
 
 
         Friend Shared Function GetPrevGXCodeName(ByVal cmb_gx As System.Windows.Forms.ComboBox, ByVal FGXCode As String) As Item(Of String)
-            Const _C_HasAllGx As Boolean = C_HasAllGx
             ' The first entry, or no selection (-1), has no previous step and gives Nothing.
             If cmb_gx.SelectedIndex > 0 Then
                 Return CType(cmb_gx.Items(cmb_gx.SelectedIndex - 1), Item(Of String))
@@ -164,7 +162,7 @@ Namespace Tbl
         End Property
 
         Sub New()
-            MyBase.New(BFO.Tbl.EItemClass.FClassTypeID, 0, Nothing)
+            MyBase.New(BFO.Tbl.EItemClass.ItemGroup, 0, Nothing)
 
         End Sub
 
@@ -197,8 +195,7 @@ Namespace Tbl
             ' matters.
             Dim sql As String = String.Format("insert into t_rptnotefilter (FUserID,FFlag,FID,FInt1,Fint2) values ({0},{1},{2},{3},{4})" _
                                   , userID, m_FClassTypeID, FID, sort, lpSort)
-            Dim lngEffect As Integer = GetDBConn.ExecuteNonQuery(sql)
-            Return lngEffect
+            Return GetDBConn.ExecuteNonQuery(sql)
         End Function
     End Class
 

@@ -129,12 +129,6 @@ Namespace ADODB
             End Get
         End Property
 
-        Public ReadOnly Property BOF As Boolean
-            Get
-                Return DefaultView.Count = 0 OrElse m_Pos < 0
-            End Get
-        End Property
-
         Public Sub MoveFirst()
             m_Pos = 0
         End Sub

@@ -23,10 +23,6 @@ Namespace BFO
             End SyncLock
         End Sub
 
-        Public Shared Sub Info(text As String)
-            Write("info", text)
-        End Sub
-
         Public Shared Sub [Error](ex As Exception, text As String)
             Write("error", text & " " & If(ex Is Nothing, "", ex.ToString))
         End Sub

@@ -6,11 +6,8 @@ Namespace BFO.Tbl
 
     ''' <summary>Item class id (t_item.FItemClassID). The process steps are materials (class 4).</summary>
     Public Enum EItemClass
-        FClassTypeID = 0
         ItemGroup = 0
         工序 = 4
-        ''' <summary>The callers look up the "GX" group of the steps with it, as with 工序.</summary>
-        Equipment = 4
     End Enum
 
     Public Class T_Item
