@@ -12,7 +12,7 @@ Friend Class App_BelneNor : Inherits SubFunc
     ''' Check run before a scanned save; returning False stops the save, and every action other than
     ''' eaSave passes through.
     ''' </summary>
-    Public Overrides Function ScanSaveOne_PrevUncompleted_SaveBefore(ByVal pStep As frmBillJXCEntryDTZT.EntryStep, ByVal timeItem As PrileRia.Tbl.T_GxTime, ByVal aaa As BFO.Vector, _
+    Public Overrides Function ScanSaveOne_PrevUncompleted_SaveBefore(ByVal pStep As frmBillJXCEntryDTZT.EntryStep, ByVal timeItem As PrileRia.Tbl.T_GxTime, ByVal vecUncompleted As BFO.Vector, _
                                              ByRef txtscanzj As String, ByVal IsBatchAuto As Boolean, _
                                              ByRef lblGXName As String, _
                                              ByRef lbl_FQtyDD As String, ByVal refreshStartPause As Boolean, ByVal presetValue As FrmBatchInput.PresetValue, ByRef ScanRes As Boolean) As Boolean

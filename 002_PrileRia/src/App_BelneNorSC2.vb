@@ -78,13 +78,13 @@ Friend Class App_BelneNorSC2
     End Function
 
 
-    Public Overrides Function ScanSaveOne_PrevUncompleted_SaveBefore(pStep As frmBillJXCEntryDTZT.EntryStep, timeItem As Tbl.T_GxTime, aaa As Vector, ByRef txtscanzj As String, IsBatchAuto As Boolean, ByRef lblGXName As String, ByRef lbl_FQtyDD As String, refreshStartPause As Boolean, presetValue As FrmBatchInput.PresetValue, ByRef ScanRes As Boolean) As Boolean
+    Public Overrides Function ScanSaveOne_PrevUncompleted_SaveBefore(pStep As frmBillJXCEntryDTZT.EntryStep, timeItem As Tbl.T_GxTime, vecUncompleted As Vector, ByRef txtscanzj As String, IsBatchAuto As Boolean, ByRef lblGXName As String, ByRef lbl_FQtyDD As String, refreshStartPause As Boolean, presetValue As FrmBatchInput.PresetValue, ByRef ScanRes As Boolean) As Boolean
         Dim fAction As Integer = pStep.FAction
         ' A Nothing code leaves at once, returning False without clearing txtscanzj. Only an
         ' empty code reaches the check below.
         If timeItem.FGxCode Is Nothing Then Exit Function
 
-        If fAction = 1 Then
+        If fAction = EGxState.Start Then
             If String.IsNullOrEmpty(timeItem.FGXCode) Then
                 Toast.ShowError("请先选择工序")
                 Return False
@@ -123,7 +123,7 @@ Friend Class App_BelneNorSC2
 
             '获取员工下一个工序
             timeItem.FJTNumber = pStep.Check_Emp_Next_FJTNumber(timeItem.FEmpCode, timeItem.FJTNumber, fAction)
-            If fAction = 3 Then
+            If fAction = EGxState.Complete Then
                 ' This is only a warning; a completion under the threshold is still saved.
                 Dim bZero As Boolean = timeItem.IsZeroHour_GxHour_FHourSJ(BFO.DBUtil.GetDBDateTime(MyEnv.oConn))
                 If bZero Then
@@ -253,7 +253,7 @@ FNote,FDesc1,FDesc2,FDesc3,FDesc4,FDesc5,FDesc6,FTopTZ,FWxTZ)
                     timeItem.FEntryText3 = prevTime.FEntryText3
                 End If
 
-                If fAction = 1 Then
+                If fAction = EGxState.Start Then
                     QtyWG_JHLP = Tbl.ICMakeFlowEntryMX.Get_FQtyLP(prevTime.FIDWG)
                 End If
             Else
@@ -263,11 +263,10 @@ FNote,FDesc1,FDesc2,FDesc3,FDesc4,FDesc5,FDesc6,FTopTZ,FWxTZ)
             Dim dict As Dictionary = pStep._SaveOne(pStep.vsContent, Nothing, 0, Nothing, timeItem, oEmp1, ICMakeFlowEntry1.Gx.FGXName, timeItem.FBillNo, timeItem.FBillNo, timeItem.FQtyJH, dtNow, AutoInc, presetValue)
             ScanRes = True
 
-            If fAction = 3 Then
+            If fAction = EGxState.Complete Then
                 ' When the shared confirm flag is set, nothing is confirmed here: ScanRes
                 ' stays True and the grid row is not updated.
-                Dim completeConfirm As Boolean = Tbl.T_GxTime.FGxTimeCompletedConfirm
-                If completeConfirm Then '确认完工
+                If Tbl.T_GxTime.FGxTimeCompletedConfirm Then '确认完工
                 Else
                     ' Nothing means the completion was not confirmed, and ScanRes is turned
                     ' back to False although the time record was already saved.
@@ -330,7 +329,7 @@ FNote,FDesc1,FDesc2,FDesc3,FDesc4,FDesc5,FDesc6,FTopTZ,FWxTZ)
                                 End If
                             End If
                         End If
-                        PlayWavSound(2)
+                        PlayWavSound(PlayWavTag.红包)
                         ' The grid row at AutoInc gets the completion detail ID and its
                         ' quantity.
                         dict.Item("FIDWG") = MxItem.FID
@@ -362,11 +361,11 @@ FNote,FDesc1,FDesc2,FDesc3,FDesc4,FDesc5,FDesc6,FTopTZ,FWxTZ)
                 End If
 
                 ' Only a start scan restarts the office-work timer.
-                If fAction = 1 Then
+                If fAction = EGxState.Start Then
                     parent.ReStartTimer_OfficeWork(True)
                 End If
 
-                PlayWavSound(1)
+                PlayWavSound(PlayWavTag.铃)
 
                 '判断是否只能存在一笔的工序
                 If Not String.IsNullOrEmpty(timeItem.FGxCode) Then

@@ -33,7 +33,7 @@ Class App_DORTATIX
         ''' when that category is not found.
         ''' </summary>
         Shared Function Get_GxRootItem() As T_Item
-            Dim ticRoot As New BFO.Tbl.T_Item(BFO.Tbl.EItemClass.Equipment, 0, "GX")
+            Dim ticRoot As New BFO.Tbl.T_Item(BFO.Tbl.EItemClass.工序, 0, "GX")
             If ticRoot.LoadCategory(GetDBConn) Then
                 Dim ti1 As New T_Item
                 ti1.FItemID = ticRoot.FItemID
@@ -93,8 +93,7 @@ Class App_DORTATIX
         Dim strSql As String = "Select top 1 a.FInterID,a.FQtyDD, a.FMOInterID, a.FMOEntryID,a.FBillNo " &
             "from ICMakeFlow  as  a inner join   ICStockBillEntryLotNo b on a.FInterID=b.FInterID " &
             " where  b.FTxt2 ='" & SqlText(fxlh) & "'"
-        Dim dt As System.Data.DataTable = BFO.DBUtil.GetDataTable(GetDBConn, strSql)
-        Return dt
+        Return BFO.DBUtil.GetDataTable(GetDBConn, strSql)
     End Function
     Public Overrides Function T_GxTime_GetWhere(t As Tbl.T_GxTime,
                                                 FIDWG As Integer,
@@ -235,7 +234,7 @@ Class App_DORTATIX
         Dim xlh As New Tbl.ICStockBillEntryLotNo(txtscanzj, Nothing)
 
         If xlh.LoadOne(MyEnv.oConn) Then
-            timeItem.SetLogNo(xlh)
+            timeItem.SetLotNo(xlh)
             Dim bill99 As Tbl.ICMakeFlow = xlh.Bill99
             Dim FEntryID As Integer
             Dim bllEnty99 As Tbl.ICMakeFlowEntry
@@ -338,15 +337,14 @@ Class App_DORTATIX
         ' This also returns True when nothing was loaded. In that case hasLoad stays False.
         Return True
     End Function
-    Public Overrides Function ScanSaveOne_PrevUncompleted_SaveBefore(pStep As frmBillJXCEntryDTZT.EntryStep, timeItem As Tbl.T_GxTime, aaa As Vector,
+    Public Overrides Function ScanSaveOne_PrevUncompleted_SaveBefore(pStep As frmBillJXCEntryDTZT.EntryStep, timeItem As Tbl.T_GxTime, vecUncompleted As Vector,
                                                                      ByRef txtscanzj As String, IsBatchAuto As Boolean,
                                                                      ByRef lblGXName As String, ByRef lbl_FQtyDD As String,
                                                                      refreshStartPause As Boolean,
                                                                      presetValue As FrmBatchInput.PresetValue,
                                                                      ByRef ScanRes As Boolean) As Boolean
-        ' This is never assigned, so the function always returns False. The scan outcome is
+        ' The function always returns False. The scan outcome is
         ' reported through ScanRes and txtscanzj.
-        Dim vbl As Boolean
         If timeItem.FGXCode IsNot Nothing Then
             Dim nAction As Integer = pStep.FAction
             Dim strXLH As String
@@ -416,8 +414,8 @@ Class App_DORTATIX
                     timeItem.FJTNumber = pStep.Check_Emp_Next_FJTNumber(timeItem.FEmpCode, timeItem.FJTNumber, nAction)
 
                     If nAction = EGxState.Complete Then
-                        Dim checkTimeCanSave As Boolean = timeItem.IsZeroHour_GxHour_FHourSJ(Now())
-                        If checkTimeCanSave Then
+                        Dim isZeroHour As Boolean = timeItem.IsZeroHour_GxHour_FHourSJ(Now())
+                        If isZeroHour Then
                             Toast.ShowWarning("实际工时低于36秒将不统计工时", 4000, True)
 
                         End If
@@ -476,7 +474,7 @@ Class App_DORTATIX
                 txtscanzj = String.Empty
             End If
         End If
-        Return vbl
+        Return False
     End Function
 
     Public Overrides Function CheckPrevUncompleted_LoadLastOne(where As String, timeItem As Tbl.T_GxTime, FIDCur As Integer, ByRef getItem As Boolean) As Tbl.T_GxTime
@@ -736,8 +734,8 @@ Class App_DORTATIX
     Public Overrides Function SaveOne_LoadUpdateWhere(dict As Dictionary, timeItem As Tbl.T_GxTime, maxFID As Integer) As String
         ' The serial number is read from the "XLH" entry, and the record maxFID is excluded from
         ' the match.
-        Dim fbillno As System.Data.DataTable = SelXLHiSNull(dict.Txt("XLH"))
-        If fbillno.Rows.Count >= 1 Then
+        Dim dt As System.Data.DataTable = SelXLHiSNull(dict.Txt("XLH"))
+        If dt.Rows.Count >= 1 Then
             Return GetWhere_By_FBillNo_FEmpCode_FGXCode_FSubGroup(dict.Txt("XLH"), timeItem.FBillNo, timeItem.FEmpCode, timeItem.FGXCode, timeItem.FSubGroup, timeItem.FSeqNo, -1, maxFID)
         End If
         Return Nothing

@@ -8,12 +8,12 @@ Friend Class App_LJ
         MyBase.New(parent)
     End Sub
 
-    Public Overrides Function ScanSaveOne_PrevUncompleted_SaveBefore(ByVal pStep As frmBillJXCEntryDTZT.EntryStep, ByVal timeItem As Tbl.T_GxTime, ByVal aaa As BFO.Vector, ByRef txtscanzj As String, ByVal IsBatchAuto As Boolean, ByRef lblGXName As String, ByRef lbl_FQtyDD As String, ByVal refreshStartPause As Boolean, ByVal presetValue As FrmBatchInput.PresetValue, ByRef ScanRes As Boolean) As Boolean
+    Public Overrides Function ScanSaveOne_PrevUncompleted_SaveBefore(ByVal pStep As frmBillJXCEntryDTZT.EntryStep, ByVal timeItem As Tbl.T_GxTime, ByVal vecUncompleted As BFO.Vector, ByRef txtscanzj As String, ByVal IsBatchAuto As Boolean, ByRef lblGXName As String, ByRef lbl_FQtyDD As String, ByVal refreshStartPause As Boolean, ByVal presetValue As FrmBatchInput.PresetValue, ByRef ScanRes As Boolean) As Boolean
         Dim FAction As Integer = pStep.FAction
         ' The whole routine is skipped when FGXCode is Nothing. An empty code is rejected only
         ' for FAction 1.
         If Not timeItem.FGXCode Is Nothing Then
-            If FAction = 1 Then
+            If FAction = EGxState.Start Then
                 If String.IsNullOrEmpty(timeItem.FGXCode) Then
                     BFO.Toast.ShowError("请先选择工序")
                     Return False
@@ -23,7 +23,7 @@ Friend Class App_LJ
             Dim mkf As New Tbl.ICMakeFlow(timeItem.FBillNo, MyEnv.oConn)
             Dim mkfEty As Tbl.ICMakeFlowEntry = Tbl.ICMakeFlowEntry.Get_FEntryID_GX_FQtyJH_FQtyLP(mkf.FInterID, timeItem.FGXCode)
             If mkfEty Is Nothing Then
-                modPubFunc.PlayWavSound(0)
+                modPubFunc.PlayWavSound(PlayWavTag.撤销)
                 Dim msg As String = String.Format("当前流程单 {0} 无 {1} 工序", timeItem.FBillNo, timeItem.FGXCode)
                 If IsBatchAuto Then
                     BFO.Toast.ShowError(msg)
@@ -58,7 +58,7 @@ Friend Class App_LJ
                                                                     timeItem.FJTNumber,
                                                                     FAction)
 
-                If FAction = 3 Then
+                If FAction = EGxState.Complete Then
                     Dim isZeroHour As Boolean = timeItem.IsZeroHour_GxHour_FHourSJ(BFO.DBUtil.GetDBDateTime(MyEnv.oConn))
                     ' This is only a warning. The save goes on.
                     If isZeroHour Then BFO.Toast.ShowWarning("实际工时低于36秒将不统计工时", 4000)
@@ -105,9 +105,8 @@ Friend Class App_LJ
                         End If
                     End If
 
-                    If FAction = 1 Then
-                        Dim fqty As Double = Tbl.ICMakeFlowEntryMX.Get_FQtyLP(prevCmpGxTime.FIDWG)
-                        FQtyProcessing = fqty
+                    If FAction = EGxState.Start Then
+                        FQtyProcessing = Tbl.ICMakeFlowEntryMX.Get_FQtyLP(prevCmpGxTime.FIDWG)
                     End If
                 Else
                     FQtyProcessing = Math.Max((mkfEty.FQtyJH - mkfEty.FQtyLP), 0)
@@ -119,14 +118,14 @@ Friend Class App_LJ
                 ' below only when ConfirmCompleted returns Nothing.
                 ScanRes = True
 
-                If FAction = 3 Then
+                If FAction = EGxState.Complete Then
                     ' In this case no confirmation is shown, ScanRes stays True and no lists
                     ' are reloaded.
                     If Tbl.T_GxTime.FGxTimeCompletedConfirm Then '生产下线时不弹出确认窗口
                     Else
                         Dim Mk As Tbl.ICMakeFlowEntryMX = pStep.ConfirmCompleted(mkfEty, timeItem, timeItem.FJTNumber, timeItem.FEntryText3, operDate, presetValue, -1)
                         If Not Mk Is Nothing Then
-                            modPubFunc.PlayWavSound(2)
+                            modPubFunc.PlayWavSound(PlayWavTag.红包)
                             ' The completion record's id and quantity are written back into
                             ' the grid row.
                             dicNew("FIDWG") = Mk.FID
@@ -154,10 +153,10 @@ Friend Class App_LJ
                         End If
                     End If
 
-                    If FAction = 1 Then '开工，提示“继续工作”
+                    If FAction = EGxState.Start Then '开工，提示“继续工作”
                         parent.ReStartTimer_OfficeWork(True)
                     End If
-                    modPubFunc.PlayWavSound(1)
+                    modPubFunc.PlayWavSound(PlayWavTag.铃)
                 End If
             End If
             txtscanzj = String.Empty

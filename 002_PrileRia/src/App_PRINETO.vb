@@ -45,7 +45,7 @@ Inherits SubFunc
     Public Class T_Item
         Inherits BFO.Tbl.T_Item
         Public Sub New()
-            MyBase.New(CType(0, BFO.Tbl.EItemClass), 0, Nothing)
+            MyBase.New(BFO.Tbl.EItemClass.ItemGroup, 0, Nothing)
         End Sub
 
         Friend Property FGXCode() As String
@@ -71,7 +71,7 @@ Inherits SubFunc
         ''' or Nothing when the category does not load.
         ''' </summary>
         Public Shared Function Get_GxRootItem() As T_Item
-            Dim t = New BFO.Tbl.T_Item(CType(4, BFO.Tbl.EItemClass), 0, "GX")
+            Dim t = New BFO.Tbl.T_Item(BFO.Tbl.EItemClass.工序, 0, "GX")
             If t.LoadCategory(GetDBConn()) Then
                 Return New T_Item With {.FItemID = t.FItemID}
             End If
@@ -121,7 +121,7 @@ Inherits SubFunc
                     new_FrmBatchInput.Text = btnBatch.Text
                     new_FrmBatchInput.InitData(False, Date.Now, String.Empty)
                     If new_FrmBatchInput.ShowDialog() <> DialogResult.OK Then Return New FrmBatchInput.PresetValue() With {.ResFlag = False}
-                    Return new_FrmBatchInput.GetValueDict()
+                    Return new_FrmBatchInput.GetPresetValue()
                 End Using
             Case Else
         End Select
@@ -184,16 +184,16 @@ Inherits SubFunc
                 If Not String.IsNullOrEmpty(t.FModel) Then
                     Dim selItem As BFO.Item(Of String)
                     Dim lst As New List(Of BFO.Item(Of String))
-                    Dim aaa = Sub(FGxName As String)
-                                  For i = 0 To cmb_gx.Items.Count - 1
-                                      selItem = CType(cmb_gx.Items(i), Item(Of String))
-                                      If String.Equals(selItem.Label, FGxName) Then
-                                          lst.Add(selItem)
-                                      End If
-                                  Next
-                              End Sub
+                    Dim addComboMatches = Sub(FGxName As String)
+                                              For i = 0 To cmb_gx.Items.Count - 1
+                                                  selItem = CType(cmb_gx.Items(i), Item(Of String))
+                                                  If String.Equals(selItem.Label, FGxName) Then
+                                                      lst.Add(selItem)
+                                                  End If
+                                              Next
+                                          End Sub
                     Dim s = t.FModel.Split(CChar(","))
-                    For Each i In s : aaa(i) : Next
+                    For Each i In s : addComboMatches(i) : Next
                     ' prevList is replaced only when at least one name matched.
                     If lst.Count > 0 Then
                         gx.prevList = lst
@@ -250,15 +250,14 @@ Inherits SubFunc
             ' FID is inserted into the SQL without quotes, so refDict must hold a numeric FID.
             Case EDbClass.注射
                 Dim s = String.Format("Select * from T_GxTime where FID ={0}", refDict.Item("FID"))
-                Dim oDict = DBUtil.GetFieldValues(GetDBConn, s)
-                Return oDict
+                Return DBUtil.GetFieldValues(GetDBConn, s)
             Case Else
                 Return Nothing
         End Select
     End Function
 
 
-    Public Overrides Function ScanSaveOne_LoadUnCompleted_Before(timeItem As Tbl.T_GxTime, ByRef aaa As Vector, ByVal FEmpCode As String, ByVal cmb_gx As String, ByVal QD As String, ByRef lblGXName As String, ByRef ce As String) As Boolean
+    Public Overrides Function ScanSaveOne_LoadUnCompleted_Before(timeItem As Tbl.T_GxTime, ByRef vecUncompleted As Vector, ByVal FEmpCode As String, ByVal cmb_gx As String, ByVal QD As String, ByRef lblGXName As String, ByRef ce As String) As Boolean
         FAction = timeItem.FAction
         Dim oDict As New Dictionary
         Dim FEntryText3 = ""
@@ -266,7 +265,7 @@ Inherits SubFunc
         ' The injection path skips the bill check. The local FEntryText3 is always empty here, so
         ' the text box is set to an empty string.
         If parent.cmb_gx.Text = "注射" Then
-            aaa = Load_Or_Select_FGXCode_FJTNumber_FSubGroup_FEntryText3_By_FEmpCode(cmb_gx, QD, timeItem.FQtyJH, timeItem.FBillNo, timeItem.FEmpCode, timeItem.FGXCode, lblGXName, timeItem.FJTNumber, timeItem.FSubGroup, timeItem.FSeqNo, timeItem.FEntryText3, ce)
+            vecUncompleted = Load_Or_Select_FGXCode_FJTNumber_FSubGroup_FEntryText3_By_FEmpCode(cmb_gx, QD, timeItem.FQtyJH, timeItem.FBillNo, timeItem.FEmpCode, timeItem.FGXCode, lblGXName, timeItem.FJTNumber, timeItem.FSubGroup, timeItem.FSeqNo, timeItem.FEntryText3, ce)
             parent.Invoke(New frmBillJXCEntryDTZT.UpdateTextBox(AddressOf parent.UpdateTX), FEntryText3)
         Else
             oDict.Item("FBillNo") = timeItem.FBillNo
@@ -277,15 +276,13 @@ Inherits SubFunc
             ' A failed bill check aborts the scan with False before any rows are loaded.
             If Not g_TOPExFunc.BillCheck_SaveBefore(parent.m_FClassTypeID, Nothing, Nothing, Nothing, oDict) Then Return False
 
-            aaa = Load_Or_Select_FGXCode_FJTNumber_FSubGroup_FEntryText3_By_FEmpCode(cmb_gx, QD, timeItem.FQtyJH, timeItem.FBillNo, timeItem.FEmpCode, timeItem.FGXCode, lblGXName, timeItem.FJTNumber, timeItem.FSubGroup, timeItem.FSeqNo, timeItem.FEntryText3, ce)
+            vecUncompleted = Load_Or_Select_FGXCode_FJTNumber_FSubGroup_FEntryText3_By_FEmpCode(cmb_gx, QD, timeItem.FQtyJH, timeItem.FBillNo, timeItem.FEmpCode, timeItem.FGXCode, lblGXName, timeItem.FJTNumber, timeItem.FSubGroup, timeItem.FSeqNo, timeItem.FEntryText3, ce)
             ' UBound 0 means the vector holds no rows. In that case the text box is cleared;
             ' otherwise it shows the first row's JZFQty.
-            If aaa Is Nothing OrElse aaa.UBound = 0 Then
-                Dim aa = ""
-                parent.Invoke(New frmBillJXCEntryDTZT.UpdateTextBox(AddressOf parent.UpdateTX), aa)
+            If vecUncompleted Is Nothing OrElse vecUncompleted.UBound = 0 Then
+                parent.Invoke(New frmBillJXCEntryDTZT.UpdateTextBox(AddressOf parent.UpdateTX), "")
             Else
-                Dim aa As String = aaa.List(0).Txt("JZFQty")
-                parent.Invoke(New frmBillJXCEntryDTZT.UpdateTextBox(AddressOf parent.UpdateTX), aa)
+                parent.Invoke(New frmBillJXCEntryDTZT.UpdateTextBox(AddressOf parent.UpdateTX), vecUncompleted.List(0).Txt("JZFQty"))
             End If
         End If
         Return True
@@ -297,7 +294,7 @@ Inherits SubFunc
     ''' every other process returns its WG rows directly, with no selection dialog.
     ''' </summary>
     Private Function Load_Or_Select_FGXCode_FJTNumber_FSubGroup_FEntryText3_By_FEmpCode(ByVal cmb_gx As String, ByVal QD As String, ByVal FQtyJH As Double, ByVal FBillNo As String, ByVal FEmpCode As String, ByRef FGXCode As String, ByRef FGXName As String, ByRef FJTNumber As String, ByRef FSubGroup As String, ByRef FSeqNo As String, ByRef FEntryText3 As String, ByRef ce As String) As Vector
-        Dim vaa As New Vector
+        Dim vecRows As New Vector
         Dim da As DataTable = Nothing, kai As Boolean
         Dim dbm = "select FName from  t_ICItem  where Fnumber='" + SqlStr(FGXCode) + "'"
         Dim rs = GetDBConn().Execute(dbm)
@@ -313,35 +310,32 @@ Inherits SubFunc
 
 
         ElseIf cmb_gx = "注射" Then
-            Dim vaaa As New Vector
+            Dim vecWG As New Vector
             Dim da3 = Tbl.T_GxTime.GetUnCompletedTable_FID_FAction_FGXCode_FJTNumber_FSubGroup_FEntryText3("", FBillNo, FEmpCode, FSubGroup, FSeqNo, "")
-            Return vaaa
+            Return vecWG
         Else
             Dim da3 = Tbl.T_GxTime.GetUnCompletedTable_FID_FAction_FGXCode_FJTNumber_FSubGroup_FEntryText3WG("", FBillNo, FEmpCode, FSubGroup, FSeqNo)
-            Dim vaaa As New Vector
-            Dim bbb As New Dictionary
+            Dim vecWG As New Vector
+            Dim rowDict As New Dictionary
 
             For Each dr As DataRow In da3.Rows
-                bbb = New Dictionary
-                bbb.Add("FID", IntD(dr, "FID"))
-                bbb.Add("FGXCode", FGXCode)
-                bbb.Add("FJTNumber", TxtD(dr, "FJTNumber"))
-                bbb.Add("FSubGroup", TxtD(dr, "FSubGroup"))
-                bbb.Add("fbillno", TxtD(dr, "fbillno"))
-                bbb.Add("FSeqNo", TxtD(dr, "FSeqNo"))
-                bbb.Add("FIDWG", TxtD(dr, "FIDWG"))
-                bbb.Add("Fname", TxtD(dr, "Fname"))
-                bbb.Add("FModel", TxtD(dr, "FModel"))
-                bbb.Add("FEntryText3", TxtD(dr, "FEntryText3"))
-                Dim JZFQTY As Integer = IntD(dr, "JZFQTY")
-                bbb.Add("JZFQTY", JZFQTY)
-                Dim FQtyLP As Integer = IntD(dr, "FQtyLP")
-                bbb.Add("FQtyLP", IntD(dr, "FQtyLP"))
-                Dim FEntryText5 As String = TxtD(dr, "FEntryText5")
-                bbb.Add("FEntryText5", FEntryText5)
-                vaaa.Add(bbb)
+                rowDict = New Dictionary
+                rowDict.Add("FID", IntD(dr, "FID"))
+                rowDict.Add("FGXCode", FGXCode)
+                rowDict.Add("FJTNumber", TxtD(dr, "FJTNumber"))
+                rowDict.Add("FSubGroup", TxtD(dr, "FSubGroup"))
+                rowDict.Add("fbillno", TxtD(dr, "fbillno"))
+                rowDict.Add("FSeqNo", TxtD(dr, "FSeqNo"))
+                rowDict.Add("FIDWG", TxtD(dr, "FIDWG"))
+                rowDict.Add("Fname", TxtD(dr, "Fname"))
+                rowDict.Add("FModel", TxtD(dr, "FModel"))
+                rowDict.Add("FEntryText3", TxtD(dr, "FEntryText3"))
+                rowDict.Add("JZFQTY", IntD(dr, "JZFQTY"))
+                rowDict.Add("FQtyLP", IntD(dr, "FQtyLP"))
+                rowDict.Add("FEntryText5", TxtD(dr, "FEntryText5"))
+                vecWG.Add(rowDict)
             Next
-            Return vaaa
+            Return vecWG
         End If
         ' Only the 摆舟 and listed-process branches reach this point; the others have already
         ' returned.
@@ -349,7 +343,7 @@ Inherits SubFunc
         Dim t_Emp As Tbl.T_Emp
 
 
-        Dim aaa As New List(Of String)
+        Dim gxCodes As New List(Of String)
 
         Dim NewFGXCode As String
 
@@ -357,7 +351,7 @@ Inherits SubFunc
             da = Tbl.T_GxTime.GetUnCompletedTable_FID_FAction_FGXCode_FJTNumber_FSubGroup_FEntryText3A(FBillNo, FEmpCode, FGXCode, FSubGroup, FSeqNo)
             For Each dr As DataRow In da.Rows
                 NewFGXCode = FGXCode
-                If Not aaa.Contains(NewFGXCode) Then aaa.Add(NewFGXCode)
+                If Not gxCodes.Contains(NewFGXCode) Then gxCodes.Add(NewFGXCode)
                 dict = New Dictionary
                 dict.Add("FID", IntD(dr, "FID"))
                 dict.Add("JZFqty", TxtD(dr, "JZFqty"))
@@ -366,11 +360,9 @@ Inherits SubFunc
                 dict.Add("FSubGroup", TxtD(dr, "FSubGroup"))
                 dict.Add("FSeqNo", TxtD(dr, "FSeqNo"))
                 dict.Add("FEntryText3", TxtD(dr, "FEntryText3"))
-                Dim FQtyLP As Integer = IntD(dr, "FQtyLP")
-                dict.Add("FQtyLP", FQtyLP)
-                Dim ABC As Integer = IntD(dr, "ABC")
-                dict.Add("ABC", ABC)
-                vaa.Add(dict)
+                dict.Add("FQtyLP", IntD(dr, "FQtyLP"))
+                dict.Add("ABC", IntD(dr, "ABC"))
+                vecRows.Add(dict)
             Next
             da.Dispose()
 
@@ -382,7 +374,7 @@ Inherits SubFunc
             If FGXName3 = "催化脱脂" Then
                 For Each dr As DataRow In da.Rows
                     NewFGXCode = FGXCode
-                    If Not aaa.Contains(NewFGXCode) Then aaa.Add(NewFGXCode)
+                    If Not gxCodes.Contains(NewFGXCode) Then gxCodes.Add(NewFGXCode)
                     dict = New Dictionary
                     dict.Add("FID", IntD(dr, "FID"))
                     dict.Add("FGXCode", FGXCode)
@@ -393,18 +385,15 @@ Inherits SubFunc
                     dict.Add("Fname", TxtD(dr, "Fname"))
                     dict.Add("FModel", TxtD(dr, "FModel"))
                     dict.Add("FEntryText3", TxtD(dr, "FEntryText3"))
-                    Dim JZFQTY As Integer = IntD(dr, "JZFQTY")
-                    dict.Add("JZFQTY", JZFQTY)
-                    Dim FQtyLP As Integer = IntD(dr, "FQtyLP")
+                    dict.Add("JZFQTY", IntD(dr, "JZFQTY"))
                     dict.Add("FQtyLP", IntD(dr, "FQtyLP"))
-                    Dim FEntryText5 As String = TxtD(dr, "FEntryText5")
-                    dict.Add("FEntryText5", FEntryText5)
-                    vaa.Add(dict)
+                    dict.Add("FEntryText5", TxtD(dr, "FEntryText5"))
+                    vecRows.Add(dict)
                 Next
             Else
                 For Each dr As DataRow In da.Rows
                     NewFGXCode = FGXCode
-                    If Not aaa.Contains(NewFGXCode) Then aaa.Add(NewFGXCode)
+                    If Not gxCodes.Contains(NewFGXCode) Then gxCodes.Add(NewFGXCode)
                     dict = New Dictionary
                     dict.Add("FID", IntD(dr, "FID"))
                     dict.Add("FGXCode", FGXCode)
@@ -417,17 +406,14 @@ Inherits SubFunc
                     dict.Add("Fname", TxtD(dr, "Fname"))
                     dict.Add("FModel", TxtD(dr, "FModel"))
                     dict.Add("FEntryText3", TxtD(dr, "FEntryText3"))
-                    Dim FQtyLP As Integer = IntD(dr, "FQtyLP")
                     dict.Add("FQtyLP", IntD(dr, "FQtyLP"))
-                    Dim JZFQTY As Integer = IntD(dr, "JZFQTY")
-                    dict.Add("JZFQTY", JZFQTY)
-                    Dim FEntryText5 As String = TxtD(dr, "FEntryText5")
-                    dict.Add("FEntryText5", FEntryText5)
-                    vaa.Add(dict)
+                    dict.Add("JZFQTY", IntD(dr, "JZFQTY"))
+                    dict.Add("FEntryText5", TxtD(dr, "FEntryText5"))
+                    vecRows.Add(dict)
                 Next
             End If
             da.Dispose()
-            Return vaa
+            Return vecRows
 
         End If
 
@@ -440,7 +426,7 @@ Inherits SubFunc
                 If Not String.IsNullOrEmpty(vGxCode) Then
                     Dim s = vGxCode.Split(CChar(","))
                     For Each NewFGXCode In s
-                        If Not aaa.Contains(NewFGXCode) Then aaa.Add(NewFGXCode)
+                        If Not gxCodes.Contains(NewFGXCode) Then gxCodes.Add(NewFGXCode)
                     Next
                     kai = True
                 End If
@@ -449,15 +435,15 @@ Inherits SubFunc
             If FJTNumber Is Nothing Then FJTNumber = t_Emp.FJTNumber
         End If
         Dim lst As New List(Of String)
-        If aaa.Count > 0 Then
+        If gxCodes.Count > 0 Then
             ' Each code is escaped and quoted so the list can go into an IN clause.
-            Dim sa = String.Join(",", aaa.Select(Function(s1) $"'{SqlStr(s1)}'"))
+            Dim sa = String.Join(",", gxCodes.Select(Function(s1) $"'{SqlStr(s1)}'"))
             Dim sql = $"Select tic.fnumber as FGXCode,tic.fname as FGXName from t_icitem tic where tic.fnumber in ({sa})  order by tic.fnumber"
             Dim dtGx = GetDataTable(GetDBConn(), sql)
             ' Vector items are read from 1 to UBound. Each row gets its FGXName from the first
             ' lookup row whose code matches.
-            For i As Integer = 1 To vaa.UBound
-                dict = vaa(i)
+            For i As Integer = 1 To vecRows.UBound
+                dict = vecRows(i)
                 For Each dr As DataRow In dtGx.Rows
                     If dict.Txt("FGXCode") = TxtD(dr, "FGXCode") Then
                         dict.Item("FGXName") = TxtD(dr, "FGXName") : Exit For
@@ -469,21 +455,21 @@ Inherits SubFunc
                     dict = New Dictionary
                     dict.Add("FGXCode", TxtD(dr, "FGXCode"))
                     dict.Add("FGXName", TxtD(dr, "FGXName"))
-                    vaa.Add(dict)
+                    vecRows.Add(dict)
                 Next
             End If
-            Dim aa = New List(Of T_TblListTitle)
-            aa.Add(New T_TblListTitle("ABC", "数量", OleDbType.VarChar, 2, False))
-            aa.Add(New T_TblListTitle("FID", "内码", OleDbType.VarChar, 1, False))
-            aa.Add(New T_TblListTitle("JZFqty", "上工序数量", OleDbType.VarChar, 3, False))
-            aa.Add(New T_TblListTitle("FGXCode", "工序编码", OleDbType.VarChar, 2, False))
-            aa.Add(New T_TblListTitle("FGXName", "工序名称", OleDbType.VarChar, 2, False))
-            aa.Add(New T_TblListTitle("FJTNumber", "机台", OleDbType.VarChar, 1, False))    '机台:FJTNumber
-            aa.Add(New T_TblListTitle("FSubGroup", parent._customSet.FSubGroup_Title, OleDbType.VarChar, 2, False))  '分工组？
-            aa.Add(New T_TblListTitle("FEntryText3", "转移单号", OleDbType.VarChar, 2, False))
+            Dim titles = New List(Of T_TblListTitle)
+            titles.Add(New T_TblListTitle("ABC", "数量", OleDbType.VarChar, 2, False))
+            titles.Add(New T_TblListTitle("FID", "内码", OleDbType.VarChar, 1, False))
+            titles.Add(New T_TblListTitle("JZFqty", "上工序数量", OleDbType.VarChar, 3, False))
+            titles.Add(New T_TblListTitle("FGXCode", "工序编码", OleDbType.VarChar, 2, False))
+            titles.Add(New T_TblListTitle("FGXName", "工序名称", OleDbType.VarChar, 2, False))
+            titles.Add(New T_TblListTitle("FJTNumber", "机台", OleDbType.VarChar, 1, False))    '机台:FJTNumber
+            titles.Add(New T_TblListTitle("FSubGroup", parent._customSet.FSubGroup_Title, OleDbType.VarChar, 2, False))  '分工组？
+            titles.Add(New T_TblListTitle("FEntryText3", "转移单号", OleDbType.VarChar, 2, False))
             ' If the operator cancels, dict is Nothing and the method returns Nothing. If no codes
             ' were collected, the dialog is never shown and Nothing is returned as well.
-            dict = g_oSel.ShowSelectStaticVect("SelColText", "选择转移单号", vaa, aa, Nothing)
+            dict = g_oSel.ShowSelectStaticVect("SelColText", "选择转移单号", vecRows, titles, Nothing)
 
             If dict IsNot Nothing Then
                 Dim vuOK = New Vector
@@ -524,11 +510,11 @@ Inherits SubFunc
         Return Nothing
     End Function
     ''' <summary>
-    ''' Codes GX.003 to GX.007 and GX.011 take their data from the first selected row in aaa. Every
+    ''' Codes GX.003 to GX.007 and GX.011 take their data from the first selected row in vecUncompleted. Every
     ''' other code saves once per bill line. Both paths return False after saving; True comes back
     ''' only for GX.002 with no selection.
     ''' </summary>
-    Public Overrides Function ScanSaveOne_PrevUncompleted_SaveBefore(ByVal pStep As frmBillJXCEntryDTZT.EntryStep, timeItem As Tbl.T_GxTime, aaa As Vector, ByRef txtscanzj As String, IsBatchAuto As Boolean, ByRef lblGXName As String, ByRef lbl_FQtyDD As String, refreshStartPause As Boolean, presetValue As FrmBatchInput.PresetValue, ByRef ScanRes As Boolean) As Boolean
+    Public Overrides Function ScanSaveOne_PrevUncompleted_SaveBefore(ByVal pStep As frmBillJXCEntryDTZT.EntryStep, timeItem As Tbl.T_GxTime, vecUncompleted As Vector, ByRef txtscanzj As String, IsBatchAuto As Boolean, ByRef lblGXName As String, ByRef lbl_FQtyDD As String, refreshStartPause As Boolean, presetValue As FrmBatchInput.PresetValue, ByRef ScanRes As Boolean) As Boolean
         FAction = pStep.FAction
         If timeItem.FGXCode IsNot Nothing Then
             If timeItem.FGXCode = "GX.003" Or timeItem.FGXCode = "GX.004" Or timeItem.FGXCode = "GX.005" Or timeItem.FGXCode = "GX.006" Or timeItem.FGXCode = "GX.007" Or timeItem.FGXCode = "GX.011" Then
@@ -541,11 +527,11 @@ Inherits SubFunc
                 vDict.Item("FItemIDName") = timeItem.FGXCode  '新工序
                 vDict.Item("FQtyLP") = Nothing
                 vDict.Item("FItemIDName3") = parent.lbl_FGXName3.Text
-                vDict.Item("SelSL") = aaa
+                vDict.Item("SelSL") = vecUncompleted
                 ' In batch mode a timed toast is shown so scanning is not blocked. Otherwise a
                 ' dialog is shown. In both cases the scan box is cleared and nothing is saved.
                 If o Is Nothing Then
-                    modPubFunc.PlayWavSound(0)
+                    modPubFunc.PlayWavSound(PlayWavTag.撤销)
                     Dim sErr = $"当前流程单 {timeItem.FBillNo} 无 {timeItem.FGXCode} 工序"
                     If IsBatchAuto Then
                         Toast.ShowError(sErr, 5000, True)
@@ -589,8 +575,8 @@ Inherits SubFunc
                             ' minus the quantity already moved, floored at 0. For example, plan 100
                             ' and moved 30 give 70; moved 120 gives 0.
                             If FAction = EGxState.Start Then
-                                If aaa IsNot Nothing AndAlso aaa.List.Count > 0 AndAlso aaa.List(0).Dict("JZFQTY").ToString <> "" Then
-                                    FQtyLP = aaa.List(0).Dbl("JZFQTY") '上道工是()完成数
+                                If vecUncompleted IsNot Nothing AndAlso vecUncompleted.List.Count > 0 AndAlso vecUncompleted.List(0).Dict("JZFQTY").ToString <> "" Then
+                                    FQtyLP = vecUncompleted.List(0).Dbl("JZFQTY") '上道工是()完成数
                                 Else
                                     FQtyLP = Math.Max(o.FQtyJH - o.FQtyLP, 0) '注射单分录流转数少于计划数时，数量默认值取计划数和流转数的差值；否则取0
                                 End If
@@ -609,16 +595,16 @@ Inherits SubFunc
                         Dim In_FQtyLP As Integer, In_FEntryText3 As String, In_Fmodel As String, In_Fname As String, In_FSubGroup As String, In_FJTNumber As String
                         ' The first selected row overrides the transfer order, model, name,
                         ' subgroup and machine on timeItem before saving.
-                        If aaa Is Nothing OrElse aaa.List.Count = 0 Then
+                        If vecUncompleted Is Nothing OrElse vecUncompleted.List.Count = 0 Then
                             sbillno = Nothing
                         Else
-                            sbillno = aaa.List(0).Dict("fbillno").ToString
-                            In_FQtyLP = aaa.List(0).Int("fqtyLP")
-                            In_FEntryText3 = aaa.List(0).Dict("FEntryText3").ToString
-                            In_Fmodel = aaa.List(0).Dict("Fmodel").ToString
-                            In_Fname = aaa.List(0).Dict("Fname").ToString
-                            In_FSubGroup = aaa.List(0).Dict("FSubGroup").ToString
-                            In_FJTNumber = aaa.List(0).Dict("FJTNumber").ToString
+                            sbillno = vecUncompleted.List(0).Dict("fbillno").ToString
+                            In_FQtyLP = vecUncompleted.List(0).Int("fqtyLP")
+                            In_FEntryText3 = vecUncompleted.List(0).Dict("FEntryText3").ToString
+                            In_Fmodel = vecUncompleted.List(0).Dict("Fmodel").ToString
+                            In_Fname = vecUncompleted.List(0).Dict("Fname").ToString
+                            In_FSubGroup = vecUncompleted.List(0).Dict("FSubGroup").ToString
+                            In_FJTNumber = vecUncompleted.List(0).Dict("FJTNumber").ToString
                             timeItem.FEntryText3 = In_FEntryText3
                             timeItem.Fmodel = In_Fmodel
                             timeItem.Fname = In_Fname
@@ -641,7 +627,7 @@ Inherits SubFunc
                                 Else
                                     Dim entryMX = pStep.ConfirmCompleted(o, timeItem, timeItem.FJTNumber, timeItem.FEntryText3, FActionTime, presetValue, -1)
                                     If entryMX IsNot Nothing Then
-                                        modPubFunc.PlayWavSound(2)
+                                        modPubFunc.PlayWavSound(PlayWavTag.红包)
                                         new_Dict.Item("FIDWG") = entryMX.FID
                                         new_Dict.Item("FQtyLP") = In_FQtyLP
                                         DBGridUtil.SetGridRowData(pStep.vsContent, vRow, new_Dict)
@@ -657,7 +643,7 @@ Inherits SubFunc
                                 End If
                                 ' Only a start restarts the office-work timer.
                                 If FAction = EGxState.Start Then parent.ReStartTimer_OfficeWork(True)
-                                modPubFunc.PlayWavSound(1)
+                                modPubFunc.PlayWavSound(PlayWavTag.铃)
                             End If
                             parent.txt_FQtyLP3.Text = CStr(In_FQtyLP)
 
@@ -670,7 +656,7 @@ Inherits SubFunc
                 End If
             Else
                 ' GX.002 with no selection returns True without saving anything.
-                If timeItem.FGXCode = "GX.002" And aaa Is Nothing Then
+                If timeItem.FGXCode = "GX.002" And vecUncompleted Is Nothing Then
                     Return True
                 End If
                 Dim vdtBillNo() As String = Split(timeItem.FBillNo, vbCrLf)
@@ -680,7 +666,7 @@ Inherits SubFunc
                     Dim m = New Tbl.ICMakeFlow(billNo, MyEnv.oConn)
                     Dim o = Tbl.ICMakeFlowEntry.Get_FEntryID_GX_FQtyJH_FQtyLP(m.FInterID, timeItem.FGXCode)
                     If o Is Nothing Then
-                        modPubFunc.PlayWavSound(0)
+                        modPubFunc.PlayWavSound(PlayWavTag.撤销)
                         Dim sErr = $"当前流程单 {billNo} 无 {timeItem.FGXCode} 工序"
                         If IsBatchAuto Then
                             Toast.ShowError(sErr, 5000, True)
@@ -724,10 +710,10 @@ Inherits SubFunc
                             End If
 
                             Dim JZFQty As String
-                            If aaa Is Nothing OrElse aaa.List.Count = 0 Then
+                            If vecUncompleted Is Nothing OrElse vecUncompleted.List.Count = 0 Then
                                 JZFQty = Nothing
                             Else
-                                JZFQty = aaa.List(0).Int("JZFqty")
+                                JZFQty = vecUncompleted.List(0).Int("JZFqty")
                             End If
                             Dim new_Dict = New Dictionary
 
@@ -738,7 +724,7 @@ Inherits SubFunc
                                 Else
                                     Dim entryMX = pStep.ConfirmCompleted(o, timeItem, timeItem.FJTNumber, timeItem.FEntryText3, FActionTime, presetValue, -1)
                                     If entryMX IsNot Nothing Then
-                                        modPubFunc.PlayWavSound(2)
+                                        modPubFunc.PlayWavSound(PlayWavTag.红包)
                                         new_Dict.Item("FIDWG") = entryMX.FID
                                         new_Dict.Item("FQtyLP") = entryMX.FQtyLP
                                         DBGridUtil.SetGridRowData(pStep.vsContent, vRow, new_Dict)
@@ -753,7 +739,7 @@ Inherits SubFunc
                                     If tUncompleted IsNot Nothing Then parent.RefreshData(tUncompleted.FAction)
                                 End If
                                 If FAction = EGxState.Start Then parent.ReStartTimer_OfficeWork(True)
-                                modPubFunc.PlayWavSound(1)
+                                modPubFunc.PlayWavSound(PlayWavTag.铃)
                             End If
                         End If
 

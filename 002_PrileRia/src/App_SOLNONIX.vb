@@ -7,7 +7,6 @@ Class App_SOLNONIX
 
     Sub New(parent As frmBillJXCEntryDTZT)
         MyBase.New(parent)
-        Dim nowplus As String = Now.ToString
         ' The date filter defaults to the last month, ending now.
         parent.FDate1.Value = DateAdd("M", -1, Now)
         parent.FDate2.Value = Now
@@ -79,17 +78,17 @@ Class App_SOLNONIX
         Return True
     End Function
 
-    Public Overrides Function ScanSaveOne_PrevUncompleted_SaveBefore(pStep As frmBillJXCEntryDTZT.EntryStep, timeItem As T_GxTime, aaa As BFO.Vector, ByRef txtscanzj As String, IsBatchAuto As Boolean, ByRef lblGXName As String, ByRef lbl_FQtyDD As String, refreshStartPause As Boolean, presetValue As FrmBatchInput.PresetValue, ByRef ScanRes As Boolean) As Boolean
+    Public Overrides Function ScanSaveOne_PrevUncompleted_SaveBefore(pStep As frmBillJXCEntryDTZT.EntryStep, timeItem As T_GxTime, vecUncompleted As BFO.Vector, ByRef txtscanzj As String, IsBatchAuto As Boolean, ByRef lblGXName As String, ByRef lbl_FQtyDD As String, refreshStartPause As Boolean, presetValue As FrmBatchInput.PresetValue, ByRef ScanRes As Boolean) As Boolean
         Dim FAction = pStep.FAction
         ' A Nothing code stops silently. An empty code stops with an error only for action 1;
         ' other actions go on.
         If timeItem.FGXCode Is Nothing Then Return False
-        If FAction = 1 AndAlso String.IsNullOrEmpty(timeItem.FGXCode) Then BFO.Toast.ShowError("请先选择工序", 5000, True) : Return False
+        If FAction = EGxState.Start AndAlso String.IsNullOrEmpty(timeItem.FGXCode) Then BFO.Toast.ShowError("请先选择工序", 5000, True) : Return False
 
         Dim icmf1 = New ICMakeFlow(timeItem.FBillNo, MyEnv.oConn)
         Dim mfEntry = Tbl.ICMakeFlowEntry.Get_FEntryID_GX_FQtyJH_FQtyLP(icmf1.FInterID, timeItem.FGXCode)
         If mfEntry Is Nothing Then
-            PlayWavSound(0)
+            PlayWavSound(PlayWavTag.撤销)
             Dim msg = String.Format("当前流程单 {0} 无 {1} 工序", timeItem.FBillNo, timeItem.FGXCode)
             ' Batch scans get a toast instead of a modal box, so the run is not blocked.
             If IsBatchAuto Then
@@ -102,7 +101,7 @@ Class App_SOLNONIX
         End If
 
         Select Case FAction
-            Case 1
+            Case EGxState.Start
                 ' This check runs before any save, so a rejected pick-up leaves no record.
                 If ShowTPDialog(timeItem) = False Then Return False
         End Select
@@ -116,17 +115,17 @@ Class App_SOLNONIX
         lbl_FQtyDD = icmf1.FQtyDD.ToString
 
         ' One database timestamp is shared by the save and the completion confirmation.
-        Dim FCloudPrintDate As DateTime = BFO.DBUtil.GetDBDateTime(MyEnv.oConn)
+        Dim operDate As DateTime = BFO.DBUtil.GetDBDateTime(MyEnv.oConn)
         '不是拒绝再次扫描工序打卡，保存到未完工的明细里，保存一条新的时间段记录
-        Dim strID As Integer = 0
+        Dim lastRow As Integer = 0
 
-        Dim job As New T_Emp(0, timeItem.FEmpCode, True)
+        Dim emp As New T_Emp(0, timeItem.FEmpCode, True)
         ' The employee's default FJTNumber is only a fallback, and Check_Emp_Next_FJTNumber may
         ' still replace it.
-        If timeItem.FJTNumber Is Nothing Then timeItem.FJTNumber = job.FJTNumber
+        If timeItem.FJTNumber Is Nothing Then timeItem.FJTNumber = emp.FJTNumber
         timeItem.FJTNumber = pStep.Check_Emp_Next_FJTNumber(timeItem.FEmpCode, timeItem.FJTNumber, FAction)
         Select Case FAction
-            Case 3
+            Case EGxState.Complete
                 Dim bZero = timeItem.IsZeroHour_GxHour_FHourSJ(BFO.DBUtil.GetDBDateTime(MyEnv.oConn))
                 ' This is only a warning; the completion is still saved.
                 If bZero Then BFO.Toast.ShowWarning("实际工时低于36秒将不统计工时", 4000, True)
@@ -145,8 +144,7 @@ Class App_SOLNONIX
                                     BFO.Toast.ShowError("部分物料未扫描完工", 5000, True)
                                     Using frmSOLNONIX = New frmApp_SOLNONIX(MyEnv, timeItem.FBillNo)
                                         frmSOLNONIX.InitData()
-                                        Dim dr1 = frmSOLNONIX.ShowDialog()
-                                        If dr1 <> DialogResult.OK Then
+                                        If frmSOLNONIX.ShowDialog() <> DialogResult.OK Then
                                             Return False
                                         End If
                                     End Using
@@ -164,30 +162,29 @@ Class App_SOLNONIX
             If parent._customSet IsNot Nothing AndAlso parent._customSet.IsLinkPrevGx("FEntryText3") Then
                 timeItem.FEntryText3 = timePrevComplete.FEntryText3
             End If
-            If FAction = 1 Then FQtyLP_Prev = ICMakeFlowEntryMX.Get_FQtyLP(timePrevComplete.FIDWG)
+            If FAction = EGxState.Start Then FQtyLP_Prev = ICMakeFlowEntryMX.Get_FQtyLP(timePrevComplete.FIDWG)
         Else
             FQtyLP_Prev = Math.Max(mfEntry.FQtyJH - mfEntry.FQtyLP, 0)
         End If
 
-        Dim gx_col = pStep._SaveOne(pStep.vsContent, Nothing, 0, Nothing, timeItem, job, mfEntry.Gx.FGXName, timeItem.FBillNo, timeItem.FBillNo, timeItem.FQtyJH, FCloudPrintDate, strID, presetValue)
+        Dim dicNew = pStep._SaveOne(pStep.vsContent, Nothing, 0, Nothing, timeItem, emp, mfEntry.Gx.FGXName, timeItem.FBillNo, timeItem.FBillNo, timeItem.FQtyJH, operDate, lastRow, presetValue)
         ' ScanRes stays True unless completion confirmation returns Nothing.
         ScanRes = True
 
         'FAction : 0上班 1拿料 2开工 3完工 4下班
         Select Case FAction
-            Case 3
+            Case EGxState.Complete
                 '完工时，需要扣减良品数
-                Dim FGxTimeCompletedConfirm As Boolean = T_GxTime.FGxTimeCompletedConfirm
                 ' When the global confirmation setting is on, completion is not confirmed here.
-                If Not FGxTimeCompletedConfirm Then
-                    Dim itemMX = pStep.ConfirmCompleted(mfEntry, timeItem, timeItem.FJTNumber, timeItem.FEntryText3, FCloudPrintDate, presetValue, -1)
+                If Not T_GxTime.FGxTimeCompletedConfirm Then
+                    Dim itemMX = pStep.ConfirmCompleted(mfEntry, timeItem, timeItem.FJTNumber, timeItem.FEntryText3, operDate, presetValue, -1)
                     If itemMX IsNot Nothing Then
-                        PlayWavSound(2)
+                        PlayWavSound(PlayWavTag.红包)
                         ' FIDWG ties this time row to its confirmation record. The grid row is
-                        ' then updated in place by strID.
-                        gx_col.set_Item("FIDWG", itemMX.FID) '记录是哪次完工确认
-                        gx_col.set_Item("FQtyLP", itemMX.FQtyLP)
-                        BFO.DBGridUtil.SetGridRowData(pStep.vsContent, strID, gx_col)
+                        ' then updated in place by lastRow.
+                        dicNew("FIDWG") = itemMX.FID '记录是哪次完工确认
+                        dicNew("FQtyLP") = itemMX.FQtyLP
+                        BFO.DBGridUtil.SetGridRowData(pStep.vsContent, lastRow, dicNew)
                         If refreshStartPause Then
                             parent.stepStart.LoadData()
                             parent.stepPause.LoadData()
@@ -202,15 +199,15 @@ Class App_SOLNONIX
                     parent.stepStart.LoadData()
                     parent.stepPause.LoadData()
                     parent.stepEnd.LoadData()
-                    Dim timePrevStart = timeItem.GetPrevLast_Uncompleted(gx_col.get_Int("FID"))
+                    Dim timePrevStart = timeItem.GetPrevLast_Uncompleted(dicNew.Int("FID"))
                     If timePrevStart IsNot Nothing Then parent.RefreshData(CType(timePrevStart.FAction, EGxState))
                 End If
 
-                If FAction = 1 Then parent.ReStartTimer_OfficeWork(True)
-                PlayWavSound(1)
+                If FAction = EGxState.Start Then parent.ReStartTimer_OfficeWork(True)
+                PlayWavSound(PlayWavTag.铃)
                 Select Case FAction
                     ' This runs after the record is saved, so its result is ignored.
-                    Case 1 : ShowTPDialog(timeItem)
+                    Case EGxState.Start : ShowTPDialog(timeItem)
                 End Select
         End Select
         ' The method always returns False, and the outcome is reported through ScanRes.

@@ -52,7 +52,7 @@ Friend MustInherit Class SubFunc
     Public Overridable Sub vsContent_Clicked_After(vsContent As AxFPUSpreadADO.AxfpSpread, e As AxFPUSpreadADO._DSpreadEvents_ClickEvent, state As EGxState, oDict As Dictionary, oDictMx As Dictionary)
     End Sub
 
-    Public Overridable Function ScanSaveOne_LoadUnCompleted_Before(timeItem As Tbl.T_GxTime, ByRef aaa As Vector, FEmpCode As String, cmb_gx As String, QD As String, ByRef FGXName As String, ByRef ce As String) As Boolean
+    Public Overridable Function ScanSaveOne_LoadUnCompleted_Before(timeItem As Tbl.T_GxTime, ByRef vecUncompleted As Vector, FEmpCode As String, cmb_gx As String, QD As String, ByRef FGXName As String, ByRef ce As String) As Boolean
         Return True
     End Function
 
@@ -64,7 +64,7 @@ Friend MustInherit Class SubFunc
     ''' The default True lets the scan proceed. App_BelneNorSC2 overrides this and always
     ''' returns False, reporting the result through ScanRes instead.
     ''' </summary>
-    Public Overridable Function ScanSaveOne_PrevUncompleted_SaveBefore(pStep As frmBillJXCEntryDTZT.EntryStep, timeItem As Tbl.T_GxTime, aaa As Vector, ByRef txtscanzj As String, IsBatchAuto As Boolean, ByRef lblGXName As String, ByRef lbl_FQtyDD As String, refreshStartPause As Boolean, presetValue As FrmBatchInput.PresetValue, ByRef ScanRes As Boolean) As Boolean
+    Public Overridable Function ScanSaveOne_PrevUncompleted_SaveBefore(pStep As frmBillJXCEntryDTZT.EntryStep, timeItem As Tbl.T_GxTime, vecUncompleted As Vector, ByRef txtscanzj As String, IsBatchAuto As Boolean, ByRef lblGXName As String, ByRef lbl_FQtyDD As String, refreshStartPause As Boolean, presetValue As FrmBatchInput.PresetValue, ByRef ScanRes As Boolean) As Boolean
         Return True
     End Function
 

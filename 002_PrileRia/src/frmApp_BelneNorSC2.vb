@@ -349,8 +349,8 @@ Public Class frmApp_BelneNorSC2
                         ' Example: FEntryNum1 100, stored shortage 10 and input 5 give FEntryNum2
                         ' 15 and FAuxQty 85. The issued quantity is recomputed from FEntryNum1,
                         ' not from the FAuxQty read above.
-                        Dim nowFQty = FYLQty + FQLQty
-                        Dim nowFQlQTY = FEntryNum1 - nowFQty
+                        Dim newFEntryNum2 = FYLQty + FQLQty
+                        Dim newFYLQty = FEntryNum1 - newFEntryNum2
 
                         Dim FInterID = vsContent.Int(Col_FInterID, -1)
                         Dim FEntryID = vsContent.Int(Col_FEntryID, -1)
@@ -364,7 +364,7 @@ Public Class frmApp_BelneNorSC2
                         ' the wrong columns. Rows with no amount entered are neither updated nor
                         ' logged.
                         If FQLQty <> 0 Then
-                            needTable.Add(New QL(FInterID, FEntryID, nowFQty, FQLQty, nowFQlQTY))
+                            needTable.Add(New QL(FInterID, FEntryID, newFEntryNum2, FQLQty, newFYLQty))
                         End If
                     Next
                     If needTable.Count = 0 Then
@@ -480,8 +480,8 @@ Public Class frmApp_BelneNorSC2
                             vsContent.SetActiveCell(Col_FYCQty, Row)
                             Throw New BFO.Ex.CustomerException($"行号:{Row} 异常数量 + 欠料数量 > 应领数量", False)
                         End If
-                        Dim nowFQty = FQLQty + FYCQty
-                        Dim nowFQlQTY = FEntryNum1 - nowFQty
+                        Dim newFEntryNum2 = FQLQty + FYCQty
+                        Dim newFYLQty = FEntryNum1 - newFEntryNum2
                         Dim FInterID = vsContent.Int(Col_FInterID, -1)
                         Dim FEntryID = vsContent.Int(Col_FEntryID, -1)
 
@@ -492,7 +492,7 @@ Public Class frmApp_BelneNorSC2
                         ' A row with a reason but zero quantity is kept, so its update still runs,
                         ' but no log row is written for it below.
                         If FYCQty > 0 OrElse String.IsNullOrEmpty(FYCNote) = False Then '如果他数量都为0,且原因都为空,则不让他录入,
-                            wlList.Add(New WL(FNumber, FName, FYCQty, FYCNote, FInterID, FEntryID, nowFQty, nowFQlQTY))
+                            wlList.Add(New WL(FNumber, FName, FYCQty, FYCNote, FInterID, FEntryID, newFEntryNum2, newFYLQty))
                         End If
 
                     Next

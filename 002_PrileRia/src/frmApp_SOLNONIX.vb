@@ -137,10 +137,10 @@ Public Class frmApp_SOLNONIX
             Dim FTPStatus As Integer = DBModule.IntD(drList, 4)
             vsContent.Int(col_FTPStatus) = FTPStatus
             Select Case FTPStatus
-                Case 1
+                Case ETPType.Scan
                     vsContent.Txt(col_FTPStatusName) = "已扫描"
                     vsContent.SetRowBackColor(iRow, System.Drawing.ColorTranslator.FromOle(BFO.DBGridUtil.BColor.Green_6_216_55), True)
-                Case 2
+                Case ETPType.Extend
                     vsContent.Txt(col_FTPStatusName) = "接料"
                 Case Else
                     vsContent.Txt(col_FTPStatusName) = "未扫描"
@@ -217,7 +217,7 @@ Public Class frmApp_SOLNONIX
 
                     Dim FID As Integer = vsContent.Int(col_FID)
                     Dim ub As New BFO.DBUtil.UpdateBuilder("XRXFDLog")
-                    Dim FTPStatus As Integer = 1 '扫描
+                    Dim FTPStatus As Integer = ETPType.Scan '扫描
                     ub.Set.Num("FTPStatus", FTPStatus)
                     ub.Where.Num("FID", FID)
                     Dim cnt As Integer = env.oConn.ExecuteNonQuery(ub.Where.ToSQL)
@@ -236,7 +236,7 @@ Public Class frmApp_SOLNONIX
                             vsContent.Row = r1
                             ' Only status 1 counts. A spliced row (status 2) keeps the form open
                             ' until it is scanned again.
-                            If vsContent.Int(col_FTPStatus) = 1 Then
+                            If vsContent.Int(col_FTPStatus) = ETPType.Scan Then
                                 scaCnt += 1
                             End If
                         Next
@@ -280,7 +280,7 @@ Public Class frmApp_SOLNONIX
             Dim FTPStatus As Integer = env.oConn.ExecuteScalar($"select FTPStatus from XRXFDLog where FID={FID}")
             ' The status is read from the database, not from the grid. Only status 0 is refused,
             ' so a row already spliced can be spliced again.
-            If FTPStatus = 0 Then
+            If FTPStatus = ETPType.None Then
                 BFO.Toast.ShowError("该物料未扫描，无需接料")
                 Return
             End If
@@ -294,7 +294,7 @@ Public Class frmApp_SOLNONIX
             End If
 
             Dim ub As New BFO.DBUtil.UpdateBuilder("XRXFDLog")
-            FTPStatus = 2 '接料
+            FTPStatus = ETPType.Extend '接料
             ub.Set.Num("FTPStatus", FTPStatus)
             ub.Where.Num("FID", FID)
             env.oConn.ExecuteNonQuery(ub.Where.ToSQL)

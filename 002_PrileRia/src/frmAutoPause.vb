@@ -81,9 +81,9 @@ JmpCheck:
             frm.m_oListPara = GetLocListParam(frm.m_FClassTypeID)
             frm.InitForm()
 
-            frm.stepStart = New frmBillJXCEntryDTZT.EntryStep(frm, 1, frm.vsContent, False)
-            frm.stepPause = New frmBillJXCEntryDTZT.EntryStep(frm, 2, frm.vsContent2, False)
-            frm.stepEnd = New frmBillJXCEntryDTZT.EntryStep(frm, 3, frm.vsContent3, False)
+            frm.stepStart = New frmBillJXCEntryDTZT.EntryStep(frm, EGxState.Start, frm.vsContent, False)
+            frm.stepPause = New frmBillJXCEntryDTZT.EntryStep(frm, EGxState.Pause, frm.vsContent2, False)
+            frm.stepEnd = New frmBillJXCEntryDTZT.EntryStep(frm, EGxState.Complete, frm.vsContent3, False)
         End If
     End Sub
 
@@ -93,7 +93,7 @@ JmpCheck:
         frm.FDate2.Value = now
 
         Dim indb As Boolean
-        Dim rs As ADODB.Recordset = frm.stepPause.GetRecordset_FAction(1, False, True, indb, True)
+        Dim rs As ADODB.Recordset = frm.stepPause.GetRecordset_FAction(EGxState.Start, False, True, indb, True)
         ' An empty recordset leaves the function's default result of 0.
         If Not rs.EOF Then
             RefreshCount = rs.GetValue(Of Integer)(0, Nothing, 0)

@@ -19,11 +19,11 @@ Public Class FrmBatchInput
 
     Private Sub btn_OK_Click(sender As Object, e As EventArgs) Handles btn_OK.Click
         ' Setting DialogResult closes a dialog shown with ShowDialog. The caller then reads
-        ' GetValueDict.
+        ' GetPresetValue.
         DialogResult = System.Windows.Forms.DialogResult.OK
     End Sub
 
-    Friend Function GetValueDict() As PresetValue
+    Friend Function GetPresetValue() As PresetValue
         Dim d As New PresetValue
         With d
             .FEntryDate1 = Me.DateTimePicker_FEntryDate1.Value

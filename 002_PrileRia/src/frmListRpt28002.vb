@@ -41,7 +41,7 @@ Friend Class frmListRpt28002
 	End Sub
 	
 	
-	Private Sub cmd(ByVal sender As Object, ByVal e As PctFilter.TTag) Handles pctFilter1.CmdItemButtonClick
+	Private Sub pctFilter1_CmdItemButtonClick(ByVal sender As Object, ByVal e As PctFilter.TTag) Handles pctFilter1.CmdItemButtonClick
 		Dim oDict As Dictionary
 		Dim oTblSel As T_Select
         oDict = g_oSel.ShowSelect(e.FCtrlSel, GetDBConn(), GetDbConnLoc(), Nothing, False, 0, "", g_UserID, 0, Nothing, Nothing)
@@ -53,7 +53,7 @@ Friend Class frmListRpt28002
 		End If
 	End Sub
 
-    Private Sub cmdok_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles pctFilter1.OKButtonClick
+    Private Sub pctFilter1_OKButtonClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles pctFilter1.OKButtonClick
         RefreshData()
     End Sub
     Public Sub InitData(Optional ByRef oFilter As Dictionary = Nothing)
@@ -123,7 +123,7 @@ Err_:
         oPara = New ISYNotePrintGRP.Para() With {
             .FClassTypeID = lngClassTypeID,
             .FTranType = lngClassTypeID,
-            .FInterID = CStr(strSel)
+            .FInterID = strSel
         }
         oPrint.PrintInit(MyEnv, oPara)
         oPrint.PrintBill(False)
@@ -144,7 +144,7 @@ Err_:
         oPara = New ISYNotePrintGRP.Para() With {
             .FClassTypeID = lngClassTypeID,
             .FTranType = lngClassTypeID,
-            .FInterID = CStr(strSel)
+            .FInterID = strSel
         }
         oPrint.PrintInit(MyEnv, oPara)
         oPrint.NoteSetup()
@@ -295,7 +295,7 @@ ErrHandle:
         Do While Not rs.EOF
             oDict = DBUtil.PackageRecord(rs, lastColSeq)
             For I = 0 To m_ColSet.Count - 1
-                With CType(m_ColSet.Item(I), T_TblListTitle)
+                With m_ColSet.Item(I)
                     ' Only columns flagged FRepSum = 1 are totalled.
                     If .FRepSum = 1 Then
                         strColName = .FRepFld
@@ -326,8 +326,7 @@ ErrHandle:
     End Function
 
     Private Sub txtss_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtss.KeyDown
-        ' Key code 13 is Enter.
-        If e.KeyCode = 13 Then
+        If e.KeyCode = Keys.Enter Then
             Call RefreshData()
         End If
     End Sub

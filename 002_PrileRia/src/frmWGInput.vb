@@ -89,7 +89,7 @@ Public Class frmWGInput
     End Sub
 
 
-    Private Function GetValueDict() As PresetValue
+    Private Function GetPresetValue() As PresetValue
         ' Val reads only the leading number, so "abc" counts as 0 and "12abc" as 12.
         Dim v1 = Convert.ToDecimal(Val(lpqty.Text))
         Dim v2 = Convert.ToDecimal(Val(blpqty.Text))
@@ -112,7 +112,7 @@ Public Class frmWGInput
             Return False
         End If
         ' pv is set before the check, so after a rejection it still holds the rejected counts.
-        pv = GetValueDict()
+        pv = GetPresetValue()
         '从系统参数取是否检查数量
         Dim kz = MyEnv.oDictSysICProp.Int("FMakeFlowQtyMustEqual")
         ' Any positive setting turns the check on, not only 2.
