@@ -22,8 +22,8 @@ Partial Friend Class frmBillJXCEntryDTZT
     End Sub
 
     Private Sub PictureBox_time_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles PictureBox_time.Click
-        ' The day button selects working-hours mode; otherwise delivery mode is used.
-        Dim tMode As ETimeMode = If(Me.radioBtn_timeMode_day.Checked, ETimeMode.working, ETimeMode.delivery)
+        ' The day button selects the day mode; otherwise the night mode is used.
+        Dim tMode As ETimeMode = If(Me.radioBtn_timeMode_day.Checked, ETimeMode.Day, ETimeMode.Night)
         Dim tlast As New TimeSpan
         Dim tClose As DateTime
         Dim needOR As Boolean
@@ -95,21 +95,21 @@ Partial Friend Class frmBillJXCEntryDTZT
     Private Sub CallButtonClick(tool As ToolStripItem)
         ' Any error from a menu action ends in a message box instead of propagating.
         On Error GoTo MErr
-        Dim CompanyName As String
+        Dim printerNames As String
         Dim TipMsg As String
         Dim oVec As New BFO.Vector
         Select Case tool.Name
             Case mnuprintset.Name
-                CompanyName = GetSetting(My.Application.Info.AssemblyName, Me.Name, CStr(m_FClassTypeID) & "ps", "")
+                printerNames = GetSetting(My.Application.Info.AssemblyName, Me.Name, CStr(m_FClassTypeID) & "ps", "")
                 '从注册表中获取系统打印机名称
                 TipMsg = "输入客标、盒标、箱标打印机名称（逗号隔开）："
                 ' Cancelling the box returns an empty string, which keeps the saved printer names.
                 ' The setting key is per form and class type ID.
-                CompanyName = InputBox(TipMsg, "信息输入", CompanyName)
-                If CompanyName.Length = 0 Then
+                printerNames = InputBox(TipMsg, "信息输入", printerNames)
+                If printerNames.Length = 0 Then
                     Exit Sub
                 End If
-                SaveSetting(My.Application.Info.AssemblyName, Me.Name, CStr(m_FClassTypeID) & "ps", CompanyName)
+                SaveSetting(My.Application.Info.AssemblyName, Me.Name, CStr(m_FClassTypeID) & "ps", printerNames)
             Case mnurefresh.Name
                 RefreshData(EGxState.Start)
             Case mnuexport.Name
@@ -319,7 +319,7 @@ mExit:
 
         Dim oSet As ITOPGUISelfSet = ReflectionUtil.CreateTOPGUISelfSet()
 
-        oSet.ShowGuiSet(MyEnv, 5, m_FClassTypeID)
+        oSet.ShowGuiSet(MyEnv, TGUISetType.gstListTitleSet, m_FClassTypeID)
 
         GoTo mExit
 MErr:
@@ -401,7 +401,7 @@ mExit:
             lbl_EmpName.ForeColor = Color.Red
             ' An unknown code clears the box, but currentEmp keeps its previous values.
             txtEmpCode.Text = String.Empty
-            PlayWavSound(0)
+            PlayWavSound(PlayWavTag.撤销)
             Exit Sub
         End If
 
@@ -466,7 +466,7 @@ mExit:
         ' leads linked employees.
         chk_rightBatch.Checked = False
 
-        Dim empCount As Int32 = T_EmpLink.GetCount_Learder_LinkEmp(currentEmp.FItemID)
+        Dim empCount As Int32 = T_EmpLink.GetCount_Leader_LinkEmp(currentEmp.FItemID)
         chk_rightBatch.Visible = empCount > 0
 
         btn_BatchSubmitMX.Visible = False
@@ -533,20 +533,20 @@ mExit:
         End Select
     End Sub
 
-    Private Sub frmBillJXCEntryDTLBD_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Activated
+    Private Sub frmBillJXCEntryDTZT_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Activated
         ' Focus returns to the scan box on activation so scanner input lands there.
         txtscan.Focus()
     End Sub
 
-    Private Sub frmBillJXCEntryDTLBD_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+    Private Sub frmBillJXCEntryDTZT_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         BFO.ControlUtil.InitForm(Me)
 
         isLoaded = True
 
-        frmBillJXCEntryDTLBD_Resize(eventSender, eventArgs)
+        frmBillJXCEntryDTZT_Resize(eventSender, eventArgs)
     End Sub
 
-    Private Sub frmBillJXCEntryDTLBD_Resize(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Resize
+    Private Sub frmBillJXCEntryDTZT_Resize(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Resize
         ' Resize can fire while the form is still being built. Load runs it once explicitly after
         ' isLoaded is set.
         If Not isLoaded Then Exit Sub
@@ -587,7 +587,7 @@ mExit:
         End If
     End Sub
 
-    Private Sub frmBillJXCEntryDTLBD_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub frmBillJXCEntryDTZT_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         SaveSetting(My.Application.Info.AssemblyName, Me.Name, cmb_wgzt.Name, CStr(cmb_wgzt.SelectedIndex))
         ' What is stored is the length of the date range in days, not a date. For example, the 1st
         ' to the 8th saves 7. Partial days are dropped.

@@ -76,7 +76,7 @@ Partial Friend Class frmBillJXCEntryDTZT
     End Class
 
     Private Sub vsContent_ButtonClicked(ByVal sender As Object, ByVal e As AxFPUSpreadADO._DSpreadEvents_ButtonClickedEvent) Handles vsContent.ButtonClicked
-        Dim GxFilter As String = "", SqlGx As String = ""
+        Dim jtFilter As String = "", sqlJT As String = ""
         Dim gxRowData As Dictionary = Nothing, dtGx As ADODB.Recordset = Nothing
         vsContent.Col = e.Col
         Try
@@ -108,32 +108,32 @@ Partial Friend Class frmBillJXCEntryDTZT
                                 ' joins the IN filter, so "A1,B2" becomes 'A1','B2'.
                                 Filter.Add("'" & Replace(lst1, "'", "''") & "'")
                             Next
-                            GxFilter = "fnumber in (" & String.Join(",", Filter) & ")"
-                            SqlGx = "select 0 as fsel,fnumber,fname,FDepName from t_gxJTEquipment where 1=1 order by fnumber"
-                            Dim jtSel As Vector = g_oSel.ShowSelectStaticMult(MyEnv.oConn, "SelJTFromDTZT", "选择机台", SqlGx,
+                            jtFilter = "fnumber in (" & String.Join(",", Filter) & ")"
+                            sqlJT = "select 0 as fsel,fnumber,fname,FDepName from t_gxJTEquipment where 1=1 order by fnumber"
+                            Dim jtSel As Vector = g_oSel.ShowSelectStaticMult(MyEnv.oConn, "SelJTFromDTZT", "选择机台", sqlJT,
                                                                               "选择,机台编码,机台名称,关联部门", "1000,1000,1000,1000", True,
-                                                                              GxFilter,
+                                                                              jtFilter,
                                                                               IReportSelect.ESelectMode.e_SelMult, 0, Nothing)
                             If jtSel IsNot Nothing AndAlso jtSel.UBound > 0 Then
-                                Dim iInterID As Integer = vsContent.Int("FID")
+                                Dim clickedFID As Integer = vsContent.Int("FID")
                                 ' New start rows are only written when the clicked row already has
                                 ' a saved FID.
-                                If iInterID > 0 Then
+                                If clickedFID > 0 Then
                                     Dim tblSchema As DataTable = DBUtil.GetTableSchema(MyEnv.oConn, "t_gxtime")
                                     Dim pkeyFld(1) As String
                                     pkeyFld(0) = "fid"
                                     ' newTime starts as a copy of the clicked row and is reused
                                     ' for every chosen machine. Only the fields set below differ
                                     ' between the inserted rows.
-                                    Dim newTime As Dictionary = DBUtil.GetFieldValues(MyEnv.oConn, String.Format("select * from t_gxtime where FID = {0}", iInterID))
+                                    Dim newTime As Dictionary = DBUtil.GetFieldValues(MyEnv.oConn, String.Format("select * from t_gxtime where FID = {0}", clickedFID))
                                     Dim dtAct As Date = Date.Now
-                                    Dim DtStr As String
+                                    Dim insertSql As String
                                     For Each dict3 As Dictionary In jtSel
                                         newTime.Item("FJTNumber") = dict3.Txt("fnumber")
                                         ' All machines picked in one go share one FActionTime, and
                                         ' FIDPG links each new row back to the clicked record.
                                         newTime.Item("FActionTime") = dtAct
-                                        newTime.Item("FIDPG") = iInterID
+                                        newTime.Item("FIDPG") = clickedFID
                                         newTime.Item("FIDWG") = 0
                                         newTime.Item("FIsLast") = 1
                                         newTime.Item("FFPType") = 0
@@ -147,8 +147,8 @@ Partial Friend Class frmBillJXCEntryDTZT
                                             MyEnv.MessageBox.Show("当前工单，工序，职员，机台已经启动，不能重复启动。", MessageBoxIcon.Warning)
                                             Continue For
                                         End If
-                                        DtStr = DBUtil.GetSql_Insert(newTime, tblSchema, pkeyFld, Nothing, False, True).ToSQL
-                                        MyEnv.oConn.ExecuteNonQuery(DtStr)
+                                        insertSql = DBUtil.GetSql_Insert(newTime, tblSchema, pkeyFld, Nothing, False, True).ToSQL
+                                        MyEnv.oConn.ExecuteNonQuery(insertSql)
                                     Next
                                     stepStart.LoadData()
                                 End If
@@ -196,22 +196,22 @@ Partial Friend Class frmBillJXCEntryDTZT
     Private Sub EntryDTToBill2()
         ' Box receipts are only offered when the DORTATIX sub-function is active.
         If Not TypeOf Me.g_TOPExFunc_SubFunc Is App_DORTATIX Then Exit Sub
-        Dim TimeNo As New T_GxTime
-        TimeNo.FID = vsContent3.Int("FID", vsContent3.ActiveRow)
-        TimeNo.FBillNo = vsContent3.Txt("FBillNo", vsContent3.ActiveRow)
-        TimeNo.FIDWG = vsContent3.Int("FIDWG", vsContent3.ActiveRow)
-        TimeNo.FGXCode = vsContent3.Txt("FGXCode", vsContent3.ActiveRow)
-        TimeNo.ticGx = New T_ICItem(0, TimeNo.FGXCode, Nothing, MyEnv.oConn)
-        If TimeNo.FID = 0 OrElse TimeNo.FIDWG = 0 OrElse String.IsNullOrEmpty(TimeNo.FBillNo) Then
+        Dim gxTime As New T_GxTime
+        gxTime.FID = vsContent3.Int("FID", vsContent3.ActiveRow)
+        gxTime.FBillNo = vsContent3.Txt("FBillNo", vsContent3.ActiveRow)
+        gxTime.FIDWG = vsContent3.Int("FIDWG", vsContent3.ActiveRow)
+        gxTime.FGXCode = vsContent3.Txt("FGXCode", vsContent3.ActiveRow)
+        gxTime.ticGx = New T_ICItem(0, gxTime.FGXCode, Nothing, MyEnv.oConn)
+        If gxTime.FID = 0 OrElse gxTime.FIDWG = 0 OrElse String.IsNullOrEmpty(gxTime.FBillNo) Then
             MessageBox.Show(String.Format("完工步骤第 {0} 行缺少工序流程单信息。", vsContent3.ActiveRow), MessageBoxIcon.Error) : Exit Sub
         End If
 
         ' Only a finish record on the step named 入库 (stock-in) can become a receipt.
-        If Not String.Equals(TimeNo.ticGx.FName, "入库") Then
+        If Not String.Equals(gxTime.ticGx.FName, "入库") Then
             MessageBox.Show(String.Format("完工步骤第 {0} 行不是入库工序。", vsContent3.ActiveRow), MessageBoxIcon.Error) : Exit Sub
         End If
 
-        Dim iMakeBill As New ICMakeFlow(TimeNo.FBillNo, MyEnv.oConn)
+        Dim iMakeBill As New ICMakeFlow(gxTime.FBillNo, MyEnv.oConn)
         ' The received total covers every open, uncancelled type 2 bill for the product item, not
         ' only bills from this flow order.
         Dim sql As String = String.Format(
@@ -222,20 +222,20 @@ Partial Friend Class frmBillJXCEntryDTZT
         If ProduceInStockQty >= CType(iMakeBill.FQtyTL, Double) Then
             MessageBox.Show(String.Format("工序流程单 {0} 已经入库 {1}，高于投料数量 {2}。", iMakeBill.FBillNo, ProduceInStockQty, iMakeBill.FQtyTL), MessageBoxIcon.Error) : Exit Sub
         End If
-        sql = String.Format("select FSeqNoX from T_GxTime where FID={0}", TimeNo.FID)
-        TimeNo.FSeqNoX = MyEnv.oConn.ExecuteScalar(sql)
-        If String.IsNullOrEmpty(TimeNo.FSeqNoX) Then
+        sql = String.Format("select FSeqNoX from T_GxTime where FID={0}", gxTime.FID)
+        gxTime.FSeqNoX = MyEnv.oConn.ExecuteScalar(sql)
+        If String.IsNullOrEmpty(gxTime.FSeqNoX) Then
             MessageBox.Show("当前入库完工记录，箱号不存在。", MessageBoxIcon.Error) : Exit Sub
         End If
         ' Each packing record carrying this box number counts as one unit. The box quantity is the
         ' number of such records.
-        sql = String.Format("select count(1) from T_GxTime where FSeqNoX='{0}' and FGXCode='{1}'", Replace(TimeNo.FSeqNoX, "'", "''"), T_ICItem.包装.FNumber)
+        sql = String.Format("select count(1) from T_GxTime where FSeqNoX='{0}' and FGXCode='{1}'", Replace(gxTime.FSeqNoX, "'", "''"), T_ICItem.包装.FNumber)
         Dim PackQty As Integer = InputUtil.ToInt(MyEnv.oConn.ExecuteScalar(sql))
 
         Dim ifInStockQty As New List(Of Item(Of String))
         ifInStockQty.Add(New FrmItem.ItemTextBox("投料数量", iMakeBill.FQtyTL) With {.ReadOnly = True})
         ifInStockQty.Add(New FrmItem.ItemTextBox("已入库数量", ProduceInStockQty) With {.ReadOnly = True})
-        ifInStockQty.Add(New FrmItem.ItemTextBox("箱号", TimeNo.FSeqNoX) With {.ReadOnly = True})
+        ifInStockQty.Add(New FrmItem.ItemTextBox("箱号", gxTime.FSeqNoX) With {.ReadOnly = True})
         ifInStockQty.Add(New FrmItem.ItemTextBox("箱内数量", PackQty) With {.ReadOnly = True})
         ' The dialog only shows the figures, since every field is read-only. The receipt always
         ' uses PackQty as counted.
@@ -243,12 +243,12 @@ Partial Friend Class frmBillJXCEntryDTZT
             Exit Sub
         End If
 
-        Dim ProductInStockBill As New BFO.Tbl.ICStockBill(2, 0)
-        ProductInStockBill.FInterID = modGenBill.GenBillDataBy99(MyEnv, iMakeBill.FInterID, PackQty, Convert.ToString(TimeNo.FID),
+        Dim ProductInStockBill As New BFO.Tbl.ICStockBill(BillTypes.bt_rkd_生产入库单, 0)
+        ProductInStockBill.FInterID = modGenBill.GenBillDataBy99(MyEnv, iMakeBill.FInterID, PackQty, Convert.ToString(gxTime.FID),
                                                                 ProductInStockBill.FTranType, Nothing, False)
         ' Serial numbers are copied and the bill opened only when a bill was generated.
         If ProductInStockBill.FInterID > 0 Then
-            CopyLotno99to2(iMakeBill, TimeNo, ProductInStockBill)
+            CopyLotno99to2(iMakeBill, gxTime, ProductInStockBill)
             modNewBillFunc.ShowBillA(Me, ProductInStockBill.FTranType, ProductInStockBill.FInterID, 0, 0, Nothing, Nothing)
         End If
     End Sub

@@ -38,7 +38,7 @@ Partial Friend Class frmBillJXCEntryDTZT
 
             Me._inputList = inputList
 
-            Dim tg = Function(state As EGxState, col As BFO.Tbl.T_TblListTitle)
+            Dim findInput = Function(state As EGxState, col As BFO.Tbl.T_TblListTitle)
                          Dim found As LabelTextBox
                          Dim k, cnt As Integer
                          cnt = _inputList.Count - 1
@@ -49,7 +49,7 @@ Partial Friend Class frmBillJXCEntryDTZT
                              ' control whose colSet is already bound is skipped, so a second
                              ' column with the same field and state gets the next unbound
                              ' control, or none.
-                             If found.fAction = state AndAlso found.colSet Is Nothing AndAlso String.Equals(found.fRepFld, col.fRepFld, StringComparison.OrdinalIgnoreCase) Then
+                             If found.FAction = state AndAlso found.ColSet Is Nothing AndAlso String.Equals(found.FRepFld, col.FRepFld, StringComparison.OrdinalIgnoreCase) Then
                                  Return found
                              End If
                          Next
@@ -91,23 +91,23 @@ Partial Friend Class frmBillJXCEntryDTZT
                 ip = Nothing
                 ' Page 11 looks up Start controls, 12 Pause controls and 13 Complete controls;
                 ' columns on any other page get no control.
-                Select Case pCol.fRepPage
+                Select Case pCol.FRepPage
                     Case 11
                         R1CtlColCnt += 1
-                        ip = tg(EGxState.Start, pCol)
+                        ip = findInput(EGxState.Start, pCol)
                     Case 12
                         R2CtlColCnt += 1
-                        ip = tg(EGxState.Pause, pCol)
+                        ip = findInput(EGxState.Pause, pCol)
                     Case 13
                         R3CtlColCnt += 1
-                        ip = tg(EGxState.Complete, pCol)
+                        ip = findInput(EGxState.Complete, pCol)
                 End Select
 
 
                 If ip IsNot Nothing Then
-                    ip.colSet = pCol
+                    ip.ColSet = pCol
 
-                    If pCol.fRepHide = 1 Then
+                    If pCol.FRepHide = 1 Then
                         ip.Label.Visible = False
                         ip.TextBox.Visible = False
                         ' Hidden columns skip the rest of the loop, so they take no room in
@@ -119,24 +119,24 @@ Partial Friend Class frmBillJXCEntryDTZT
                     ip.TextBox.Visible = True
 
                     If _FSubGroup_Title Is Nothing AndAlso
-                        String.Equals(pCol.fRepFld, "FSubGroup", StringComparison.OrdinalIgnoreCase) Then
-                        _FSubGroup_Title = pCol.fRepCap
+                        String.Equals(pCol.FRepFld, "FSubGroup", StringComparison.OrdinalIgnoreCase) Then
+                        _FSubGroup_Title = pCol.FRepCap
                         ' Only the first visible FSubGroup caption is kept, cut to its first
                         ' two characters; a 4-character caption keeps 2.
                         If _FSubGroup_Title.Length > 2 Then _FSubGroup_Title = _FSubGroup_Title.Substring(0, 2)
                     End If
 
-                    ip.Label.Text = pCol.fRepCap & ":"
+                    ip.Label.Text = pCol.FRepCap & ":"
                     ip.TextBox.Width = Twip.ToPixel(pCol.FRepWid)
                     ' Controls are laid out right to left. The first visible control of a new
                     ' pageRow is right-aligned in its panel, and each later one sits 4 pixels
                     ' left of the previous label. For example, a panel 400 wide and a box 100
                     ' wide give a left of 400-100-8+1=293. A 60-wide label then gets
                     ' 293-60+2=235, and the next 80-wide box in that row gets 235-80-4=151.
-                    If ip.pageRow <> pageRow Then
+                    If ip.PageRow <> pageRow Then
                         ip.TextBox.Left = ip.Parent.Width - ip.TextBox.Width - 8 + 1 '-right
                         ip.Label.Left = ip.TextBox.Left - ip.Label.Width + 2 '-right
-                        pageRow = ip.pageRow
+                        pageRow = ip.PageRow
                     Else
                         ip.TextBox.Left = aftertopStart - ip.TextBox.Width - 4 '-right
                         ip.Label.Left = ip.TextBox.Left - ip.Label.Width + 2   '-right
@@ -238,8 +238,8 @@ Partial Friend Class frmBillJXCEntryDTZT
                 '1 开工
                 '3 完工
                 Select Case FAction
-                    Case 1
-                    Case 2
+                    Case EGxState.Start
+                    Case EGxState.Pause
                         '为了保证完工时 删除暂停一步的数据 加载了该Step 所以隐藏
                         '必须在RUN中完成 解决下载错误的问题
                         '完工 在InitForm_click状态下会取完工时间字段内容不了
@@ -249,22 +249,22 @@ Partial Friend Class frmBillJXCEntryDTZT
                         ' to the second slot (idx 1), so with width 946 it gets 450 wide at
                         ' left 464.
                         Return
-                    Case 3
+                    Case EGxState.Complete
                         idx -= 1
                 End Select
             End If
 
-            Dim _left = CInt((parent.Width - 8 - 20 - 18) / divCount)
-            picttop.Width = _left
+            Dim stepWidth = CInt((parent.Width - 8 - 20 - 18) / divCount)
+            picttop.Width = stepWidth
             picttop.Height = parent.ClientSize.Height - parent.Frame1.Height - parent.Frame1.Top - 8
-            picttop.Left = (_left + C_Interval_Step_10) * idx + 4
+            picttop.Left = (stepWidth + C_Interval_Step_10) * idx + C_Left_4
             ' The top is captured only once, so calling InitForm again does not add the
             ' Panel_JS height a second time.
             If _init_top = -1 Then
                 _init_top = picttop.Top
             End If
 
-            If FAction = 1 Then
+            If FAction = EGxState.Start Then
                 If parent.Panel_JS.Visible Then
                     '有连接批号
                     parent.Panel_JS.Top = _init_top
@@ -294,30 +294,30 @@ Partial Friend Class frmBillJXCEntryDTZT
             '调整Grid的大小
             vsContent.Location = New System.Drawing.Point(txtscan.Left, Panel_update.Top + Panel_update.Height)
             vsContent.Width = txtscan.Width
-            vsContent.Height = picttop.Height - vsContent.Top - Panel_foot.Height - 4
+            vsContent.Height = picttop.Height - vsContent.Top - Panel_foot.Height - C_Left_4
         End Sub
 
         ''' <summary>
-        ''' This returns an SQL condition, not a number. If the employee manages departments
+        ''' Returns an SQL condition on t1.FEmpCode. If the employee manages departments
         ''' that have employees, every code in them is listed; otherwise only the given code is
         ''' matched. The given code is included only when it belongs to one of those
         ''' departments.
         ''' </summary>
-        Private Function GetLeaderEmpNumber(txtEmpCode As String) As String
+        Private Function GetLeaderEmpWhere(txtEmpCode As String) As String
             Dim empId = CInt(MyEnv.oConn.ExecuteScalar(String.Format("select FItemID from t_emp where FNumber = '{0}'", txtEmpCode.Replace("'", "''"))))
             '查询他管理了哪些部门
             Dim t = MyEnv.oConn.Execute(String.Format("select FItemID from t_Department where fmanager = {0}", empId))
             If t.Rows.Count > 0 Then
-                Dim empsuburb As List(Of String) = New List(Of String)()
+                Dim empCodes As List(Of String) = New List(Of String)()
 
                 For Each dr As DataRow In t.Rows
                     Dim demp = MyEnv.oConn.Execute(String.Format("select FNumber from t_Emp where FDepartmentID = {0}", IntD(dr, 0)))
                     For Each sdr As DataRow In demp.Rows
-                        empsuburb.Add(String.Format("'{0}'", TxtD(sdr, 0).Replace("'", "''")))
+                        empCodes.Add(String.Format("'{0}'", TxtD(sdr, 0).Replace("'", "''")))
                     Next
                 Next
-                If empsuburb.Count > 0 Then
-                    Return String.Format("t1.FEmpCode in ({0})", String.Join(",", empsuburb))
+                If empCodes.Count > 0 Then
+                    Return String.Format("t1.FEmpCode in ({0})", String.Join(",", empCodes))
                 Else
                     Return String.Format("t1.FEmpCode ='{0}'", txtEmpCode.Replace("'", "''"))
                 End If
@@ -329,7 +329,7 @@ Partial Friend Class frmBillJXCEntryDTZT
         Public Sub LoadData()
 
             ' With no pause step the Pause grid is hidden in InitForm, so it loads nothing.
-            If FAction = 2 AndAlso hidePause Then Return
+            If FAction = EGxState.Pause AndAlso hidePause Then Return
             Dim getDate = Function(dp As DateTimePicker, isStart As Boolean) As String
                               Dim di = dp.Value
                               ' A custom picker format decides the precision of the bound;
@@ -367,7 +367,7 @@ Partial Friend Class frmBillJXCEntryDTZT
             Dim isNoEmpCode As Boolean
 
             If parent.chk_rightBatch.Visible And parent.chk_rightBatch.Checked Then
-                Dim emps = Tbl.T_EmpLink.GetList_FEmpCode_Learder_LinkEmp(parent.currentEmp.FItemID)
+                Dim emps = Tbl.T_EmpLink.GetList_FEmpCode_Leader_LinkEmp(parent.currentEmp.FItemID)
                 ' An empty link list adds no employee condition at all, and isNoEmpCode stays
                 ' False, so the query still runs.
                 If emps.Count > 0 Then
@@ -386,12 +386,12 @@ Partial Friend Class frmBillJXCEntryDTZT
                     '增加检查班组长时，显示子部门工号权限
                     isNoEmpCode = False
                     If MyEnv.oDictSysICProp.Int("FGXScanLeaderShowDeptChilds") = 1 Then
-                        _empwhere = GetLeaderEmpNumber(txtEmpCode)
+                        _empwhere = GetLeaderEmpWhere(txtEmpCode)
                     Else
                         _empwhere = String.Format("t1.FEmpCode ='{0}'", txtEmpCode.Replace("'", "''"))
                     End If
 
-                    If FAction = 3 Then  '工序
+                    If FAction = EGxState.Complete Then  '工序
                         If parent.cmb_gx.SelectedIndex >= 0 Then
                             '如果有链接
                             Dim addPriorGx As Action = Sub()
@@ -465,7 +465,7 @@ Partial Friend Class frmBillJXCEntryDTZT
             End If
             Dim canShowFPTime As Boolean = False
             Select Case FAction
-                Case 1
+                Case EGxState.Start
                     Select Case parent.ShowStartMode
                         Case 1  '显示非计划工时
                             ' Mode 1 shows starts outside the plan. Any other mode shows
@@ -534,8 +534,8 @@ Partial Friend Class frmBillJXCEntryDTZT
                 For Each dict In _data
                     ' One extra query runs per row, counting starts outside the plan for the
                     ' same bill, employee and process.
-                    Dim nno As Integer = DirectCast(DBUtil.GetDataTable(MyEnv.oConn, String.Format("select 1 from t_gxtime where FAction=1 and ffptype=0 and ffptime<>factiontime and FBillNo='{0}' and FEmpCode='{1}' and FGXCode='{2}'", dict.Txt("FBillNo").Replace("'", "''"), dict.Txt("FEmpCode").Replace("'", "''"), dict.Txt("FGXCode").Replace("'", "''"))).Rows.Count, Integer)
-                    dict.Item("FStartKG") = String.Format("开工{0}个", nno)
+                    Dim startCount As Integer = DBUtil.GetDataTable(MyEnv.oConn, String.Format("select 1 from t_gxtime where FAction=1 and ffptype=0 and ffptime<>factiontime and FBillNo='{0}' and FEmpCode='{1}' and FGXCode='{2}'", dict.Txt("FBillNo").Replace("'", "''"), dict.Txt("FEmpCode").Replace("'", "''"), dict.Txt("FGXCode").Replace("'", "''"))).Rows.Count
+                    dict.Item("FStartKG") = String.Format("开工{0}个", startCount)
                 Next
             End If
 
@@ -546,14 +546,14 @@ Partial Friend Class frmBillJXCEntryDTZT
 
             Dim r As DBGridUtil.RowReader = New DBGridUtil.RowReader(vsContent, -1)
             '设置上工序已完成的背景色
-            If FAction = 3 Then
+            If FAction = EGxState.Complete Then
                 If o_T_GX.prevList.Count > 0 Then
                     Dim fGXCode As Integer = r.GetColOrder("FGXCode"),
                         fGXName As Integer = r.GetColOrder("FGXName"),
                         fEmpCode As Integer = r.GetColOrder("FEmpCode")
 
                     If fGXCode > 0 Then
-                        Dim bc_Deleled = ColorTranslator.FromOle(BFO.DBGridUtil.BColor.Gray_Deleted), '删除
+                        Dim bc_Deleted = ColorTranslator.FromOle(BFO.DBGridUtil.BColor.Gray_Deleted), '删除
                             gxcode As String,
                             empcode As String
 
@@ -565,9 +565,9 @@ Partial Friend Class frmBillJXCEntryDTZT
                             If o_T_GX.IsPrevGx(gxcode) AndAlso Not String.Equals(parent.txtEmpCode.Text, empcode) Then
                                 vsContent.Row = i
                                 vsContent.Col = fGXCode
-                                vsContent.BackColor = bc_Deleled
+                                vsContent.BackColor = bc_Deleted
                                 vsContent.Col = fGXName
-                                vsContent.BackColor = bc_Deleled
+                                vsContent.BackColor = bc_Deleted
                             End If
                         Next
                     End If
@@ -611,7 +611,7 @@ Partial Friend Class frmBillJXCEntryDTZT
 
             End If
 
-            If FAction = 3 Then '完工
+            If FAction = EGxState.Complete Then '完工
                 If Tbl.T_GxTime.FGxTimeCompletedConfirm Then
                     Dim fConfirmState As Integer = r.GetColOrder("FConfirmState")
                     If fConfirmState > 0 Then
@@ -669,14 +669,14 @@ Partial Friend Class frmBillJXCEntryDTZT
                 If sb.Length > 0 Then
                     sb.Append(" or ")
                 End If
-                sb.AppendFormat(" FBillNo='{0}'", Convert.ToString(r.Txt(fBillNo)).Replace("'", "''"))
+                sb.AppendFormat(" FBillNo='{0}'", r.Txt(fBillNo).Replace("'", "''"))
 
             Next
             ' Bill numbers from every loaded row are ORed into one query, so its length grows
             ' with the row count. Only starts (FAction 1) at the process in gx.nextGx are
             ' returned. The row reader and SQL travel to the worker thread inside the T_Gx
             ' object.
-            Dim sql = String.Format("select FBillNo,FSubGroup,FSeqNo,FEntryText3,tem.FName as FEmpName,FActionTime from t_gxtime t1 left join t_emp tem on t1.FEmpCode=tem.Fnumber where t1.FGXCode = '{0}' and FAction = {1} and ({2})", Convert.ToString(gx.nextGx.Value).Replace("'", "''"), 1, sb)
+            Dim sql = String.Format("select FBillNo,FSubGroup,FSeqNo,FEntryText3,tem.FName as FEmpName,FActionTime from t_gxtime t1 left join t_emp tem on t1.FEmpCode=tem.Fnumber where t1.FGXCode = '{0}' and FAction = {1} and ({2})", gx.nextGx.Value.Replace("'", "''"), 1, sb)
             gx.r = r
             gx.strSQL = sql
             ' Each call starts a new thread and does not wait for an earlier one, so two quick

@@ -23,7 +23,6 @@ Partial Class frmBillJXCEntryDTZT
             ' also hits every "1=1" in the base SQL, not only the first.
             Dim strSql As String = modBillFunc.GetDataSqlByIDA(MyEnv, EIDAType.TranTime_CB, parent.m_FClassTypeID, "FRepSql",
                                                                ESqlType.BasicSql, parent.m_oListPara)
-            Dim RS As ADODB.Recordset
             Dim isOnlyToday As Boolean = True
             ' Setting FGXAutoPauseNotOnlyToday = 1 drops the date window, so entries from any day
             ' are listed.
@@ -42,7 +41,7 @@ Partial Class frmBillJXCEntryDTZT
                 ' Batch mode filters on all employees linked to the current leader. When the
                 ' leader has none, no employee filter is added at all.
                 If parent.chk_rightBatch.Visible And parent.chk_rightBatch.Checked Then
-                    list_fempcode = Tbl.T_EmpLink.GetList_FEmpCode_Learder_LinkEmp(parent.currentEmp.FItemID)
+                    list_fempcode = Tbl.T_EmpLink.GetList_FEmpCode_Leader_LinkEmp(parent.currentEmp.FItemID)
                     If list_fempcode.Count > 0 Then
                         strSql = Replace(strSql, "1=1",
                                      String.Format("1=1 and t1.FEmpCode in ({0})", InputUtil.StrJoin(list_fempcode, ",", "'{0}'")))
@@ -84,8 +83,7 @@ Partial Class frmBillJXCEntryDTZT
                     End If
                 End If
             End If
-            RS = GetDBConn().Execute(strSql)
-            Return RS
+            Return GetDBConn().Execute(strSql)
         End Function
 
         ''' <summary>
@@ -126,7 +124,7 @@ Partial Class frmBillJXCEntryDTZT
                 End If
                 Return True
             Else
-                PlayWavSound(0)
+                PlayWavSound(PlayWavTag.撤销)
                 Toast.ShowError("请输入由MKFL开头的工序流程单号", 5000, True)
                 FBillNo = String.Empty
                 Return False
@@ -143,26 +141,26 @@ Partial Class frmBillJXCEntryDTZT
             If Not Tbl.T_GxTime.IsMulti_By_FSubGroup_FSeqNo Then
                 Exit Sub
             End If
-            Dim cmb_SubGroup As TextBox = Nothing
+            Dim txt_FSubGroup As TextBox = Nothing
             Dim txt_FSeqNo As TextBox = Nothing
             Select Case FAction
-                Case 1
-                    cmb_SubGroup = parent.txt_FSubGroup1
+                Case EGxState.Start
+                    txt_FSubGroup = parent.txt_FSubGroup1
                     txt_FSeqNo = parent.txt_FSeqNo
                     Dim txt_FEntryText3 As TextBox = parent.txt_FEntryText31
                     If String.IsNullOrEmpty(FEntryText3) And txt_FEntryText3.Text.Length > 0 Then
                         FEntryText3 = txt_FEntryText3.Text
                     End If
-                Case 2
-                    cmb_SubGroup = parent.txt_FSubGroup2
+                Case EGxState.Pause
+                    txt_FSubGroup = parent.txt_FSubGroup2
                     txt_FSeqNo = parent.txt_FSeqNo2
-                Case 3
-                    cmb_SubGroup = parent.txt_FSubGroup3
+                Case EGxState.Complete
+                    txt_FSubGroup = parent.txt_FSubGroup3
                     txt_FSeqNo = parent.txt_FSeqNo3
             End Select
 
-            If String.IsNullOrEmpty(FSubGroup) And cmb_SubGroup.Text.Length > 0 Then
-                FSubGroup = cmb_SubGroup.Text
+            If String.IsNullOrEmpty(FSubGroup) And txt_FSubGroup.Text.Length > 0 Then
+                FSubGroup = txt_FSubGroup.Text
             End If
 
             If String.IsNullOrEmpty(FSeqNo) And txt_FSeqNo.Text.Length > 0 Then
@@ -202,18 +200,18 @@ Partial Class frmBillJXCEntryDTZT
                 timeItem = New Tbl.T_GxTime
             End If
             timeItem.FAction = FAction
-            Dim FEmpName As String = parent.lbl_FGXName.Text
+            Dim FGXName As String = parent.lbl_FGXName.Text
             If parent.g_TOPExFunc_SubFunc IsNot Nothing Then
                 ' The extension hook may load the time item itself (loadGxTimeDone) and skip the
                 ' bill parsing below, or abort the scan by returning False.
-                If Not parent.g_TOPExFunc_SubFunc.ScanSaveOne_LoadGxTime_Before(timeItem, txtscanzj, cmb_gx, FEmpName, FEmpCode, loadGxTimeDone, FAction) Then
+                If Not parent.g_TOPExFunc_SubFunc.ScanSaveOne_LoadGxTime_Before(timeItem, txtscanzj, cmb_gx, FGXName, FEmpCode, loadGxTimeDone, FAction) Then
                     Return False
                 End If
             End If
             If Not loadGxTimeDone Then
                 If IsBillNo(txtscanzj, timeItem) Then
                     If String.IsNullOrWhiteSpace(FEmpCode) Then
-                        PlayWavSound(0)
+                        PlayWavSound(PlayWavTag.撤销)
                         Toast.ShowError(parent.txtEmpCode, "请先输入职员代码.", 1500, True)
                         txtscanzj = String.Empty
                         Return False
@@ -226,7 +224,7 @@ Partial Class frmBillJXCEntryDTZT
                 timeItem.ticGx = New Tbl.T_ICItem(0, Nothing, parent.cmb_gx.Text, MyEnv.oConn)
             End If
 
-            If FAction = 1 Then
+            If FAction = EGxState.Start Then
                 If timeItem.FGXCode Is Nothing And parent.cmb_gx.SelectedIndex >= 0 Then
                     Dim selected_item As Item(Of String) = parent.cmb_gx.SelectedItem
                     timeItem.FGXCode = selected_item.Value
@@ -276,19 +274,19 @@ Partial Class frmBillJXCEntryDTZT
             End If
 
             If String.IsNullOrEmpty(timeItem.FGXCode) Then
-                PlayWavSound(0)
+                PlayWavSound(PlayWavTag.撤销)
                 ' In sub-group mode, a pause or finish that has a sub-group but no process points
                 ' the user at the sub-group box, since the open-entry search was filtered by that
                 ' sub-group.
-                If FAction <> 1 And Tbl.T_GxTime.IsMulti_By_FSubGroup_FSeqNo And
+                If FAction <> EGxState.Start And Tbl.T_GxTime.IsMulti_By_FSubGroup_FSeqNo And
                     Not String.IsNullOrEmpty(timeItem.FSubGroup) Then
                     Dim txt_group As TextBox = Nothing
                     Select Case FAction
-                        Case 1
+                        Case EGxState.Start
                             txt_group = parent.txt_FSubGroup1
-                        Case 2
+                        Case EGxState.Pause
                             txt_group = parent.txt_FSubGroup2
-                        Case 3
+                        Case EGxState.Complete
                             txt_group = parent.txt_FSubGroup3
                     End Select
                     Toast.ShowError(txt_group, String.Format("未找到可以的工序，请检查{0}设置是否正确", parent._customSet.FSubGroup_Title), 1500, True)
@@ -303,11 +301,11 @@ Partial Class frmBillJXCEntryDTZT
                 String.IsNullOrEmpty(timeItem.FSubGroup) Then
                 Dim txt_group As TextBox = Nothing
                 Select Case FAction
-                    Case 1
+                    Case EGxState.Start
                         txt_group = parent.txt_FSubGroup1
-                    Case 2
+                    Case EGxState.Pause
                         txt_group = parent.txt_FSubGroup2
-                    Case 3
+                    Case EGxState.Complete
                         txt_group = parent.txt_FSubGroup3
                 End Select
                 If parent._customSet.FSubGroup_Title IsNot Nothing AndAlso
@@ -328,7 +326,7 @@ Partial Class frmBillJXCEntryDTZT
                 ' The flow bill must contain the process; without that entry nothing is saved.
                 Dim entry As Tbl.ICMakeFlowEntry = Tbl.ICMakeFlowEntry.Get_FEntryID_GX_FQtyJH_FQtyLP(ICMakeFlow.FInterID, timeItem.FGXCode)
                 If entry Is Nothing Then
-                    PlayWavSound(0)
+                    PlayWavSound(PlayWavTag.撤销)
                     Dim msg As String = String.Format("当前流程单 {0} 无 {1} 工序", timeItem.FBillNo, timeItem.FGXCode)
                     If IsBatchAuto Then
                         Toast.ShowError(msg, 5000, True)
@@ -357,7 +355,7 @@ Partial Class frmBillJXCEntryDTZT
                     ' to the employee's next free one.
                     timeItem.FJTNumber = Check_Emp_Next_FJTNumber(timeItem.FEmpCode, timeItem.FJTNumber, FAction)
 
-                    If FAction = 3 Then
+                    If FAction = EGxState.Complete Then
                         ' This is only a warning: the entry is still saved when the item reports
                         ' zero hours.
                         Dim IsZeroHour As Boolean = timeItem.IsZeroHour_GxHour_FHourSJ(DBUtil.GetDBDateTime(MyEnv.oConn))
@@ -398,7 +396,7 @@ Partial Class frmBillJXCEntryDTZT
                             parent._customSet.IsLinkPrevGx("FEntryText3") Then
                             timeItem.FEntryText3 = prevItem.FEntryText3
                         End If
-                        If FAction = 1 Then
+                        If FAction = EGxState.Start Then
                             FQtyDD = Tbl.ICMakeFlowEntryMX.Get_FQtyLP(prevItem.FIDWG)
                         End If
                     Else
@@ -407,7 +405,7 @@ Partial Class frmBillJXCEntryDTZT
                     Dim dict As Dictionary = _SaveOne(vsContent, Nothing, 0, Nothing, timeItem, objTmp2, entry.Gx.FGXName, timeItem.FBillNo, timeItem.FBillNo,
                                                       FQtyDD, dt, currentRow, presetValue)
                     ret_success = True
-                    If FAction = 3 Then
+                    If FAction = EGxState.Complete Then
                         ' With FGxTimeCompletedConfirm on, a finish only saves the time entry, and
                         ' completion is not confirmed here.
                         If Tbl.T_GxTime.FGxTimeCompletedConfirm Then
@@ -442,7 +440,7 @@ Partial Class frmBillJXCEntryDTZT
                                         End If
                                     End If
                                 End If
-                                PlayWavSound(2)
+                                PlayWavSound(PlayWavTag.红包)
                                 ' Writing FIDWG and FQtyLP into the saved grid row marks it
                                 ' confirmed, matching the FIDWG filter used when listing
                                 ' uncompleted rows.
@@ -480,10 +478,10 @@ Partial Class frmBillJXCEntryDTZT
                                 parent.RefreshData(prevLast_Uncompleted.FAction)
                             End If
                         End If
-                        If FAction = 1 Then
+                        If FAction = EGxState.Start Then
                             parent.ReStartTimer_OfficeWork(True)
                         End If
-                        PlayWavSound(1)
+                        PlayWavSound(PlayWavTag.铃)
                     End If
                 End If
                 txtscanzj = String.Empty
@@ -502,14 +500,14 @@ Partial Class frmBillJXCEntryDTZT
                                                                                        ByRef parentGXCode As String, ByRef FJTNumber As String,
                                                                                        ByRef FSubGroup As String, ByRef FSeqNo As String,
                                                                                        ByRef FEntryText3 As String)
-            Dim dtCompleted As DataTable = Tbl.T_GxTime.GetUnCompletedTable_FID_FAction_FGXCode_FJTNumber_FSubGroup_FEntryText3(
+            Dim dtUncompleted As DataTable = Tbl.T_GxTime.GetUnCompletedTable_FID_FAction_FGXCode_FJTNumber_FSubGroup_FEntryText3(
                                                                                                     FJTNumber,
                                                                                                     FBillNo, FEmpCode,
                                                                                                     FSubGroup,
                                                                                                     FSeqNo,
                                                                                                     parentGXCode)
-            If dtCompleted.Rows.Count = 1 And FAction <> 1 Then
-                Dim R As DataRow = dtCompleted.Rows(0)
+            If dtUncompleted.Rows.Count = 1 And FAction <> EGxState.Start Then
+                Dim R As DataRow = dtUncompleted.Rows(0)
                 Dim oldAction As Int32 = IntD(R, "FAction")
                 If oldAction <> FAction Then
                     FGXCode = TxtD(R, "FGXCode")
@@ -525,7 +523,7 @@ Partial Class frmBillJXCEntryDTZT
             Dim dict As Dictionary
             Dim uncompletedGxCodeList As New List(Of String)
             Dim curGxCode As String
-            For Each R As DataRow In dtCompleted.Rows
+            For Each R As DataRow In dtUncompleted.Rows
                 curGxCode = TxtD(R, "FGXCode")
                 If Not uncompletedGxCodeList.Contains(curGxCode) Then
                     uncompletedGxCodeList.Add(curGxCode)
@@ -538,12 +536,12 @@ Partial Class frmBillJXCEntryDTZT
                 dict.Add("FSeqNo", TxtD(R, "FSeqNo"))
                 current_vecUncompletedID.Add(dict)
             Next
-            dtCompleted.Dispose()
+            dtUncompleted.Dispose()
 
             Dim IsUsePriorProduceGX As Boolean
             Dim objTmp As New Tbl.T_Emp(0, FEmpCode, False)
             If objTmp.LoadOne() Then
-                If FAction = 1 Then
+                If FAction = EGxState.Start Then
                     Dim s_FGXCode As String = objTmp.FGXCode
                     If Not String.IsNullOrEmpty(s_FGXCode) Then
                         Dim s_FGXCode_Values As String() = s_FGXCode.Split(New Char() {","c})
@@ -675,7 +673,7 @@ Partial Class frmBillJXCEntryDTZT
 
             End Select
             If Not msg Is Nothing Then
-                PlayWavSound(0)
+                PlayWavSound(PlayWavTag.撤销)
                 ' Without sub-group mode, the appended note tells the user that the machine is not
                 ' part of the state check.
                 If Not Tbl.T_GxTime.IsMulti_By_FSubGroup_FSeqNo Then
@@ -701,7 +699,7 @@ Partial Class frmBillJXCEntryDTZT
             If IsLastRow Then
                 Return True
             Else
-                PlayWavSound(0)
+                PlayWavSound(PlayWavTag.撤销)
                 ' The placeholders are indexed, not in argument order: {2} is the sub-group title
                 ' and {1} is the process name.
                 Dim msg As String = String.Format("工序流程{0} {2}{3} 序号{4} 工序{1} 不是当前职员最后一条.", FBillNo, FGXName, parent._customSet.FSubGroup_Title, FSubGroup, FSeqNo)

@@ -321,24 +321,24 @@ Partial Friend Class frmBillJXCEntryDTZT
                 dictDB("FPauseyy") = timeItem.FPauseYY
             End If
             Dim sql As String = New DBUtil.InsertBuilder("t_gxtime", dictDB).AllToSQL
-            Dim ams As New DBUtil.AutoIncrement("t_gxtime", Nothing, DBUtil.EIncrementType.Local) With {.FMKey = "FID"}
-            Dim aaff As Integer = ExecuteInsert(GetDBConn(), sql, ams)
-            Dim newFID As Integer = ams.LastInsertInt
+            Dim autoInc As New DBUtil.AutoIncrement("t_gxtime", Nothing, DBUtil.EIncrementType.Local) With {.FMKey = "FID"}
+            Dim affected As Integer = ExecuteInsert(GetDBConn(), sql, autoInc)
+            Dim newFID As Integer = autoInc.LastInsertInt
             dictDB("FID") = newFID
 
             ' The extension runs only for the main grid. If it returns False, the row is already
             ' inserted, but the earlier rows keep FIsLast and no grid row is added.
             If oSpread.Name = parent.vsContent.Name Then
                 If parent.g_TOPExFunc_SubFunc IsNot Nothing Then
-                    Dim ret = parent.g_TOPExFunc_SubFunc.SaveOne_SaveAfter_UpdateBefore(dict, nCanInsert, timeItem, dictDB, newFID, ams, aaff, 0)
+                    Dim ret = parent.g_TOPExFunc_SubFunc.SaveOne_SaveAfter_UpdateBefore(dict, nCanInsert, timeItem, dictDB, newFID, autoInc, affected, 0)
                     If Not ret Then
                         Return Nothing
                     End If
                 End If
             End If
 
-            Dim dictPercentBlock As New Dictionary
-            dictPercentBlock("FIsLast") = 0
+            Dim dictNotLast As New Dictionary
+            dictNotLast("FIsLast") = 0
             Dim whereClause As String = Nothing
             If parent.g_TOPExFunc_SubFunc IsNot Nothing Then
                 whereClause = parent.g_TOPExFunc_SubFunc.SaveOne_LoadUpdateWhere(dict, timeItem, newFID)
@@ -347,10 +347,10 @@ Partial Friend Class frmBillJXCEntryDTZT
                 whereClause = T_GxTime.GetWhere_By_FBillNo_FEmpCode_FGXCode_FSubGroup(timeItem.FJTNumber, timeItem.FBillNo, timeItem.FEmpCode, timeItem.FGXCode, timeItem.FSubGroup, timeItem.FSeqNo, , newFID)
             End If
             ' Limits the update to rows still flagged, so rows already at 0 are not counted again
-            ' in aaff.
+            ' in affected.
             whereClause = whereClause & " and FIsLast<> 0"  '更新之前的数据都是非最后一次
-            sql = New DBUtil.UpdateBuilder("t_gxtime", dictPercentBlock).SetAllWhere.AndM(whereClause).ToSQL
-            aaff += GetDBConn().ExecuteNonQuery(sql)
+            sql = New DBUtil.UpdateBuilder("t_gxtime", dictNotLast).SetAllWhere.AndM(whereClause).ToSQL
+            affected += GetDBConn().ExecuteNonQuery(sql)
 
             Dim fRows As Integer = vsContent.MaxRows + 1
             vsContent.MaxRows = fRows

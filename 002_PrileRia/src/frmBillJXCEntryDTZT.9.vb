@@ -56,15 +56,13 @@ Partial Friend Class frmBillJXCEntryDTZT
             ' differs from the grid row.
             If Not isCurrentRow OrElse Not isCurrentSubGroup OrElse Not isCurrentSeqNo Then
                 '校验 当前行已开始
-                Dim oCheckOK As Boolean = _CheckUnallowUpdate(FGXCode, oGridDict.Txt("FJTNumber"), oGridDict.Txt("FBillNo"), oGridDict.Txt("FEmpCode"),
-                                                             FSubGroup, FSeqNo, oGridDict.Txt("FGXName"), oGridDict.Int("FID"), False)
-                If Not oCheckOK Then Return Nothing
+                If Not _CheckUnallowUpdate(FGXCode, oGridDict.Txt("FJTNumber"), oGridDict.Txt("FBillNo"), oGridDict.Txt("FEmpCode"),
+                                          FSubGroup, FSeqNo, oGridDict.Txt("FGXName"), oGridDict.Int("FID"), False) Then Return Nothing
 
                 '校验 当前行上行已完工
-                Dim msg As String = Nothing
+                Dim prevFJTNumber As String = Nothing
                 Dim dbT_GxTime As New Tbl.T_GxTime(oGridDict.Txt("FJTNumber"), oGridDict.Txt("FBillNo"), oGridDict.Txt("FEmpCode"), txt_FGXCode_new, txt_FSubGroup_new, txt_FSeqNo_new)
-                Dim oCheckOK2 As Boolean = _CheckPrevUncompleted(Nothing, dbT_GxTime, lbl_FGXName.Text, msg, 0, oGridDict.Int("FID"), False)
-                If Not oCheckOK2 Then Return Nothing
+                If Not _CheckPrevUncompleted(Nothing, dbT_GxTime, lbl_FGXName.Text, prevFJTNumber, 0, oGridDict.Int("FID"), False) Then Return Nothing
 
                 '更改状态 - 下行再开始
                 If True Then    '更改状态
@@ -126,8 +124,7 @@ Partial Friend Class frmBillJXCEntryDTZT
             ' The action time is reset to the database server time only when both times are set
             ' and equal. Otherwise the stored action time is left alone.
             If oFActionTime <> Nothing AndAlso oFFPTime <> Nothing AndAlso oFActionTime = oFFPTime Then
-                Dim oFDateTime = DBUtil.GetDBDateTime(MyEnv.oConn)
-                oDict.Item("FActionTime") = oFDateTime
+                oDict.Item("FActionTime") = DBUtil.GetDBDateTime(MyEnv.oConn)
             End If
 
             ' The update targets the single t_gxtime row with the grid row's FID. If it affects no
@@ -155,7 +152,7 @@ Partial Friend Class frmBillJXCEntryDTZT
                 End If
 
                 If hasSound Then
-                    PlayWavSound(1)
+                    PlayWavSound(PlayWavTag.铃)
                 End If
 
                 ' Copies the saved values into the grid row so it matches the database without a
