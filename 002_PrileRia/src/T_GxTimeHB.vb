@@ -22,7 +22,7 @@ Public Class T_GxTimeHB
         ''' </summary>
         Friend ReadOnly Property FHourSJ As Decimal
             Get
-                Return BFO.InputUtil.GetDecimalFmt(FHourSJ_Second / CInt(3600))
+                Return BFO.InputUtil.GetDecimalFmt(FHourSJ_Second / 3600)
             End Get
         End Property
     End Class
@@ -228,8 +228,7 @@ Public Class T_GxTimeHB
         Get
             'FGXTimeOneBillNoToMulti
             '最后更新版本：20150602-190325
-            Dim iFGXTimeOneBillNoToMulti As Integer = MdlMain.gDictSysICProp.Int("FGXTimeOneBillNoToMulti")
-            Return iFGXTimeOneBillNoToMulti > 0
+            Return MdlMain.gDictSysICProp.Int("FGXTimeOneBillNoToMulti") > 0
         End Get
     End Property
 

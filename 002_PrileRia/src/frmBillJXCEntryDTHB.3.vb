@@ -13,7 +13,7 @@ Partial Friend Class frmBillJXCEntryDTHB
     Sub InitData()
         m_Tbl = "T_GxTime"
 
-        m_oListPara = GetLocListParam(CInt(m_FClassTypeID.ToString()))
+        m_oListPara = GetLocListParam(m_FClassTypeID)
 
         Me.Text = m_oListPara.Txt("FRepName") & "         -          " & g_AcctName & "      -      " & (DirectCast(MyEnv.CurrentUser, BFO.Tbl.T_User)).FName
 
@@ -102,10 +102,10 @@ Partial Friend Class frmBillJXCEntryDTHB
             mnu.DropDownItems.Add(New ToolStripSeparator)
 
             Dim menu_SerialPort_OnClicked As New ToolStripMenuItem()
-            menu_SerialPort_OnClicked.Text = $"继电器{0}打开"
+            menu_SerialPort_OnClicked.Text = $"继电器{_SerialPort_Num}打开"
             AddHandler menu_SerialPort_OnClicked.Click, AddressOf SerialPort_OnClicked
             Dim menu_SerialPort_OffClicked As New ToolStripMenuItem()
-            menu_SerialPort_OffClicked.Text = $"继电器{0}关闭"
+            menu_SerialPort_OffClicked.Text = $"继电器{_SerialPort_Num}关闭"
             AddHandler menu_SerialPort_OffClicked.Click, AddressOf SerialPort_OffClicked
 
             mnu.DropDownItems.AddRange({menu_SerialPort_OnClicked, menu_SerialPort_OffClicked})
@@ -199,13 +199,13 @@ Partial Friend Class frmBillJXCEntryDTHB
                 ' ReceivedBytesThreshold must equal the frame length expected in
                 ' SerialPort_SerialDataReceived (4 for one-way, 9 for four-way), otherwise every
                 ' reply is rejected there.
-                _SerialPort.ReceivedBytesThreshold = 4
+                _SerialPort.ReceivedBytesThreshold = BUFF_HEX_SIZE_ONEWAY
             Case RelayType.FourWay
                 _RelayType = RelayType.FourWay
-                _SerialPort.ReceivedBytesThreshold = 9
+                _SerialPort.ReceivedBytesThreshold = BUFF_HEX_SIZE_FOURWAY
             Case Else
                 _RelayType = RelayType.FourWay
-                _SerialPort.ReceivedBytesThreshold = 9
+                _SerialPort.ReceivedBytesThreshold = BUFF_HEX_SIZE_FOURWAY
         End Select
     End Sub
     Private Sub SerialPort_DropDownItemClicked(sender As Object, e As ToolStripItemClickedEventArgs)
@@ -234,7 +234,7 @@ Partial Friend Class frmBillJXCEntryDTHB
         _SerialPort.DataBits = 8          '' 数据位
         _SerialPort.StopBits = StopBits.One '停止位 1
         _SerialPort.Parity = Parity.None     '' 无奇偶校验位
-        _SerialPort.ReceivedBytesThreshold = If(_RelayType = RelayType.OneWay, 4, 9)
+        _SerialPort.ReceivedBytesThreshold = If(_RelayType = RelayType.OneWay, BUFF_HEX_SIZE_ONEWAY, BUFF_HEX_SIZE_FOURWAY)
 
         Try
             ' PortName may only be changed while the port is closed, which the Close above ensures
@@ -253,21 +253,21 @@ Partial Friend Class frmBillJXCEntryDTHB
     ''' SerialPort raises DataReceived on a secondary thread, not the UI thread.
     ''' </summary>
     Private Sub SerialPort_SerialDataReceived(ByVal sender As Object, ByVal e As System.IO.Ports.SerialDataReceivedEventArgs)
-        Dim tam As Integer = If(_RelayType = RelayType.OneWay, 4, 9)
-        Dim ReceiveBuff(tam - 1) As Byte
+        Dim frameLen As Integer = If(_RelayType = RelayType.OneWay, BUFF_HEX_SIZE_ONEWAY, BUFF_HEX_SIZE_FOURWAY)
+        Dim ReceiveBuff(frameLen - 1) As Byte
         ' A relay-type change between the send and the reply makes the threshold differ from the
         ' expected frame length, and the frame is reported instead of read.
-        If _SerialPort.ReceivedBytesThreshold = tam Then
+        If _SerialPort.ReceivedBytesThreshold = frameLen Then
             ' Read may return fewer bytes than asked for. A short read is treated as an error.
-            If _SerialPort.Read(ReceiveBuff, 0, tam) = tam Then
-                Dim tmp As Byte = GetCheckSum(ReceiveBuff, tam)
+            If _SerialPort.Read(ReceiveBuff, 0, frameLen) = frameLen Then
+                Dim tmp As Byte = GetCheckSum(ReceiveBuff, frameLen)
                 ' A valid frame starts with 00 5A 53 and carries the relay tag in byte 3 and the
                 ' checksum in the last byte. With 4-byte frames, byte 3 is both the tag and the
                 ' checksum.
-                If ReceiveBuff(0) = &H0 And ReceiveBuff(1) = &H5A And ReceiveBuff(2) = &H53 Then
+                If ReceiveBuff(0) = HEAD0 And ReceiveBuff(1) = HEAD1 And ReceiveBuff(2) = DEVICE_CLASS Then
 
                     Dim switchTag As String = DecToHex(ReceiveBuff(3))
-                    If ReceiveBuff(tam - 1) = tmp Then
+                    If ReceiveBuff(frameLen - 1) = tmp Then
 
                         Toast.ShowSuccess($"继电器{switchTag} 返回正常", 2000, True)
                     Else
@@ -280,13 +280,13 @@ Partial Friend Class frmBillJXCEntryDTHB
                 End If
 
             Else
-                Toast.ShowError($"继电器 ReceiveBuff != {tam}", 5000, True)
-                String.Format($"继电器 ReceiveBuff != {tam}")
+                Toast.ShowError($"继电器 ReceiveBuff != {frameLen}", 5000, True)
+                String.Format($"继电器 ReceiveBuff != {frameLen}")
             End If
 
         Else
-            Toast.ShowError($"继电器 ReceivedBytesThreshold != {tam}", 5000, True)
-            String.Format($"继电器 ReceivedBytesThreshold != {tam}")
+            Toast.ShowError($"继电器 ReceivedBytesThreshold != {frameLen}", 5000, True)
+            String.Format($"继电器 ReceivedBytesThreshold != {frameLen}")
         End If
     End Sub
     ''' <summary>
@@ -409,14 +409,14 @@ Partial Friend Class frmBillJXCEntryDTHB
         End If
 
         ' The timer is re-armed with whichever is smaller: the time left to work end or
-        ' C_Min_Interval_WorkStatus. With 30 minutes left (1,800,000 ms) and a cap of 60000, the
-        ' next check runs in 60 s.
+        ' C_Min_Interval_WorkStatus. With 30 minutes left (1,800,000 ms) and a cap of 180000, the
+        ' next check runs in 180 s.
         If sSpanToWorkEnd <> TimeSpan.Zero Then
-            Dim en As Integer = sSpanToWorkEnd.TotalMilliseconds
-            If en > C_Min_Interval_WorkStatus Then
-                en = C_Min_Interval_WorkStatus
+            Dim intervalMs As Integer = sSpanToWorkEnd.TotalMilliseconds
+            If intervalMs > C_Min_Interval_WorkStatus Then
+                intervalMs = C_Min_Interval_WorkStatus
             End If
-            Timer_pause.Interval = en
+            Timer_pause.Interval = intervalMs
             Timer_pause.Enabled = True
             PictureBox_time.Image = My.Resources.time_circle
         End If

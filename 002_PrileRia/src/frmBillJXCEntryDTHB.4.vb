@@ -19,7 +19,7 @@ Partial Friend Class frmBillJXCEntryDTHB
             lbl_EmpName.Text = $"职员代码[{FEmpCode}]不存在"
             lbl_EmpName.ForeColor = Color.Red
             txtEmpCode.Text = String.Empty
-            PlayWavSound(0)
+            PlayWavSound(PlayWavTag.撤销)
             Exit Sub
         End If
 
@@ -29,7 +29,7 @@ Partial Friend Class frmBillJXCEntryDTHB
         If FDuty <> "组长" Then
             Toast.ShowError($"代码[{FEmpCode}]不是组长", 5000, True)
             txtEmpCode.Text = String.Empty
-            PlayWavSound(0)
+            PlayWavSound(PlayWavTag.撤销)
             Exit Sub
         End If
         lbl_EmpName.ForeColor = SystemColors.Highlight
@@ -64,15 +64,14 @@ Partial Friend Class frmBillJXCEntryDTHB
             Toast.ShowWarning("职员资料需要设置工序代码,多个工序代码需要用英文逗号隔开", 4000, True)
         End If
 
-        Dim FJTNumber = oEmp.FJTNumber
-        Dim oVectJT = T_GxJTEquipment.GetList_KeyValue_By_FJTNumbers(FJTNumber, True, bAllLimit)
+        Dim oVectJT = T_GxJTEquipment.GetList_KeyValue_By_FJTNumbers(oEmp.FJTNumber, True, bAllLimit)
     
         currentEmp.FEmpCode = FEmpCode
         currentEmp.FItemID = oEmp.FItemID
         currentEmp.FEmpName = oEmp.FEmpName
 
         Dim linkcount As Integer = 0
-        linkcount = T_EmpLink.GetCount_Learder_LinkEmp(currentEmp.FItemID)
+        linkcount = T_EmpLink.GetCount_Leader_LinkEmp(currentEmp.FItemID)
     End Sub
 
     ''' <summary>
@@ -84,19 +83,19 @@ Partial Friend Class frmBillJXCEntryDTHB
         LoadData()
     End Sub
 
-    Private Sub frmBillJXCEntryDTLBD_Activated(eventSender As Object, eventArgs As EventArgs) Handles Me.Activated
+    Private Sub frmBillJXCEntryDTHB_Activated(eventSender As Object, eventArgs As EventArgs) Handles Me.Activated
         txtscan.Focus()
     End Sub
 
-    Private Sub frmBillJXCEntryDTLBD_Load(eventSender As Object, eventArgs As EventArgs) Handles MyBase.Load
+    Private Sub frmBillJXCEntryDTHB_Load(eventSender As Object, eventArgs As EventArgs) Handles MyBase.Load
         ControlUtil.InitForm(Me)
         isLoaded = True
         ' Resize is called here because the handler ignores every resize raised before isLoaded is
         ' set, including those during form construction.
-        frmBillJXCEntryDTLBD_Resize(eventSender, eventArgs)
+        frmBillJXCEntryDTHB_Resize(eventSender, eventArgs)
     End Sub
 
-    Private Sub frmBillJXCEntryDTLBD_Resize(eventSender As Object, eventArgs As EventArgs) Handles Me.Resize
+    Private Sub frmBillJXCEntryDTHB_Resize(eventSender As Object, eventArgs As EventArgs) Handles Me.Resize
         ' Resize can fire during construction before the controls are ready, and the panels are
         ' not laid out while minimized.
         If isLoaded = False Then Exit Sub
@@ -130,7 +129,7 @@ Partial Friend Class frmBillJXCEntryDTHB
         End If
     End Sub
 
-    Private Sub frmBillJXCEntryDTLBD_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub frmBillJXCEntryDTHB_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         If _ctrlSetting IsNot Nothing Then
             _ctrlSetting.Save()
         End If
@@ -442,7 +441,7 @@ L0:
         End Select
     End Sub
 
-    Private Sub frmBillJXCEntryDTZT_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub frmBillJXCEntryDTHB_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         Select Case e.KeyCode
             Case Keys.F2
                 ' F2 is left to the grid while the grid has focus.

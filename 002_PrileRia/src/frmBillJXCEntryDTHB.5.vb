@@ -65,7 +65,7 @@ Partial Class frmBillJXCEntryDTHB
                         Dim gxItem As Integer = MyEnv.oConn.ExecuteScalar($"select fitemid from t_icitem where fnumber='{Replace(SelectedGx.Value, "'", "''")}'")
                         ' Items with FIsHBDJ = 0 show a price of 0 whatever the process column
                         ' holds.
-                        Dim dtItem = MyEnv.oConn.Execute($"select FNumber,FName,FModel,(case when FIsHBDJ=0 then 0 else {($"FHBGX{gxItem}")} end) as price from t_icitem where fitemid={IntD(drBillInfo, 3)}")
+                        Dim dtItem = MyEnv.oConn.Execute($"select FNumber,FName,FModel,(case when FIsHBDJ=0 then 0 else FHBGX{gxItem} end) as price from t_icitem where fitemid={IntD(drBillInfo, 3)}")
                         If dtItem.Rows.Count > 0 Then
                             Dim drItem = dtItem.Rows(0)
                             txtwl.Text = $"物料代码:{TxtD(drItem, 0)},物料名称:{TxtD(drItem, 1)},物料型号:{TxtD(drItem, 2)}"
@@ -102,7 +102,7 @@ Partial Class frmBillJXCEntryDTHB
                                 '有绑定工序时,根据工序显示物料和价格
                                 Dim SelectedGx = DirectCast(cmb_gx.SelectedItem, BFO.Item(Of String))
                                 Dim gxItem As Integer = MyEnv.oConn.ExecuteScalar($"select fitemid from t_icitem where fnumber='{Replace(SelectedGx.Value, "'", "''")}'")
-                                Dim dtItem = MyEnv.oConn.Execute($"select FNumber,FName,FModel,(case when FIsHBDJ=0 then 0 else {($"FHBGX{gxItem}")} end) as price from t_icitem where fitemid={IntD(drBillInfo, 1)}")
+                                Dim dtItem = MyEnv.oConn.Execute($"select FNumber,FName,FModel,(case when FIsHBDJ=0 then 0 else FHBGX{gxItem} end) as price from t_icitem where fitemid={IntD(drBillInfo, 1)}")
                                 If dtItem.Rows.Count > 0 Then
                                     Dim drItem = dtItem.Rows(0)
                                     txtwl.Text = $"物料代码:{TxtD(drItem, 0)},物料名称:{TxtD(drItem, 1)},物料型号:{TxtD(drItem, 2)}"
@@ -318,7 +318,7 @@ Partial Class frmBillJXCEntryDTHB
                     ' deleteBefore is an empty hook. FAction decides whether the completion is
                     ' undone first.
                     DeleteLine(vsContent.Row, False, FAction, vsContent, deleteBefore, oDict)
-                    WriteSYLog(MyEnv, 77000, 224, 0, $"工序扫码删除，单号：{oDict.Txt("FBillNo")}，职员：{oDict.Txt("FEmpCode")}，工序：{oDict.Txt("FGXCode")}")
+                    WriteSYLog(MyEnv, 77000, DeleteRight, 0, $"工序扫码删除，单号：{oDict.Txt("FBillNo")}，职员：{oDict.Txt("FEmpCode")}，工序：{oDict.Txt("FGXCode")}")
                 Else
                     Toast.ShowError("请检查是否有权限删除，如有权限，请检查是否为本人删除", -1, True)
                 End If
@@ -532,9 +532,9 @@ Error_Handle:
         Public Sub InitForm(picttop As Panel, txtscan As TextBox, vsContent As AxFPUSpreadADO.AxfpSpread, Panel_update As Panel, Panel_foot As Panel, partIndex As Integer)
             If txtscan Is Nothing Then txtscan = New TextBox
             If Panel_update Is Nothing Then Panel_update = New Panel
-            Dim iRowCount As Integer = 3 '列
+            Dim iColCount As Integer = 3 '列
             ' Width 1000 gives (1000 - 8 - 20 - 18) / 3 = 318 per column.
-            Dim w = CInt(((parent.Width - (C_Left_4 * 2) - 20) - 18) / iRowCount)
+            Dim w = CInt(((parent.Width - (C_Left_4 * 2) - 20) - 18) / iColCount)
             picttop.Width = w
 
             ' The column fills the client area below Frame1, less an 8 pixel margin.

@@ -27,7 +27,7 @@ Partial Class frmBillJXCEntryDTHB
             Dim sGxCode As String = String.Empty
             If parent.cmb_gx.SelectedIndex > -1 AndAlso Not parent.cmb_gx.SelectedItem Is Nothing Then
                 Dim oItemGx As BFO.Item(Of String) = parent.cmb_gx.SelectedItem
-                sGxCode = String.Format("and t1.FGXCode='{0}'", CStr(oItemGx.Value).Replace("'", "''"))
+                sGxCode = String.Format("and t1.FGXCode='{0}'", oItemGx.Value.Replace("'", "''"))
             End If
 
             Dim f As String = String.Empty
@@ -117,7 +117,7 @@ order by t1.FID", FBillNo.Replace("'", "''"), sGxCode)
             Dim sGxCode As String = String.Empty
             If parent.cmb_gx.SelectedIndex > -1 AndAlso Not parent.cmb_gx.SelectedItem Is Nothing Then
                 Dim oItemGx As BFO.Item(Of String) = parent.cmb_gx.SelectedItem
-                sGxCode = String.Format("and t1.FItemIDNumber='{0}'", CStr(oItemGx.Value).Replace("'", "''"))
+                sGxCode = String.Format("and t1.FItemIDNumber='{0}'", oItemGx.Value.Replace("'", "''"))
             End If
 
             Dim f As String = String.Empty
@@ -173,9 +173,9 @@ order by t1.FID", FInterID, If(isHFData, "and FQtyLP>0", "and FQtyBLP>0"), sGxCo
                 If oSB.Length > 0 Then
                     oSB.Append(" or ")
                 End If
-                oSB.AppendFormat(" FBillNo='{0}'", CStr(r.Txt(iFBillNo)).Replace("'", "''"))
+                oSB.AppendFormat(" FBillNo='{0}'", r.Txt(iFBillNo).Replace("'", "''"))
             Next
-            Dim sSQl As String = String.Format("select FBillNo,FSubGroup,FSeqNo,FEntryText3,tem.FName as FEmpName,FActionTime from T_GxTime t1 left join t_emp tem on t1.FEmpCode=tem.Fnumber where t1.FGXCode = '{0}' and FAction = {1} and ({2})", CStr(gx.nextGx.Value).Replace("'", "''"), CInt(EGxState.Start), oSB)
+            Dim sSQl As String = String.Format("select FBillNo,FSubGroup,FSeqNo,FEntryText3,tem.FName as FEmpName,FActionTime from T_GxTime t1 left join t_emp tem on t1.FEmpCode=tem.Fnumber where t1.FGXCode = '{0}' and FAction = {1} and ({2})", gx.nextGx.Value.Replace("'", "''"), CInt(EGxState.Start), oSB)
             gx.r = r
             gx.strSQL = sSQl
             nextGxThread = New System.Threading.Thread(AddressOf checkThreadComplete)
@@ -217,17 +217,17 @@ order by t1.FID", FInterID, If(isHFData, "and FQtyLP>0", "and FQtyBLP>0"), sGxCo
             ' the later fields as they were. With no "/" the whole text stays the bill number.
             If FBillNo.StartsWith("MKFL", StringComparison.CurrentCultureIgnoreCase) And FBillNo.Length > "MKFL".Length Then
                 Dim strs As String() = FBillNo.Split("/"c)
-                Dim CC As Integer = strs.GetLength(0)
-                If CC > 1 Then
+                Dim partCount As Integer = strs.GetLength(0)
+                If partCount > 1 Then
                     FBillNo = strs(0)
                     timeItem.FGXCode = strs(1)
-                    If CC > 2 Then
+                    If partCount > 2 Then
                         timeItem.FJTNumber = strs(2)
-                        If CC > 3 Then
+                        If partCount > 3 Then
                             timeItem.FSubGroup = strs(3)
-                            If CC > 4 Then
+                            If partCount > 4 Then
                                 timeItem.FSeqNo = strs(4)
-                                If CC > 5 Then
+                                If partCount > 5 Then
                                     timeItem.FEntryText3 = strs(5)
                                 End If
                             End If
@@ -236,7 +236,7 @@ order by t1.FID", FInterID, If(isHFData, "and FQtyLP>0", "and FQtyBLP>0"), sGxCo
                 End If
                 Return True
             Else
-                PlayWavSound(0)
+                PlayWavSound(PlayWavTag.撤销)
                 BFO.Toast.ShowError("请输入由MKFL开头的工序流程单号", 5000, True)
                 ' FBillNo is ByRef, so the caller's value is cleared on rejection.
                 FBillNo = String.Empty
@@ -267,7 +267,7 @@ order by t1.FID", FInterID, If(isHFData, "and FQtyLP>0", "and FQtyBLP>0"), sGxCo
             ' The trimmed scan is the employee code and replaces the FEmpCode argument.
             FEmpCode = txtscanzj
             If String.IsNullOrWhiteSpace(FEmpCode) Then
-                PlayWavSound(0)
+                PlayWavSound(PlayWavTag.撤销)
                 BFO.Toast.ShowError("扫描不能为空", 1500, True)
                 Return False
             End If
@@ -311,7 +311,7 @@ order by t1.FID", FInterID, If(isHFData, "and FQtyLP>0", "and FQtyBLP>0"), sGxCo
             End If
 
             If String.IsNullOrEmpty(timeItem.FGXCode) Then
-                PlayWavSound(0)
+                PlayWavSound(PlayWavTag.撤销)
                 BFO.Toast.ShowError(parent.cmb_gx, "未找到可以的工序，请先为职员配置默认工序代码或直接指定", 1500, True)
                 Return False
             End If
@@ -326,7 +326,7 @@ order by t1.FID", FInterID, If(isHFData, "and FQtyLP>0", "and FQtyBLP>0"), sGxCo
 
 
                 If entry Is Nothing Then
-                    PlayWavSound(0)
+                    PlayWavSound(PlayWavTag.撤销)
                     Dim ss As String = String.Format("当前流程单 {0} 无 {1} 工序", timeItem.FBillNo, timeItem.FGXCode)
                     ' Batch runs use a timed toast instead of a modal dialog so a batch is not
                     ' halted waiting for a click.
@@ -369,8 +369,7 @@ order by t1.FID", FInterID, If(isHFData, "and FQtyLP>0", "and FQtyBLP>0"), sGxCo
                         ' zero.
                         If Not String.IsNullOrEmpty(MyEnv.oDictSysICProp.Txt("FGXSMOpenGXLLSGX")) Then
                             If timeItem.FGXCode = MyEnv.oDictSysICProp.Txt("FGXSMOpenGXLLSGX") AndAlso Not String.IsNullOrEmpty(timeItem.FBillNo) Then
-                                Dim BillNo As String = timeItem.FBillNo
-                                dt = MyEnv.oConn.Execute(String.Format("select FMOInterID,FMOEntryID,FInterID from icmakeflow where FBillNo='{0}'", BillNo.Replace("'", "''")))
+                                dt = MyEnv.oConn.Execute(String.Format("select FMOInterID,FMOEntryID,FInterID from icmakeflow where FBillNo='{0}'", timeItem.FBillNo.Replace("'", "''")))
                                 If dt.Rows.Count > 0 Then
 
                                     Dim dr As DataRow = dt.Rows(0)
@@ -429,8 +428,7 @@ order by t1.FID", FInterID, If(isHFData, "and FQtyLP>0", "and FQtyBLP>0"), sGxCo
                                 ' bill on a confirmed completion.
                                 If Not String.IsNullOrEmpty(MyEnv.oDictSysICProp.Txt("FGXSMOpenGXRKSGX")) Then
                                     If timeItem.FGXCode = MyEnv.oDictSysICProp.Txt("FGXSMOpenGXRKSGX") AndAlso Not String.IsNullOrEmpty(timeItem.FBillNo) Then
-                                        Dim BillNo As String = timeItem.FBillNo
-                                        dt = MyEnv.oConn.Execute(String.Format("select FInterID from icmakeflow where FBillNo='{0}'", BillNo.Replace("'", "''")))
+                                        dt = MyEnv.oConn.Execute(String.Format("select FInterID from icmakeflow where FBillNo='{0}'", timeItem.FBillNo.Replace("'", "''")))
                                         If dt.Rows.Count > 0 Then
                                             Dim dr As DataRow = dt.Rows(0)
                                             Dim FInterID As Integer = IntD(dr, 0)
@@ -439,14 +437,14 @@ order by t1.FID", FInterID, If(isHFData, "and FQtyLP>0", "and FQtyBLP>0"), sGxCo
                                             ' editor opens only if FGenBillShowBillEditList
                                             ' contains the bill type in brackets. Otherwise a list
                                             ' filtered to that id opens.
-                                            Dim FBillNo2 As Int32 = JYPublicBase.TOPERP.modGenBill.GenBillDataBy99(MyEnv, FInterID, 0, "", BillTypes.bt_rkd_生产入库单, bd, False)
-                                            If FBillNo2 > 0 Then
+                                            Dim newFInterID As Int32 = JYPublicBase.TOPERP.modGenBill.GenBillDataBy99(MyEnv, FInterID, 0, "", BillTypes.bt_rkd_生产入库单, bd, False)
+                                            If newFInterID > 0 Then
                                                 If InStr(1, MyEnv.oDictSysICProp.Txt("FGenBillShowBillEditList"), "[" & BillTypes.bt_rkd_生产入库单 & "]") > 0 Then
-                                                    JYPublicBase.TOPERP.modNewBillFunc.ShowBillA(parent, BillTypes.bt_rkd_生产入库单, FBillNo2, 0, 0, Nothing, Nothing)
+                                                    JYPublicBase.TOPERP.modNewBillFunc.ShowBillA(parent, BillTypes.bt_rkd_生产入库单, newFInterID, 0, 0, Nothing, Nothing)
                                                 Else
                                                     Dim parameter As BFO.Dictionary = Nothing
                                                     Dim getter As BFO.Dictionary = Nothing
-                                                    JYPublicBase.TOPERP.modNewBillFunc.ShowBillListA(parent, BillTypes.bt_rkd_生产入库单, "v1.finterid=" & FBillNo2, parameter, getter)
+                                                    JYPublicBase.TOPERP.modNewBillFunc.ShowBillListA(parent, BillTypes.bt_rkd_生产入库单, "v1.finterid=" & newFInterID, parameter, getter)
                                                 End If
                                             End If
                                         End If
@@ -455,7 +453,7 @@ order by t1.FID", FInterID, If(isHFData, "and FQtyLP>0", "and FQtyBLP>0"), sGxCo
                                 End If
                                 ' Sound 2 marks a confirmed completion, 1 a start or pause, and 0
                                 ' is played on rejections.
-                                PlayWavSound(2)
+                                PlayWavSound(PlayWavTag.红包)
                             Else
                                 Rlt = False
                             End If
@@ -467,7 +465,7 @@ order by t1.FID", FInterID, If(isHFData, "and FQtyLP>0", "and FQtyBLP>0"), sGxCo
                             ' without it.
                             parent.ReStartTimer_OfficeWork(True)
                         End If
-                        PlayWavSound(1)
+                        PlayWavSound(PlayWavTag.铃)
                     End If
                 End If
             End If

@@ -57,19 +57,19 @@ Partial Friend Class frmBillJXCEntryDTHB
             If timeItem Is Nothing Then timeItem = New T_GxTimeHB
             FXLH = Trim(Replace(If(FXLH, ""), Environment.NewLine, ""))
             If FXLH = "" Then
-                PlayWavSound(0)
+                PlayWavSound(PlayWavTag.撤销)
                 Toast.ShowError("序列号不能为空", 1500, True)
                 Return False
             End If
 
             Dim FEmpCode As String = parent.currentEmp.FEmpCode
             If String.IsNullOrEmpty(FEmpCode) Then
-                PlayWavSound(0)
+                PlayWavSound(PlayWavTag.撤销)
                 Toast.ShowError(parent.txtEmpCode, "请先输入职员代码.", 1500, True)
                 Return False
             End If
             If parent.txt_BillNoToGX.Tag Is Nothing OrElse CStr(parent.txt_BillNoToGX.Tag) = "" Then
-                PlayWavSound(0)
+                PlayWavSound(PlayWavTag.撤销)
                 Toast.ShowError(parent.txt_BillNoToGX, "请先输入全程订单号", 1500, True)
                 Return False
             End If
@@ -80,7 +80,7 @@ Partial Friend Class frmBillJXCEntryDTHB
                 timeItem.FGXCode = DirectCast(parent.cmb_gx.SelectedItem, Item(Of String)).Value
             End If
             If String.IsNullOrEmpty(timeItem.FGXCode) Then
-                PlayWavSound(0)
+                PlayWavSound(PlayWavTag.撤销)
                 Toast.ShowError(parent.cmb_gx, "请选择一个工序", 1500, True)
                 Return False
             End If
@@ -126,12 +126,12 @@ Partial Friend Class frmBillJXCEntryDTHB
                     ShowScanError(String.Format("序列号 {0} 完工明细保存失败", FXLH), IsBatchAuto)
                     Return False
                 End If
-                PlayWavSound(2)
+                PlayWavSound(PlayWavTag.红包)
             Else
                 If FAction = EGxState.Start Then
                     parent.ReStartTimer_OfficeWork(True)
                 End If
-                PlayWavSound(1)
+                PlayWavSound(PlayWavTag.铃)
             End If
             Return True
         End Function
@@ -140,7 +140,7 @@ Partial Friend Class frmBillJXCEntryDTHB
         ''' Error sound, then the message: a toast in batch runs, a dialog otherwise.
         ''' </summary>
         Private Sub ShowScanError(msg As String, IsBatchAuto As Boolean)
-            PlayWavSound(0)
+            PlayWavSound(PlayWavTag.撤销)
             If IsBatchAuto Then
                 Toast.ShowError(msg, 5000, True)
             Else

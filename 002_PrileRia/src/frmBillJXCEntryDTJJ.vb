@@ -23,7 +23,7 @@ Partial Friend Class frmBillJXCEntryDTJJ
     Private oBillPara As BFO.Tbl.ICTransactionType
     Friend _ctrlSetting As BFO.CtlSetting
 
-    Private Sub frmBillJXCList_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub frmBillJXCEntryDTJJ_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Windows.Forms.Keys.F2 Then
             Dim oProp As New JYPublicBase.SysICProp(MdlMain.MyEnv.oDictSysICProp)
             Dim sql As String = oProp.FLastExeSql
@@ -95,18 +95,15 @@ Partial Friend Class frmBillJXCEntryDTJJ
         If ControlUtil.IsMenuIgnoreItemClicked(eventArgs) Then
             Exit Sub
         End If
-        Dim tool As System.Windows.Forms.ToolStripItem = eventArgs.ClickedItem
-        CallButtonClick(tool)
+        CallButtonClick(eventArgs.ClickedItem)
     End Sub
 
     Private Sub CallButtonClick(ByVal tool As System.Windows.Forms.ToolStripItem)
         ' Any error in a toolbar action ends in a message box instead of propagating.
         On Error GoTo eventErr
 
-        Dim strDo As String
         Dim UseClose As Boolean
-        strDo = tool.Name
-        Select Case strDo
+        Select Case tool.Name
             Case mnurefresh.Name
                 '刷新列表
                 RefreshData()
@@ -187,31 +184,31 @@ eventErr:
         Dim colFID As Integer = vsContent.GetColOrder("FID")
         Dim colFIDWG As Integer = vsContent.GetColOrder("FIDWG")
 
-        Dim FSel, FID, FIDWG, Dt As Integer
-        Dim DQtyjh As Double
-        Dt = 0
+        Dim FSel, FID, FIDWG, selNo As Integer
+        Dim DQtyLP As Double
+        selNo = 0
         For i = 1 To vsContent.DataRowCnt
-            FSel = vsContent.get_Int(colSel, i)
+            FSel = vsContent.Int(colSel, i)
             If FSel = 1 Then
-                FID = vsContent.get_Int(colFID, i)
-                ' Dt numbers the selected rows in grid order. It is shared by all split copies of
+                FID = vsContent.Int(colFID, i)
+                ' selNo numbers the selected rows in grid order. It is shared by all split copies of
                 ' the same row.
-                Dt = Dt + 1
+                selNo = selNo + 1
                 ' In split mode each selected row gets one print key per good unit of its FIDWG
                 ' entry, numbered S = 1..n. Rows with FIDWG <= 0 or a good quantity of 0 get no
                 ' key at all. CInt rounds half to even, so 2.5 prints 2 labels and 3.5 prints 4.
                 If mnuPrintSplit.Checked Then
-                    FIDWG = vsContent.get_Int(colFIDWG, i)
+                    FIDWG = vsContent.Int(colFIDWG, i)
                     If FIDWG > 0 Then
-                        DQtyjh = Tbl.ICMakeFlowEntryMX.Get_FQtyLP(FIDWG)
-                        If DQtyjh > 0 Then
-                            For S As Integer = 1 To CInt(DQtyjh)
-                                T_RptNoteFilter.CachePrintKey_By_UserId(FID, Dt, S, m_FClassTypeID, g_UserID)
+                        DQtyLP = Tbl.ICMakeFlowEntryMX.Get_FQtyLP(FIDWG)
+                        If DQtyLP > 0 Then
+                            For S As Integer = 1 To CInt(DQtyLP)
+                                T_RptNoteFilter.CachePrintKey_By_UserId(FID, selNo, S, m_FClassTypeID, g_UserID)
                             Next
                         End If
                     End If
                 Else
-                    T_RptNoteFilter.CachePrintKey_By_UserId(FID, Dt, 0, m_FClassTypeID, g_UserID)
+                    T_RptNoteFilter.CachePrintKey_By_UserId(FID, selNo, 0, m_FClassTypeID, g_UserID)
                 End If
             End If
         Next
@@ -239,7 +236,7 @@ eventErr:
     End Sub
 
     Private Sub DeleteLine(Row As Integer, IsNote As Boolean, gxState As EGxState, vsContent As AxFPUSpreadADO.AxfpSpread, deleteBefore As Action(Of Dictionary), oDict As Dictionary)
-        If gxState = [EGxState].Complete Then
+        If gxState = EGxState.Complete Then
             deleteBefore?.Invoke(oDict)
         Else
             deleteBefore?.Invoke(oDict)
@@ -251,8 +248,7 @@ eventErr:
     Private Sub SetListHide()
         On Error GoTo eventErr
 
-        Dim _sysgui = BFO.ReflectionUtil.CreateTOPGUISelfSet()
-        _sysgui.ShowGuiSet(MdlMain.MyEnv, 5, m_FClassTypeID, 0, 0, Nothing)
+        BFO.ReflectionUtil.CreateTOPGUISelfSet().ShowGuiSet(MdlMain.MyEnv, TGUISetType.gstListTitleSet, m_FClassTypeID, 0, 0, Nothing)
 
         Exit Sub
 eventErr:
@@ -312,7 +308,7 @@ eventErr:
             lbl_EmpName.Text = $"职员代码[{FEmpCode}]不存在"
             lbl_EmpName.ForeColor = Color.Red
             txtEmpCode.Text = String.Empty
-            modPubFunc.PlayWavSound(0)
+            modPubFunc.PlayWavSound(PlayWavTag.撤销)
         Else
             currentEmp = theemp
             lbl_EmpName.ForeColor = SystemColors.Highlight
@@ -325,7 +321,7 @@ eventErr:
 
 #End Region
 
-    Public Sub RefreshData(Optional state As EGxStateJJ = [EGxStateJJ].All)
+    Public Sub RefreshData(Optional state As EGxStateJJ = EGxStateJJ.All)
         Select Case state
             Case EGxStateJJ.NotStart, EGxStateJJ.Starting, EGxStateJJ.StartComplete, EGxStateJJ.Detail
                 LoadData(state)
@@ -438,7 +434,7 @@ eventErr:
         txtEmpCode.Focus()
     End Sub
 
-    Private Sub frmBillJXCEntryDTLBD_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub frmBillJXCEntryDTJJ_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         '计算日期差值
         Dim FDateDelta As Integer = FDate2.Value.Subtract(FDate1.Value).Days
         ' Same registry key InitData reads, so the range length survives restarts.
@@ -485,7 +481,7 @@ eventErr:
 
     Private Sub vsContent_KeyDownEvent(ByVal eventSender As Object, ByVal eventArgs As AxFPUSpreadADO.CellKeyEventArgs) Handles vsContent.KeyDownEvent
         vsContent.Col = vsContent.ActiveCol
-        Dim sFldName As String = vsContent.get_DataField(-1)
+        Dim sFldName As String = vsContent.DataField(-1)
 
         Select Case eventArgs.KeyCode
             Case Keys.F3
@@ -518,9 +514,9 @@ eventErr:
         End Set
     End Property
 
-    Private Function GetCurrent_vsContent(Optional state As EGxStateJJ = [EGxStateJJ].All) As AxFPUSpreadADO.AxfpSpread
+    Private Function GetCurrent_vsContent(Optional state As EGxStateJJ = EGxStateJJ.All) As AxFPUSpreadADO.AxfpSpread
         ' All means the grid of the currently active panel.
-        If state = [EGxStateJJ].All Then state = _current_PanelIndex
+        If state = EGxStateJJ.All Then state = _current_PanelIndex
         Dim ret As AxFPUSpreadADO.AxfpSpread = Nothing
         Select Case state
             Case EGxStateJJ.NotStart
@@ -545,9 +541,9 @@ eventErr:
             Case vsContentNotStart.Name
                 current_PanelIndex = EGxStateJJ.NotStart
             Case vsContentStarted.Name
-                current_PanelIndex = If(rdoStarting.Checked, [EGxStateJJ].Starting, [EGxStateJJ].StartComplete)
+                current_PanelIndex = If(rdoStarting.Checked, EGxStateJJ.Starting, EGxStateJJ.StartComplete)
             Case Me.vsContent.Name
-                current_PanelIndex = [EGxStateJJ].Detail
+                current_PanelIndex = EGxStateJJ.Detail
             Case Else
         End Select
 
@@ -558,8 +554,8 @@ eventErr:
         Select Case vsContent.Name
             Case vsContentNotStart.Name, vsContentStarted.Name
                 If currentFlow Is Nothing Then currentFlow = New ICMakeFlow(0, Nothing)
-                currentFlow.FInterID = vsContent.get_Int("FInterID", -1)
-                currentFlow.FBillNo = vsContent.get_Txt("FBillNo", -1)
+                currentFlow.FInterID = vsContent.Int("FInterID", -1)
+                currentFlow.FBillNo = vsContent.Txt("FBillNo", -1)
                 ' The detail grid is reloaded only when the clicked row carries an order id above
                 ' 0.
                 If currentFlow.FInterID > 0 Then
@@ -572,16 +568,16 @@ eventErr:
         Select Case vsContent.Name
             Case vsContentStarted.Name
                 If currentGx Is Nothing Then currentGx = New T_Item()
-                currentGx.FGXCode = vsContent.get_Txt("FItemIDNumber", -1)
-                currentGx.FGXName = vsContent.get_Txt("FItemIDName", -1)
-                Me.txt_FQtyLP.Text = CStr(vsContent.get_Dbl("FQtyLP", -1))
-                Me.txt_FQtyBLP.Text = CStr(vsContent.get_Dbl("FQtyBLP", -1))
-                Me.txt_FBLYY.Text = vsContent.get_Txt("FBLYY", -1)
-                Me.txt_FNote.Text = vsContent.get_Txt("FNote", -1)
+                currentGx.FGXCode = vsContent.Txt("FItemIDNumber", -1)
+                currentGx.FGXName = vsContent.Txt("FItemIDName", -1)
+                Me.txt_FQtyLP.Text = CStr(vsContent.Dbl("FQtyLP", -1))
+                Me.txt_FQtyBLP.Text = CStr(vsContent.Dbl("FQtyBLP", -1))
+                Me.txt_FBLYY.Text = vsContent.Txt("FBLYY", -1)
+                Me.txt_FNote.Text = vsContent.Txt("FNote", -1)
 
                 ' Completing is allowed only in the unfinished view and only on rows assigned to
                 ' the current employee's name.
-                Me.btn_update.Enabled = (Me.rdoStarting.Checked AndAlso vsContent.get_Txt("FEntryText2", -1) = Me.currentEmp.FEmpName)
+                Me.btn_update.Enabled = (Me.rdoStarting.Checked AndAlso vsContent.Txt("FEntryText2", -1) = Me.currentEmp.FEmpName)
             Case Else
         End Select
     End Sub
@@ -609,7 +605,7 @@ eventErr:
         End If
     End Sub
 
-    Private Sub txt_FMinuteYC_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txt_FQtyLP.KeyPress, txt_FQtyBLP.KeyPress
+    Private Sub txt_FQty_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txt_FQtyLP.KeyPress, txt_FQtyBLP.KeyPress
         ' Keys other than those accepted for a decimal number are swallowed in the quantity boxes.
         Dim iValid As Boolean = KeyUtil.KeyPressOnlyFloat(CType(sender, TextBox), e)
         If Not iValid Then
@@ -650,12 +646,12 @@ eventErr:
                     sOut = sOut & "," & dsrow.Txt("FName") & "(" & Val(dsrow.Item("FQty")) & ")"
                 End If
             Next
-            ' Despite its name, FQtyLP here holds the defective quantity from before the pick. The
+            ' FQtyBLPOld holds the defective quantity from before the pick. The
             ' good quantity moves by the change in defectives, so the total stays the same.
             ' Example: good 10 and defective 2, then reasons totalling 3 give good 9 and defective
             ' 3.
-            Dim FQtyLP As Double = 0
-            Double.TryParse(Me.txt_FQtyBLP.Text, FQtyLP)
+            Dim FQtyBLPOld As Double = 0
+            Double.TryParse(Me.txt_FQtyBLP.Text, FQtyBLPOld)
             Me.txt_FBLYY.Text = sOut
             Me.txt_FQtyBLP.Text = CStr(xsl)
 
@@ -664,7 +660,7 @@ eventErr:
             If Not String.IsNullOrEmpty(Me.txt_FQtyLP.Text) Then
                 Dim FSL As Double
                 If Double.TryParse(Me.txt_FQtyLP.Text, FSL) Then
-                    Me.txt_FQtyLP.Text = CStr(FSL + FQtyLP - xsl)
+                    Me.txt_FQtyLP.Text = CStr(FSL + FQtyBLPOld - xsl)
                 End If
             End If
         End If
@@ -684,13 +680,13 @@ eventErr:
         current_PanelIndex = EGxStateJJ.NotStart
         vsContentNotStart.Row = vsContentNotStart.ActiveRow
         If currentFlow Is Nothing Then currentFlow = New ICMakeFlow(0, Nothing)
-        currentFlow.FInterID = vsContentNotStart.get_Int("FInterID", -1)
-        currentFlow.FBillNo = vsContentNotStart.get_Txt("FBillNo", -1)
+        currentFlow.FInterID = vsContentNotStart.Int("FInterID", -1)
+        currentFlow.FBillNo = vsContentNotStart.Txt("FBillNo", -1)
 
         Dim theFlowEntry = New ICMakeFlowEntryMX With {
-            .FID = vsContentNotStart.get_Int("FID", -1),
-            .FEntryText1 = vsContentNotStart.get_Txt("FEntryText1", -1),
-            .FItemIDNumber = vsContentNotStart.get_Txt("FItemIDNumber", -1),
+            .FID = vsContentNotStart.Int("FID", -1),
+            .FEntryText1 = vsContentNotStart.Txt("FEntryText1", -1),
+            .FItemIDNumber = vsContentNotStart.Txt("FItemIDNumber", -1),
             .FDateSt = Date.Now,
             .FBillerID = currentEmp.FItemID,
             .flow = currentFlow,
@@ -716,14 +712,14 @@ eventErr:
         current_PanelIndex = EGxStateJJ.Starting
         vsContentStarted.Row = vsContentStarted.ActiveRow
         If currentFlow Is Nothing Then currentFlow = New ICMakeFlow(0, Nothing)
-        currentFlow.FInterID = vsContentStarted.get_Int("FInterID", -1)
-        currentFlow.FBillNo = vsContentStarted.get_Txt("FBillNo", -1)
+        currentFlow.FInterID = vsContentStarted.Int("FInterID", -1)
+        currentFlow.FBillNo = vsContentStarted.Txt("FBillNo", -1)
 
         ' The radio choice decides the undo. Unfinished goes back to not started, and that grid is
         ' reloaded. Finished goes back to in progress, where it leaves the finished view.
         Dim state As EGxStateJJ = If(rdoStarting.Checked, EGxStateJJ.Starting, EGxStateJJ.StartComplete)
         Dim theFlowEntry = New ICMakeFlowEntryMX With {
-            .FID = vsContentStarted.get_Int("FID", -1),
+            .FID = vsContentStarted.Int("FID", -1),
             .FBillerID = currentEmp.FItemID
         }
         Dim iRows As Integer = theFlowEntry.UpdateOne_Clear(state)
@@ -748,13 +744,13 @@ eventErr:
         current_PanelIndex = EGxStateJJ.StartComplete
         vsContentStarted.Row = vsContentStarted.ActiveRow
         If currentFlow Is Nothing Then currentFlow = New ICMakeFlow(0, Nothing)
-        currentFlow.FInterID = vsContentStarted.get_Int("FInterID", -1)
-        currentFlow.FBillNo = vsContentStarted.get_Txt("FBillNo", -1)
+        currentFlow.FInterID = vsContentStarted.Int("FInterID", -1)
+        currentFlow.FBillNo = vsContentStarted.Txt("FBillNo", -1)
 
         Dim theFlowEntry = New ICMakeFlowEntryMX With {
-            .FID = vsContentStarted.get_Int("FID", -1),
-            .FEntryText1 = vsContentStarted.get_Txt("FEntryText1", -1),
-            .FItemIDNumber = vsContentStarted.get_Txt("FItemIDNumber", -1),
+            .FID = vsContentStarted.Int("FID", -1),
+            .FEntryText1 = vsContentStarted.Txt("FEntryText1", -1),
+            .FItemIDNumber = vsContentStarted.Txt("FItemIDNumber", -1),
             .FQtyLP = Val(txt_FQtyLP.Text),
             .FQtyBLP = Val(txt_FQtyBLP.Text),
             .FBLYY = txt_FBLYY.Text,
