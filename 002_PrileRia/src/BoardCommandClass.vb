@@ -9,7 +9,7 @@ End Enum
 
 ''' <summary>
 ''' Builds one command frame for the serial relay board, in the same layout as the replies the HB
-''' form checks (frmBillJXCEntryDTHB.3.vb, SerialPort_SerialDataReceived): a fixed head, the relay
+''' form checks (frmBillJXCEntryDTHB.InitData.vb, SerialPort_SerialDataReceived): a fixed head, the relay
 ''' tag, and a last byte that is the sum of all bytes before it, modulo 256.
 ''' Four-way board, 9 bytes: 00 5A 53 | relay no. | board address | state (01 on, 00 off) | 00 00 | sum.
 ''' One-way module (LCUS_1), 4 bytes: A0 | address | state (01 on, 00 off) | sum; its frame has no

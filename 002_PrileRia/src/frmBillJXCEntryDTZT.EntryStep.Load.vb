@@ -46,7 +46,7 @@ Partial Friend Class frmBillJXCEntryDTZT
                              found = _inputList(k)
                              ' The lookup goes by state and field name only, ignoring case;
                              ' the page number passed to the constructor plays no part. A
-                             ' control whose colSet is already bound is skipped, so a second
+                             ' control whose ColSet is already bound is skipped, so a second
                              ' column with the same field and state gets the next unbound
                              ' control, or none.
                              If found.FAction = state AndAlso found.ColSet Is Nothing AndAlso String.Equals(found.FRepFld, col.FRepFld, StringComparison.OrdinalIgnoreCase) Then

@@ -35,7 +35,7 @@ Partial Friend Class frmBillJXCEntryDTHB
     End Class
 
     ''' <summary>
-    ''' The saving steps of EntryStepHB. They follow frmBillJXCEntryDTZT.EntryStep (files .7 and .8)
+    ''' The saving steps of EntryStepHB. They follow frmBillJXCEntryDTZT.EntryStep (files EntryStep.Scan and EntryStep.Save)
     ''' without the customer hooks, the custom panel settings and the grid-row updates: the HB
     ''' callers reload their grid after each save. They work on T_GxTimeHB, whose rows also carry
     ''' the serial number FXLH ('' for a worker-code scan).
