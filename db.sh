@@ -22,8 +22,8 @@ if ! $SQL -e 'select 1' >/dev/null 2>&1; then
 fi
 cd "$ROOT"
 # Stand-ins' tables first, then each part's, alphabetical within each folder.
-MAIN="$( (ls stubs/sql/main*.sql; ls PeldeLix/sql/*.sql; ls 002_PrileRia/sql/main*.sql) 2>/dev/null || true)"
-LOCAL="$( (ls stubs/sql/local*.sql; ls 002_PrileRia/sql/local*.sql) 2>/dev/null || true)"
+MAIN="$( (ls stubs/sql/main*.sql; ls PeldeLix/sql/*.sql; ls PrileRia/sql/main*.sql) 2>/dev/null || true)"
+LOCAL="$( (ls stubs/sql/local*.sql; ls PrileRia/sql/local*.sql) 2>/dev/null || true)"
 SUM=$(cat $MAIN $LOCAL | md5sum | cut -d' ' -f1)
 if [ "$(cat "$DATA/schema.md5" 2>/dev/null)" != "$SUM" ]; then
   $SQL -e "drop database if exists erp; drop database if exists prileria_db; create database erp; create database prileria_db;
